@@ -1,0 +1,4 @@
+Partial Class rito
+    Inherits System.Windows.Forms.RibbonForm
+
+End Class
