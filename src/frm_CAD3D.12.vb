@@ -8,7 +8,7 @@ Imports CubeOfficeAppCore.ThpCAD
 Imports CubeOfficeAppCore.CAD_Def
 
 Partial Public Class frm_CAD3D
-    Inherits AppSharedCS.CALDEVIA_ControlBehavior_Form
+    Inherits AppSharedCS.STX_ControlBehavior_Form
 
 
 #Region "SELEZIONE CON MOUSE IN PSP .. FUNZ.: SELEZIONE OGGETTI"

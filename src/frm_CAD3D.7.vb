@@ -5,7 +5,7 @@ Imports CubePCLCoreInterop
 
 
 Partial Public Class frm_CAD3D
-    Inherits AppSharedCS.CALDEVIA_ControlBehavior_Form
+    Inherits AppSharedCS.STX_ControlBehavior_Form
 
 #Region "Variabili a livello di Form"
 

@@ -3,7 +3,7 @@ Imports CubeOfficeAppCore
 Imports System.Math
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Public Class frm_CAD3D
-    Inherits AppSharedCS.CALDEVIA_ControlBehavior_Form
+    Inherits AppSharedCS.STX_ControlBehavior_Form
 
     'Form sovrascrive il metodo Dispose per pulire l'elenco dei componenti.
     <System.Diagnostics.DebuggerNonUserCode()> _
