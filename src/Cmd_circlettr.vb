@@ -46,7 +46,7 @@ Friend Class Cmd_circlettr
                         LocalVarInteger(0) = mNumEntScr
                         LocalVarInteger(1) = mSubEntScr
                         entGrafica.Sel = True
-                        EvidenziaSelezione.aq(DimFontTB, CmdIS)
+                        EvidenziaSelezione.Evidenzia(DimFontTB, CmdIS)
                         CmdIS.VarCmdS = CmdIS.VarCmdS + 1
                         SetLblIstruz(MsgLoader.GetMsg(838))
                         CmdIS.VarCmdOpDef = ""
@@ -70,7 +70,7 @@ Friend Class Cmd_circlettr
                         LocalVarInteger(2) = mNumEntScr
                         LocalVarInteger(3) = mSubEntScr
                         entGrafica.Sel = True
-                        EvidenziaSelezione.aq(DimFontTB, CmdIS)
+                        EvidenziaSelezione.Evidenzia(DimFontTB, CmdIS)
                         CmdIS.VarCmdS = CmdIS.VarCmdS + 1
                         SetLblIstruz(MsgLoader.GetMsg(839))
                     End If

@@ -35,7 +35,7 @@ Class Cmd_copyprop
                     LocalVarInteger(0) = idEnt
                     ' evidenziazione dell'oggetto selezionato
                     entGrafiche.EntDisPiantaByIndex(idEnt).Sel = True
-                    EvidenziaSelezione.aq(DimFontTB, CmdIS)
+                    EvidenziaSelezione.Evidenzia(DimFontTB, CmdIS)
                     CmdIS.VarCmdS = 2
                     SetLblIstruz(MsgLoader.GetMsg(1764)) '1764  "Seleziona entità da cui copiare proprieta' (INS=Fine)") 
                     CmdIS.VarCmdOpDef = MsgLoader.GetMsg(601) '''INS

@@ -70,7 +70,7 @@ Inherits CmdBaseClass
                             SelezionaBlocco(entGrafiche, pPunto.NumBlocco)
                         End If
 
-                        EvidenziaSelezione.EvidenziaElementiSelezionatiCAD(CmdExternalData.DimFontTB, CmdExternalData.CmdIS)
+                        EvidenziaSelezione.Evidenzia(CmdExternalData.DimFontTB, CmdExternalData.CmdIS)
                     Else
                         pPunto.Sel = False
                         If pPunto.NumBlocco > 0 Then

@@ -77,7 +77,7 @@ Inherits CmdBaseClass
                     ' first, so the loop does not try to extend the boundary itself.
                     th.Sel = True
 
-                    EvidenziaSelezione.EvidenziaElementiSelezionatiCAD(CmdExternalData.DimFontTB, CmdExternalData.CmdIS)
+                    EvidenziaSelezione.Evidenzia(CmdExternalData.DimFontTB, CmdExternalData.CmdIS)
 
                     'secondo punto
                     CmdExternalData.CmdIS.VarCmdS = 2

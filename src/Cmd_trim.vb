@@ -48,7 +48,7 @@ Friend Class Cmd_trim
 
                     ThisEntity.Sel = True
 
-                    EvidenziaSelezione.aq(DimFontTB, CmdIS)
+                    EvidenziaSelezione.Evidenzia(DimFontTB, CmdIS)
                     CmdIS.VarCmdS = 2
                     SetLblIstruz(MsgLoader.GetMsg(1761))
                     CmdIS.VarCmdOpDef = MsgLoader.GetMsg(1380)

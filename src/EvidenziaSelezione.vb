@@ -43,7 +43,7 @@ Module EvidenziaSelezione
     ''' Either window may be Nothing and is then skipped. Both windows get the same DimFontTB and
     ''' CmdIS.
     ''' </summary>
-    Public Sub aq(ByVal DimFontTB As Single, ByVal CmdIS As CubeOfficeAppCore.CmdInputState.CmdInputStateHolder)
+    Public Sub Evidenzia(ByVal DimFontTB As Single, ByVal CmdIS As CubeOfficeAppCore.CmdInputState.CmdInputStateHolder)
 
         If Not IsNothing(rito.mCAD2DWindow) Then
         rito.mCAD2DWindow.EvidenziaSelezione2D(DimFontTB, CmdIS)

@@ -561,7 +561,7 @@ Partial Public Class rito : Inherits System.Windows.Forms.RibbonForm : Implement
                         ' Selecting or deselecting an entity that belongs to a block (NumBlocco >
                         ' 0) applies to the whole block.
                         If .NumBlocco > 0 Then SelezionaBlocco(Disp, .NumBlocco)
-                        EvidenziaSelezione.aq(DimFontTB, CmdIS)
+                        EvidenziaSelezione.Evidenzia(DimFontTB, CmdIS)
                         'Evidenzio l'entità selezionata con attributi
                     Else
                         .Sel = False
@@ -650,7 +650,7 @@ Partial Public Class rito : Inherits System.Windows.Forms.RibbonForm : Implement
                     If Not ShiftPress Then
                         .Sel = True
                         If .NumBlocco > 0 Then SelezionaBlocco(entGrafiche, .NumBlocco)
-                        EvidenziaSelezione.aq(DimFontTB, CmdIS)
+                        EvidenziaSelezione.Evidenzia(DimFontTB, CmdIS)
                         'Evidenzio l'entità selezionata con attributi
 
                     Else

@@ -608,7 +608,7 @@ Partial Public Class rito
                     appo.SetVertexCoords(MemIdSub_i, Tras)
                     ' Faccia3DInSensoOrario runs after the vertex is replaced, so it works on the
                     ' moved geometry.
-                    Faccia3DInSensoOrario(appo)
+                    Cmd_3dface.Faccia3DInSensoOrario(appo)
 
                     CubeOfficeAppCore.var_global.MemUndo.Seek(4, SeekOrigin.Begin)
                     CubeOfficeAppCore.var_global.MemUndo.Write(i)

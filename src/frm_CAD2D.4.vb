@@ -156,7 +156,7 @@ Partial Public Class frm_CAD2D
                                 End If
 
 
-                                EvidenziaSelezione.AQ(rito.DimFontTB, rito.CmdIS)
+                                EvidenziaSelezione.Evidenzia(rito.DimFontTB, rito.CmdIS)
                             End If
                         Else
                             ED.Sel = False

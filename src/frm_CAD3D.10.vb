@@ -8,7 +8,7 @@ Partial Class frm_CAD3D
     ''' winner's index. ValTipoSnap returns the number of the section that produced the winner, or 0
     ''' when none did. CSnap is written only when there is a winner.
     ''' </summary>
-    Private Sub CoordByOsnap3D(ByRef Snap_i As Integer, ByRef Snap_Sub_i As Integer, ByRef CSnap As CubeDoc.Types.co3d, ByRef ValTipoSnap As Short, ByVal SnapNuvola As Boolean, ByVal CurPos As Drawing.Point)
+    Friend Sub CoordByOsnap3D(ByRef Snap_i As Integer, ByRef Snap_Sub_i As Integer, ByRef CSnap As CubeDoc.Types.co3d, ByRef ValTipoSnap As Short, ByVal SnapNuvola As Boolean, ByVal CurPos As Drawing.Point)
         Dim Seno_AngOriz As Double
         Dim Coseno_AngOriz As Double
         Dim Seno_AngVert As Double

@@ -222,7 +222,7 @@ Partial Public Class frm_CAD3D
     ''' Sets the perspective viewing distance from the slider. It acts only while the 3D window is
     ''' active.
     ''' </summary>
-    Private Sub BarraProsp_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub BarraProsp_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles BarraProsp.ValueChanged
         If rito.getActiveWindow = AppWindowIDs.ActiveWindowEnum.Wind3D Then
 
 

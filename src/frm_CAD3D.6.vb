@@ -72,6 +72,11 @@ Partial Public Class frm_CAD3D
         Dim VidX1, VidY1, VidX2, VidY2 As Single
         Dim Ang As Double
         Dim CosAngOriz, SinAngOriz, CosAngVert, SinAngVert As Double
+        ' Passed to From3Dto2DX/Y and DrawFieldbookSchemaLines3D in the places of s1, s2, c1, c2.
+        CosAngOriz = Sin(R2S3D.AngOriz * PI / 200)
+        SinAngOriz = Sin(R2S3D.AngVert * PI / 200)
+        CosAngVert = Cos(R2S3D.AngOriz * PI / 200)
+        SinAngVert = Cos(R2S3D.AngVert * PI / 200)
         Dim NumV As Integer
         Dim MidPoint As CubeDoc.Types.co2d
         Dim MarkerFact As Integer

@@ -183,7 +183,7 @@ Partial Public Class frm_CAD3D
 
                             End If
 
-                            EvidenziaSelezione.aq(rito.DimFontTB, rito.CmdIS)
+                            EvidenziaSelezione.Evidenzia(rito.DimFontTB, rito.CmdIS)
 
                         End If
 

@@ -243,7 +243,7 @@ Partial Public Class rito
         SistemaLayoutFin()
         ' barre utent
         If SetDef = False Then
-            ToolStripManager.LoadSettings(Me, "thc3")
+            ToolStripManager.LoadSettings(Me, "thc2")
         End If
         ' Only tool strips docked in the panel named SfondoCAD are forced visible; the others keep
         ' the visibility they have after loading.

@@ -338,7 +338,7 @@ L1:
                     ' Sel on the first face keeps it highlighted while the second face is picked.
                     CmdExternalData.LocalVarInteger(0) = ind
                     Facciasacap.Sel = True
-                    EvidenziaSelezione.aq(Me.DimFontTB, Me.CmdIS)
+                    EvidenziaSelezione.Evidenzia(Me.DimFontTB, Me.CmdIS)
                     Me.CmdIS.VarCmdS = 2
                     Me.LblIstruz.Text = MsgLoaderImp.GetMsg(1963)
                 End If

@@ -71,7 +71,7 @@ Partial Class rito
                     End If
                     CmdExternalData.LocalVarInteger(0) = NumEntP1
                     Grafica.Sel = True
-                    EvidenziaSelezione.aq(Me.DimFontTB, Me.CmdIS)
+                    EvidenziaSelezione.Evidenzia(Me.DimFontTB, Me.CmdIS)
                     LblIstruz.Text = MsgLoaderImp.GetMsg(1844)
                     Me.CmdIS.VarCmdS = 2
                     Me.CmdIS.VarCmdOpDef = ""
@@ -105,7 +105,7 @@ Partial Class rito
                     End If
                     CmdExternalData.LocalVarInteger(1) = NumEntP1
                     Grafica.Sel = True
-                    EvidenziaSelezione.aq(Me.DimFontTB, Me.CmdIS)
+                    EvidenziaSelezione.Evidenzia(Me.DimFontTB, Me.CmdIS)
                     LblIstruz.Text = MsgLoaderImp.GetMsg(1066)
                     Me.CmdIS.VarCmdS = 3
                     ' The default answer is the first choice, so confirming without typing keeps

@@ -97,6 +97,7 @@ Partial Class rito
     End Sub
 
     Private Sub CoordByOsnap3D(ByRef Snap_i As Integer, ByRef Snap_Sub_i As Integer, ByRef CSnap As CubeDoc.Types.co3d, ByRef ValTipoSnap As Short, ByVal SnapNuvola As Boolean, ByVal CurPos As System.Drawing.Point)
+        mCAD3DWindow.CoordByOsnap3D(Snap_i, Snap_Sub_i, CSnap, ValTipoSnap, SnapNuvola, CurPos)
     End Sub
 
     Private Function obsolete_SiPuntoSel3D(ByVal RealX As Double, ByVal RealY As Double, ByVal ScreenX As Single, ByVal ScreenY As Single) As Boolean

@@ -224,7 +224,7 @@ Partial Public Class rito
             ' The command restarts at selection, with the confirm string as the default input.
             CmdIS.VarCmdS = 1
             CmdIS.VarCmdOpDef = MsgLoaderImp.GetMsg(601)
-            RigeneraGrafica()
+            RigeneraGrafica(False)
         End If
     End Sub
 
