@@ -47,7 +47,7 @@ Friend Class Cmd_break
                                 ' The chosen entity is found again by this index in step 3, so
                                 ' nothing may add or remove entities between steps.
                                 CmdExternalData.LocalVarInteger(0) = ea
-                                Call EvidenziaSelezione(CmdExternalData.DimFontTB, CmdExternalData.CmdIS)
+                                Call EvidenziaSelezione.Evidenzia(CmdExternalData.DimFontTB, CmdExternalData.CmdIS)
                                 CmdExternalData.CmdIS.VarCmdS = 2
                                 SetLblIstruz(AppShared.MsgLoader.GetMsg(1767))
                                 ' No default option while the first point is awaited.

@@ -20,9 +20,7 @@ Class Cmd_copyprop
         Dim punto As CubeDoc.Types.co3d = Nothing
         '----------------------------------------------
         Dim Doc As CubeDoc.CubeDocument
-        With var_global
-            Doc = .getActiveDocument()
-        End With
+            Doc = var_global.getActiveDocument()
         Dim lay As Layers = Doc.GetLayers()
         Dim pt As CubePuntiTopo = Doc.GetPuntiTopo()
         If CmdIS.VarCmdS = 1 Then
@@ -57,18 +55,16 @@ Class Cmd_copyprop
                 ' ====================================================
                 ' predispone il file di Undo
                 ' ====================================================
-                With var_global
                     ' Undo header: a Short operation code (37), then ThpFinCAD as a Short, then a
                     ' 4-byte slot. If Write emits two bytes per Short, the slot starts at offset
                     ' 4, which is where the closing block seeks back to. Changing the header sizes
                     ' means changing that offset too.
-                    .ReindirFileUndo()
-                    .MemUndo.Write(Convert.ToInt16(CShort(37)))
-                    .MemUndo.Write(CShort(ThpFinCAD))          ' salva ThpFinCAD
+                    var_global.ReindirFileUndo()
+                    var_global.MemUndo.Write(Convert.ToInt16(CShort(37)))
+                    var_global.MemUndo.Write(CShort(ThpFinCAD))          ' salva ThpFinCAD
                     ' The 4 bytes are left blank here and filled after the loop with idEntUndo,
                     ' because its final value is only known once every target has been stored.
-                    .MemUndo.Seek(4, IO.SeekOrigin.Current)          ' salta ThpIniCAD
-                End With
+                    var_global.MemUndo.Seek(4, IO.SeekOrigin.Current)          ' salta ThpIniCAD
                 ' ====================================================
                 Dim idEntUndo As Integer = 0
                 ' With no selected entities the loop changes nothing, but the undo header is still
@@ -448,13 +444,11 @@ Class Cmd_copyprop
                 ' ====================================================
                 ' completa il file di Undo
                 ' ====================================================
-                With var_global
                     ' Fills the slot reserved after the 2 + 2 byte header with whatever value
                     ' idEntUndo holds after the loop.
-                    .MemUndo.Seek(4, IO.SeekOrigin.Begin)
-                    .MemUndo.Write(idEntUndo)
-                    .MemUndo.Close()
-                End With
+                    var_global.MemUndo.Seek(4, IO.SeekOrigin.Begin)
+                    var_global.MemUndo.Write(idEntUndo)
+                    var_global.MemUndo.Close()
 
                 ' ====================================================
                 If SelezioneAttiva(2) Then pt.UnselectAll()

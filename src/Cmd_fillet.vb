@@ -29,7 +29,7 @@ Inherits CmdBaseClass
                     LocalVarInteger(0) = linea
                     .Sel = True
                 End With
-                EvidenziaSelezione(DimFontTB, CmdIS)
+                EvidenziaSelezione.Evidenzia(DimFontTB, CmdIS)
                 CmdIS.VarCmdS = 2
                 SetLblIstruz(MsgLoader.GetMsg(1776))
             End If
@@ -44,7 +44,7 @@ Inherits CmdBaseClass
                     LocalVarInteger(2) = linea
                     .Sel = True
                 End With
-                EvidenziaSelezione(DimFontTB, CmdIS)
+                EvidenziaSelezione.Evidenzia(DimFontTB, CmdIS)
                 CmdIS.VarCmdS = 3
                 SetLblIstruz(MsgLoader.GetMsg(1777))
             End If

@@ -155,9 +155,8 @@ Partial Public Class rito
     End Function
 
     Friend Sub ValoriDefaultPuntiTopo(ByRef Punto As CubeDoc.CubePuntoTopo)
-        With var_global
             Punto.ColoreSimb = 1
-            Punto.ColoreTxt = .ImpostDis(1)
+            Punto.ColoreTxt = var_global.ImpostDis(1)
             Punto.DimSimb = 2
             Punto.RotSimb = 0
             Punto.HFont = 4
@@ -172,7 +171,6 @@ Partial Public Class rito
             Punto.sqmN = 0
             Punto.sqmZ = 0
             Punto.Etichetta = "[nome]" 'new 2013.01
-        End With
     End Sub
 
     Private Sub obsolete_RicercaPuntiTopo2D(ByVal cdsx As Single, ByVal cdsy As Single, ByRef Snap_i As Integer)

@@ -32,7 +32,7 @@ Partial Public Class rito
     ''' input and the typed length for distance input.
     ''' </summary>
     Public Function EstraiCoordinate(ByVal StriCmd As String, ByRef CoordImp As CubeBase.co3d, _
-                                       ByRef ValTipoSnap As Short, _
+                                       Optional ByRef ValTipoSnap As Short = 0, _
                                        Optional ByRef DistImp As Double = 0, _
                                        Optional ByRef NomePtoTopo As String = "") _
                                     As Boolean
