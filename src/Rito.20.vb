@@ -445,13 +445,13 @@ Partial Public Class rito
                                 ' A four-digit protocol starting with 10, 11 or 12 becomes A, B or
                                 ' C plus its last two digits and the flag. Example: "1045" with
                                 ' flag "0" gives "A450".
-                                If Left(ProtOp, 2) = "10" Then
+                                If Strings.Left(ProtOp, 2) = "10" Then
                                     ProtOp = "A" & Mid(ProtOp, 3) & FlagInizialeOp
                                 End If
-                                If Left(ProtOp, 2) = "11" Then
+                                If Strings.Left(ProtOp, 2) = "11" Then
                                     ProtOp = "B" & Mid(ProtOp, 3) & FlagInizialeOp
                                 End If
-                                If Left(ProtOp, 2) = "12" Then
+                                If Strings.Left(ProtOp, 2) = "12" Then
                                     ProtOp = "C" & Mid(ProtOp, 3) & FlagInizialeOp
                                 End If
                             End If
@@ -472,13 +472,13 @@ Partial Public Class rito
                             ElseIf Len(ProtOp2) = 3 Then
                                 ProtOp2 = ProtOp2 & FlagInizialeOp2
                             ElseIf Len(ProtOp2) = 4 Then
-                                If Left(ProtOp2, 2) = "10" Then
+                                If Strings.Left(ProtOp2, 2) = "10" Then
                                     ProtOp2 = "A" & Mid(ProtOp2, 3) & FlagInizialeOp2
                                 End If
-                                If Left(ProtOp2, 2) = "11" Then
+                                If Strings.Left(ProtOp2, 2) = "11" Then
                                     ProtOp2 = "B" & Mid(ProtOp2, 3) & FlagInizialeOp2
                                 End If
-                                If Left(ProtOp2, 2) = "12" Then
+                                If Strings.Left(ProtOp2, 2) = "12" Then
                                     ProtOp2 = "C" & Mid(ProtOp2, 3) & FlagInizialeOp2
                                 End If
                             End If

@@ -13,7 +13,7 @@ Imports CmdCADDxf = CubeOffice.CmdCADDxf
 Imports CmdExternalData = CubeOffice.CmdExternalData
 Imports CmdBim360Doc = CubeOffice.CmdBim360Doc
 Imports CmdStampaCategoria = CubeOffice.CmdStampaCategoria
-Imports MsgLoaderImp = CubeOffice.MsgLoaderImp
+Imports MsgLoaderImp = CubeOfficeAppCore.MsgLoaderImp
 Imports CubeOfficeAppCore.CmdInputState.CmdInputStateHolder
 Imports CubeOfficeAppCore.var_global
 Imports CubeDoc.DocPayload

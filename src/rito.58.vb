@@ -117,7 +117,7 @@ Partial Public Class rito
                 End If
                 Dim pto As New co3d
                 Dim nps As Short
-                If rito.EstraiCoordinate(StriCmd, pto, nps, CmdExternalData.LocalVarDouble(0)) = False Then Exit Sub
+                If Me.EstraiCoordinate(StriCmd, pto, nps, CmdExternalData.LocalVarDouble(0)) = False Then Exit Sub
                 ' Only a positive value is kept; zero or a negative entry is stored as 0.
                 If CmdExternalData.LocalVarDouble(0) > 0 Then
                     CmdExternalData.LocalVarSingle(0) = CSng(CmdExternalData.LocalVarDouble(0))
