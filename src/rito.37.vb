@@ -491,7 +491,7 @@ Partial Public Class rito
     Private Sub RibbonCheckBoxFbSchemaOnOff_CheckBoxCheckChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles RibbonCheckBoxFbSchemaOnOff.CheckBoxCheckChanged
         ' schemaLibrettoOn is read during regeneration, so it must be set before
         ' RigeneraGrafica.
-        schemaLibrettoOn = RibbonCheckBoxFbSchemaOnOff.Checked
+        mSchemaLibretto.schemaLibrettoOn = RibbonCheckBoxFbSchemaOnOff.Checked
 
         RigeneraGrafica(False)
 
@@ -500,15 +500,15 @@ Partial Public Class rito
         ' A click flips the checked state here and mirrors it into schemaLibrettoOn. Both
         ' handlers leave the flag equal to Checked and redraw.
         RibbonCheckBoxFbSchemaOnOff.Checked = Not RibbonCheckBoxFbSchemaOnOff.Checked
-        schemaLibrettoOn = RibbonCheckBoxFbSchemaOnOff.Checked
+        mSchemaLibretto.schemaLibrettoOn = RibbonCheckBoxFbSchemaOnOff.Checked
         RigeneraGrafica(False)
     End Sub
 
     Private Sub RibbonBtnOpenFbSchemaDlg_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles RibbonBtnOpenFbSchemaDlg.Click
-        Dim variabiliSchemaLibrettoForm = New frm_SchemaLibretto(variabiliSchemaLibretto)
+        Dim variabiliSchemaLibrettoForm = New frm_SchemaLibretto(mSchemaLibretto.variabiliSchemaLibretto)
         If variabiliSchemaLibrettoForm.ShowDialog() = DialogResult.OK Then
             'devo aggiornare le costanti globali e ricostruire lo schema sul doc attivo
-            variabiliSchemaLibretto.storeInSettings(My.Settings)
+            mSchemaLibretto.variabiliSchemaLibretto.storeInSettings(My.Settings)
 
             ' The lines are rebuilt before redrawing so that the new schema values appear in
             ' the graphics.
