@@ -152,7 +152,7 @@ Public Module mdl_DisegnaGrafica
         Dim SchemaLibr As SchemaLibretto = Nothing
 
         ' Fieldbook links are drawn only when the option exists and is switched on.
-        AppReferences.RitoIntf.GetRuntimeOption(RitoRuntimeOptionEnum.SchemaLibretto, SchemaLibr)
+        AppReferences.RitoIntf.GetRuntimeOption(RitoRuntimeOptionEnum.LibrettoVariable, SchemaLibr)
 
         If Not IsNothing(SchemaLibr) AndAlso SchemaLibr.schemaLibrettoOn Then
 
