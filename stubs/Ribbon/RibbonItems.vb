@@ -70,6 +70,7 @@ Namespace System.Windows.Forms
             Set(value As String)
                 _text = value
                 Aggiorna()
+                If rb IsNot Nothing Then rb.Invalida()
             End Set
         End Property
 
@@ -103,7 +104,7 @@ Namespace System.Windows.Forms
             End Set
         End Property
 
-        ''' <summary>A hidden element leaves no gap: the ribbon lays its controls out again.</summary>
+        ''' <summary>A hidden element leaves no gap: the ribbon lays its controls out again, as for a new text.</summary>
         Public Property Visible As Boolean
             Get
                 Return _visible
