@@ -597,7 +597,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("10")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("0")>  _
         Public Property MinAutosave() As Short
             Get
                 Return CType(Me("MinAutosave"),Short)

@@ -47,6 +47,7 @@ Public Class ResourcesTests
         Dim il As New ImageList()
         il.ImageStream = DirectCast(New ResourceManager("CubeOffice.rito", asm).GetObject("ImageList.ImageStream"), ImageListStreamer)
         Assert.Equal(64, il.Images.Count)
+        Assert.Equal(DockStyle.Fill, New ResourceManager("CubeOffice.frm_CAD2D", asm).GetObject("PicCADPianta.Dock"))
     End Sub
 
     <Fact>
