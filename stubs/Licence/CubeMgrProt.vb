@@ -1,0 +1,19 @@
+' Stand-in for the licence protection of the manager variant (CubeMgrProt). There is no protection
+' data in this build: the check always refuses, and activation is not offered here.
+Public Class CubeMgrProt
+
+    Public Const PROT_RIFIUTATA As Integer = 1
+
+    Public Shared Sub ProtInit()
+    End Sub
+
+    ' 0 would mean licensed; this stand-in never says so.
+    Public Shared Function CheckProtCubeManager(ByVal fromActivation As Boolean) As Integer
+        Return PROT_RIFIUTATA
+    End Function
+
+    Public Shared Sub DoCubeMgrActivate(ByVal isFirstTimeActivation As Boolean, ByVal showOnTaskbar As Boolean)
+        CubeStubs.NonDisponibile("Attivazione")
+    End Sub
+
+End Class
