@@ -29,20 +29,22 @@ Namespace CubeDoc
         End Function
 
         Public Sub GetPoint_Base0(ByVal indice As Integer, ByRef punto As PtcPoint)
-            punto.coords = mNuvola.GetPoint_Base0(indice)
+            mNuvola.GetPoint_Base0(indice, punto.coords.x, punto.coords.y, punto.coords.z)
         End Sub
 
         ' False when the cloud is not loaded or has no points.
         Public Function Get3DLimits(ByRef limiti As coRect3d) As Boolean
             Dim n As Integer = GetNumP()
             If n = 0 Then Return False
-            limiti.min = mNuvola.GetPoint_Base0(0)
-            limiti.max = limiti.min
+            Dim p As PtcPoint
+            GetPoint_Base0(0, p)
+            limiti.min = p.coords
+            limiti.max = p.coords
             For i As Integer = 1 To n - 1
-                Dim p As co3d = mNuvola.GetPoint_Base0(i)
-                limiti.min.x = Math.Min(limiti.min.x, p.x) : limiti.max.x = Math.Max(limiti.max.x, p.x)
-                limiti.min.y = Math.Min(limiti.min.y, p.y) : limiti.max.y = Math.Max(limiti.max.y, p.y)
-                limiti.min.z = Math.Min(limiti.min.z, p.z) : limiti.max.z = Math.Max(limiti.max.z, p.z)
+                GetPoint_Base0(i, p)
+                limiti.min.x = Math.Min(limiti.min.x, p.coords.x) : limiti.max.x = Math.Max(limiti.max.x, p.coords.x)
+                limiti.min.y = Math.Min(limiti.min.y, p.coords.y) : limiti.max.y = Math.Max(limiti.max.y, p.coords.y)
+                limiti.min.z = Math.Min(limiti.min.z, p.coords.z) : limiti.max.z = Math.Max(limiti.max.z, p.coords.z)
             Next
             Return True
         End Function

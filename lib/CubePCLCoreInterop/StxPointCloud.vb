@@ -3,7 +3,6 @@
 ' semicolons, "." as decimal point; empty lines and lines starting with # are skipped). .las and
 ' .laz are not supported in this build.
 Imports System.Globalization
-Imports CubeDoc.Types
 
 Namespace CubePCLCoreInterop
 
@@ -14,7 +13,7 @@ Namespace CubePCLCoreInterop
         Public Const LOAD_RIGA_NON_VALIDA As Integer = 2
         Public Const LOAD_NESSUN_PUNTO As Integer = 3
 
-        Private ReadOnly mPunti As New List(Of co3d)
+        Private ReadOnly mPunti As New List(Of Double())
 
         Public Function LoadFromFile(ByVal fileName As String, ByVal opzioni As Integer) As Integer
             mPunti.Clear()
@@ -23,14 +22,13 @@ Namespace CubePCLCoreInterop
                 riga = riga.Trim()
                 If riga = "" OrElse riga.StartsWith("#") Then Continue For
                 Dim campi() As String = riga.Split(New Char() {" "c, ControlChars.Tab, ","c, ";"c}, StringSplitOptions.RemoveEmptyEntries)
-                Dim p As co3d
-                If campi.Length < 3 OrElse
-                   Not Double.TryParse(campi(0), NumberStyles.Float, CultureInfo.InvariantCulture, p.x) OrElse
-                   Not Double.TryParse(campi(1), NumberStyles.Float, CultureInfo.InvariantCulture, p.y) OrElse
-                   Not Double.TryParse(campi(2), NumberStyles.Float, CultureInfo.InvariantCulture, p.z) Then
-                    mPunti.Clear()
-                    Return LOAD_RIGA_NON_VALIDA
-                End If
+                Dim p(2) As Double
+                For i As Integer = 0 To 2
+                    If campi.Length < 3 OrElse Not Double.TryParse(campi(i), NumberStyles.Float, CultureInfo.InvariantCulture, p(i)) Then
+                        mPunti.Clear()
+                        Return LOAD_RIGA_NON_VALIDA
+                    End If
+                Next
                 mPunti.Add(p)
             Next
             Return If(mPunti.Count = 0, LOAD_NESSUN_PUNTO, LOAD_OK)
@@ -40,9 +38,10 @@ Namespace CubePCLCoreInterop
             Return mPunti.Count
         End Function
 
-        Public Function GetPoint_Base0(ByVal indice As Integer) As co3d
-            Return mPunti(indice)
-        End Function
+        Public Sub GetPoint_Base0(ByVal indice As Integer, ByRef x As Double, ByRef y As Double, ByRef z As Double)
+            Dim p() As Double = mPunti(indice)
+            x = p(0) : y = p(1) : z = p(2)
+        End Sub
 
     End Class
 

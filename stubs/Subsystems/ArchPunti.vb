@@ -2,7 +2,7 @@
 ' cadastral TAF archive lookup (GestArch), the utility files loader (frmImportUtility) and the
 ' module globals. No archive exists in this build: the archive dialog exports no file and finds
 ' no point, and the lookup finds nothing. frmImpFileTesto, the choice of a text file to import, is
-' small enough to be real (ArchPunti/frmImpFileTesto.vb).
+' small enough to be real (lib/ArchPunti/frmImpFileTesto.vb).
 Imports CubeStubs
 
 Namespace ArchPunti
