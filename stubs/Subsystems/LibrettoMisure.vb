@@ -7,11 +7,11 @@ Namespace LibrettoMisure
         Public Shared ReadOnly globalVariables As New CubeStubs.ExternalValues
     End Class
 
-    Namespace LocalizedFileSetter
+    Public Class LocalizedFileSetter
         Public Class LocalizedFileSetter
             Inherits CubeStubs.LocalizedFileSetterBase
         End Class
-    End Namespace
+    End Class
 
     Public Class frm_CompensazioneAltimetrica
         Inherits CubeStubs.StandInForm

@@ -10,11 +10,11 @@ Namespace ThEditor
         Public Shared ReadOnly globalVariables As New ExternalValues
     End Class
 
-    Namespace LocalizedFileSetter
+    Public Class LocalizedFileSetter
         Public Class LocalizedFileSetter
             Inherits LocalizedFileSetterBase
         End Class
-    End Namespace
+    End Class
 
     Public Class ShowEditor
         Implements IDisposable
