@@ -94,7 +94,7 @@ Namespace Postprocessing
         Public ThpTempDir As String
         Public cpGPS As CaratteristichePuntiGPS.CaratteristichePuntiGPSData
         Public SostituirePuntiGPS As Boolean
-        Public NuovoLibrettoGPS As String = ""
+        Public NuovoLibrettoGPS As String
         Public EstensioneNomi As String
         Public NomeBase As String
         Public BCoordsInfo As CoordinateBase
@@ -166,7 +166,7 @@ Namespace Postprocessing
         Public NomeLibretto As String
         Public NoCombo As Boolean
         Public NuovoProgetto As Boolean
-        Public Annulla As Boolean = True
+        Public Annulla As Boolean = True ' the stand-in always cancels
         Public CtDirezioni As Integer
         Public Direzioni() As Direzione
         Public CtPuntiCalcolo As Integer

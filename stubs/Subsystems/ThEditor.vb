@@ -85,7 +85,7 @@ Namespace ThEditor
 
         Public ThpResDir As String
         Public ThpTempDir As String
-        Public Annulla As Boolean = True
+        Public Annulla As Boolean = True ' the stand-in always cancels
 
         Public Sub New()
             MyBase.New("Editor tipi linea")
