@@ -56,7 +56,7 @@ Namespace AppShared
                 Case 4 : r = su : g = minimo : b = massimo
                 Case Else : r = massimo : g = minimo : b = giu
             End Select
-            Return Color.FromArgb(CInt(r), CInt(g), CInt(b))
+            Return Color.FromArgb(CInt(Fix(r)), CInt(Fix(g)), CInt(Fix(b)))
         End Function
 
     End Class
