@@ -5,7 +5,7 @@ Namespace CubeCustomComponents
         Inherits Panel
 
         Public Sub New()
-            SetStyle(ControlStyles.Selectable Or ControlStyles.UserMouse Or ControlStyles.AllPaintingInWmPaint Or
+            SetStyle(ControlStyles.Selectable Or ControlStyles.AllPaintingInWmPaint Or
                      ControlStyles.OptimizedDoubleBuffer Or ControlStyles.ResizeRedraw, True)
             DoubleBuffered = True
             TabStop = True
