@@ -32,12 +32,10 @@ Namespace AppShared
 
     Public Class GUIUtils
 
-        ''' <summary>Sets the text of a word-wrapping label and makes it as tall as the wrapped text.</summary>
+        ''' <summary>Sets the label's text and sizes the label to it.</summary>
         Public Shared Sub SetLabelTextAndAutoSizeIt(ByVal etichetta As Label, ByVal testo As String)
-            etichetta.AutoSize = False
             etichetta.Text = testo
-            Dim dim_ As Size = TextRenderer.MeasureText(testo, etichetta.Font, New Size(etichetta.Width, 0), TextFormatFlags.WordBreak)
-            etichetta.Height = dim_.Height + etichetta.Padding.Vertical
+            etichetta.Size = etichetta.PreferredSize
         End Sub
 
     End Class
