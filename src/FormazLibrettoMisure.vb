@@ -234,7 +234,7 @@ Module FormazLibrettoMisure
                     If tmpppoint = 0 Then
                         sur.Annotazioni = linea
                     ElseIf tmpppoint = 1 Then
-                        sur.Annotazioni = StringUtils.StrEstr(1)
+                        sur.Annotazioni = StringUtils.StrEstr(0)
                     Else
                         ' verifica se si tratta di un segno meno
                         Dim valdx As Boolean = (tmpppoint < 15)

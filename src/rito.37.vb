@@ -481,7 +481,7 @@ Partial Public Class rito
             'Attenzione: questa versione richiede l'attivazione con una chiave dedicata.
             MessageBox.Show(MsgLoaderImp.GetMsg(1378), MsgLoaderImp.GetMsg(1379), System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
         Else
-            CubeMgrProt.DoCubeMgrActivate(False, False)
+            Using f As New Cube_mgr_activation(False, False) : f.ShowDialog(Me) : End Using
         End If
 
     End Sub

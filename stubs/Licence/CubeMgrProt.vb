@@ -1,5 +1,5 @@
 ' Stand-in for the licence protection of the manager variant (CubeMgrProt). There is no protection
-' data in this build: the check always refuses, and activation is not offered here.
+' data in this build: the check always refuses.
 Public Class CubeMgrProt
 
     Public Const PROT_RIFIUTATA As Integer = 1
@@ -11,9 +11,5 @@ Public Class CubeMgrProt
     Public Shared Function CheckProtCubeManager(ByVal fromActivation As Boolean) As Integer
         Return PROT_RIFIUTATA
     End Function
-
-    Public Shared Sub DoCubeMgrActivate(ByVal isFirstTimeActivation As Boolean, ByVal showOnTaskbar As Boolean)
-        CubeStubs.NonDisponibile("Attivazione")
-    End Sub
 
 End Class
