@@ -72,6 +72,10 @@ Namespace CubeDoc
             Return c
         End Function
 
+        Public Function ContornoIndexByContornoRef(c As Contorno) As Integer
+            Return Items.IndexOf(c) + 1
+        End Function
+
         Public Sub DeleteAllContorniAfterIndex(idx As Integer)
             DeleteAfter(idx)
         End Sub
@@ -210,18 +214,6 @@ Namespace CubeDoc
             Dim hasNeg = d1 < 0 OrElse d2 < 0 OrElse d3 < 0
             Dim hasPos = d1 > 0 OrElse d2 > 0 OrElse d3 > 0
             Return Not (hasNeg AndAlso hasPos)
-        End Function
-
-        ''' <summary>True when segments 1-2 and 3-4 cross (ends included); (xi, yi) receives the crossing.</summary>
-        Public Shared Function real_intersection(x1 As Double, y1 As Double, x2 As Double, y2 As Double, x3 As Double, y3 As Double, x4 As Double, y4 As Double, ByRef xi As Double, ByRef yi As Double) As Boolean
-            Dim den = (x2 - x1) * (y4 - y3) - (y2 - y1) * (x4 - x3)
-            If den = 0 Then Return False
-            Dim t = ((x3 - x1) * (y4 - y3) - (y3 - y1) * (x4 - x3)) / den
-            Dim u = ((x3 - x1) * (y2 - y1) - (y3 - y1) * (x2 - x1)) / den
-            If t < 0 OrElse t > 1 OrElse u < 0 OrElse u > 1 Then Return False
-            xi = x1 + t * (x2 - x1)
-            yi = y1 + t * (y2 - y1)
-            Return True
         End Function
     End Class
 

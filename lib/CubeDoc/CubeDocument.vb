@@ -27,6 +27,7 @@ Namespace CubeDoc
         Public Sub New()
             PuntiTopo.Doc = Me
             EntDisPianta.Doc = Me
+            Fieldbook.Doc = Me
         End Sub
 
         Public Function GetLayers() As CubeLayers

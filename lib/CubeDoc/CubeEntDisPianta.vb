@@ -94,10 +94,10 @@ Namespace CubeDoc
             For Each d In Items
                 If d.IsDeleted() Then Continue For
                 For i = 1 To d.Num
-                    If Not d.IsSpecialVertex(i) Then r.Add(d.Vertici(i))
+                    If Not d.IsSpecialVertex(i) Then r.Add(d.VertexCoords(i))
                 Next
                 If d.Tipo = EntityTypeEnum.Cerchio OrElse d.Tipo = EntityTypeEnum.Arco Then
-                    Dim c = d.Vertici(1), rr = d.Vertici(2).x
+                    Dim c = d.VertexCoords(1), rr = d.VertexCoords(2).x
                     r.Add(c.x - rr, c.y - rr, c.z) : r.Add(c.x + rr, c.y + rr, c.z)
                 End If
             Next

@@ -12,6 +12,7 @@ Namespace CubeDoc
         Public LastUID As Long
         ''' <summary>Set by EnableAutoZoneUTMWGS84: the reference system chooses the UTM zone from the data.</summary>
         Public AutoZoneUTMWGS84 As Boolean
+        Friend Doc As CubeBaseDocument
 
         Friend Function NewUID(uid As Long) As Long
             If uid > 0 Then
@@ -258,6 +259,16 @@ Namespace CubeDoc
             End If
             Return r
         End Function
+
+        ''' <summary>Selects the live survey points whose coordinates come from this survey.</summary>
+        Public Sub SelectAllPoints()
+            If Book Is Nothing OrElse Book.Doc Is Nothing Then Return
+            Dim pts = Book.Doc.GetPuntiTopo()
+            For i = 1 To pts.GetCount()
+                Dim p = pts.PointByIndex(i)
+                If Not p.IsDeleted() AndAlso p.DoesReferenceThisSurvey(Me) Then p.Sel = True
+            Next
+        End Sub
 
         Public Overrides Function ToString() As String
             Return Titolo

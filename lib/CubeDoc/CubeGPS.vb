@@ -43,6 +43,10 @@ Namespace CubeDoc
         Public gpsAttivo As Short
         Public gpsScheda As Short
         Public gpsPhoto As Short
+        Public gpsTipo As Short
+        ''' <summary>Extra data read with the point: names and values, pairwise.</summary>
+        Public OggettoAssociato As New List(Of String)
+        Public ValoreOggetto As New List(Of String)
 
         Public Function GetUIDValue() As Long
             Return UID
@@ -56,6 +60,21 @@ Namespace CubeDoc
             Return ECEFAtGround
         End Function
 
+        Public Sub GetECEFAtGround(ByRef p As co3d)
+            p = ECEFAtGround
+        End Sub
+
+        Public ReadOnly Property gpsGeocentrica As co3d
+            Get
+                Return ECEFAtGround
+            End Get
+        End Property
+
+        ''' <summary>False while the point has no position (ECEF at the earth's centre).</summary>
+        Public Function HasValidGPSCoords() As Boolean
+            Return Not (ECEFAtGround.x = 0 AndAlso ECEFAtGround.y = 0 AndAlso ECEFAtGround.z = 0)
+        End Function
+
         Public Sub SetECEFAtGround(p As co3d, Optional h As Double = 0)
             ECEFAtGround = p
             antennaHeight = h
@@ -65,15 +84,21 @@ Namespace CubeDoc
             Return antennaHeight
         End Function
 
-        ''' <summary>WGS84 latitude and longitude (degrees) and ellipsoidal height of the ground point.</summary>
-        Public Function GetGeogDegAtGround(Optional ByRef g As co3g = Nothing) As co3g
+        ''' <summary>g receives the WGS84 latitude, longitude (degrees) and ellipsoidal height of the ground
+        ''' point; False (and g unchanged) when the point has no position.</summary>
+        Public Function GetGeogDegAtGround(ByRef g As co3g) As Boolean
+            If Not HasValidGPSCoords() Then Return False
             g = Wgs84.ToGeog(ECEFAtGround)
-            Return g
+            Return True
         End Function
 
         Public Sub SetGeogDegAtGround(g As co3g, Optional h As Double = 0)
             ECEFAtGround = Wgs84.ToECEF(g)
             antennaHeight = h
+        End Sub
+
+        Public Sub SetGeogDegAtGround(lat As Double, lon As Double, alt As Double, Optional h As Double = 0)
+            SetGeogDegAtGround(New co3g With {.Lat = lat, .Lon = lon, .Alt = alt}, h)
         End Sub
     End Class
 
@@ -175,17 +200,22 @@ Namespace CubeDoc
     ''' <summary>A GPS time: week number and seconds of the week.</summary>
     Public Structure CubeGPSTime
         Public Week As Integer
-        Public Seconds As Double
-
-        Public Sub New(week As Integer, seconds As Double)
-            Me.Week = week
-            Me.Seconds = seconds
-        End Sub
+        Public TimeOfWeek As Double
 
         ''' <summary>Seconds from t1 to t2.</summary>
         Public Shared Function OccupyTimeSecs(t1 As CubeGPSTime, t2 As CubeGPSTime) As Double
-            Return (t2.Week - t1.Week) * 604800.0 + (t2.Seconds - t1.Seconds)
+            Return (t2.Week - t1.Week) * 604800.0 + (t2.TimeOfWeek - t1.TimeOfWeek)
         End Function
+
+        ''' <summary>Takes t when t comes before this time.</summary>
+        Public Sub AssignIfBefore(t As CubeGPSTime)
+            If OccupyTimeSecs(t, Me) > 0 Then Week = t.Week : TimeOfWeek = t.TimeOfWeek
+        End Sub
+
+        ''' <summary>Takes t when t comes after this time.</summary>
+        Public Sub AssignIfAfter(t As CubeGPSTime)
+            If OccupyTimeSecs(Me, t) > 0 Then Week = t.Week : TimeOfWeek = t.TimeOfWeek
+        End Sub
     End Structure
 
     ''' <summary>WGS84 geographic (degrees, ellipsoidal height) to and from earth-centred coordinates.</summary>

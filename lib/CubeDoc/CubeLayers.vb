@@ -31,6 +31,10 @@ Namespace CubeDoc
             Return 0
         End Function
 
+        Public Function LayerByName(nome As String) As Layer
+            Return LayerByIndexNoThrow(LayerIndexByName(nome))
+        End Function
+
         Public Function LayerExists(nome As String) As Boolean
             Return LayerIndexByName(nome) > 0
         End Function

@@ -88,7 +88,7 @@ Namespace CubeDoc
             r.SetAllNaNs()
             For Each p In Items
                 For i = 1 To p.Num
-                    r.Add(p.Vertici(i))
+                    r.Add(p.VertexCoords(i))
                 Next
             Next
             Return r

@@ -57,7 +57,7 @@ Namespace CubeDoc
         Public Code As String = ""
         Public Etichetta As String = ""
         Public Risorsa As String = ""
-        Public Pos As co3d
+        Public Property Pos As co3d
         Public Tipo As Short
         Public Layer As Short
         Public OffsetX As Double
@@ -174,6 +174,26 @@ Namespace CubeDoc
         End Function
 
         ''' <summary>The survey that holds the element origin i refers to, or Nothing.</summary>
+        ''' <summary>g receives the mean WGS84 position of the GPS stations and baselines the point comes
+        ''' from; False (g unchanged) when it has none.</summary>
+        Public Function GetAverageGeoDegCoordsAtGround(ByRef g As co3g) As Boolean
+            Dim fb = FieldbookOf()
+            If fb Is Nothing Then Return False
+            Dim n = 0, sum As co3g
+            For Each s In CoordSources
+                Dim gp As CubeBaseGPSStation = fb.GPSStationByUIDValue(s.UID)
+                If gp Is Nothing Then gp = fb.GPSBaselineByUIDValue(s.UID)
+                Dim one As co3g
+                If gp IsNot Nothing AndAlso gp.GetGeogDegAtGround(one) Then
+                    sum.Lat += one.Lat : sum.Lon += one.Lon : sum.Alt += one.Alt
+                    n += 1
+                End If
+            Next
+            If n = 0 Then Return False
+            g = New co3g With {.Lat = sum.Lat / n, .Lon = sum.Lon / n, .Alt = sum.Alt / n}
+            Return True
+        End Function
+
         Public Function GetSrcSurvey(i As Integer) As CubeSurvey
             Dim fb = FieldbookOf()
             If fb Is Nothing Then Return Nothing

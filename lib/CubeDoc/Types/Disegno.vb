@@ -17,7 +17,8 @@ Namespace CubeDoc.Types
         Public Stri As String = ""
         Public StriNomi As String = ""
         Public UID As Long
-        Public Vertici As co3d() = New co3d(0) {}
+        ''' <summary>The vertices, 0..Num.</summary>
+        Public VertexCoords As co3d() = New co3d(0) {}
 
         Friend Owner As CubeEntDisPianta
 
@@ -49,18 +50,17 @@ Namespace CubeDoc.Types
             End Set
         End Property
 
-        Public Property VertexCoords(i As Integer) As co3d
-            Get
-                Return Vertici(i)
-            End Get
-            Set(value As co3d)
-                Vertici(i) = value
-            End Set
-        End Property
+        Public Function get_VertexCoords(i As Integer) As co3d
+            Return VertexCoords(i)
+        End Function
+
+        Public Sub set_VertexCoords(i As Integer, p As co3d)
+            VertexCoords(i) = p
+        End Sub
 
         Public ReadOnly Property Num As Integer
             Get
-                Return Vertici.Length - 1
+                Return VertexCoords.Length - 1
             End Get
         End Property
 
@@ -81,60 +81,60 @@ Namespace CubeDoc.Types
         Public Sub SetVertexCount(n As Integer, Optional preserve As Boolean = True)
             If n < 0 Then n = 0
             If preserve Then
-                ReDim Preserve Vertici(n)
+                ReDim Preserve VertexCoords(n)
             Else
-                ReDim Vertici(n)
+                ReDim VertexCoords(n)
             End If
         End Sub
 
         Public Sub SetVertexCoords(i As Integer, p As co3d)
-            Vertici(i) = p
+            VertexCoords(i) = p
         End Sub
 
         Public Sub SetVertexCoords(i As Integer, x As Double, y As Double, z As Double)
-            Vertici(i) = New co3d(x, y, z)
+            VertexCoords(i) = New co3d(x, y, z)
         End Sub
 
         Public Sub SetVertexCoord(i As Integer, p As co3d)
-            Vertici(i) = p
+            VertexCoords(i) = p
         End Sub
 
         Public Sub SetVertexX(i As Integer, v As Double)
-            Vertici(i).x = v
+            VertexCoords(i).x = v
         End Sub
 
         Public Sub SetVertexY(i As Integer, v As Double)
-            Vertici(i).y = v
+            VertexCoords(i).y = v
         End Sub
 
         Public Sub SetVertexZ(i As Integer, v As Double)
-            Vertici(i).z = v
+            VertexCoords(i).z = v
         End Sub
 
         Public Function GetVertexY(i As Integer) As Double
-            Return Vertici(i).y
+            Return VertexCoords(i).y
         End Function
 
         Public Function GetVertexZ(i As Integer) As Double
-            Return Vertici(i).z
+            Return VertexCoords(i).z
         End Function
 
         ''' <summary>Copies count vertices from index srcStart to dest(destStart...).</summary>
         Public Sub CopyVerticesTo(srcStart As Integer, dest As co3d(), destStart As Integer, count As Integer)
-            Array.Copy(Vertici, srcStart, dest, destStart, count)
+            Array.Copy(VertexCoords, srcStart, dest, destStart, count)
         End Sub
 
         ''' <summary>Copies src(0..count-1) over vertices 0..count-1, growing the entity if needed.</summary>
         Public Sub CopyVerticesFrom(src As co3d(), count As Integer)
             If count - 1 > Num Then SetVertexCount(count - 1, True)
-            Array.Copy(src, 0, Vertici, 0, count)
+            Array.Copy(src, 0, VertexCoords, 0, count)
         End Sub
 
         ''' <summary>Moves count vertices from index fromIdx to index toIdx (overlap safe).</summary>
         Public Sub ShiftVertices(fromIdx As Integer, toIdx As Integer, count As Integer)
             If count <= 0 Then Return
             If toIdx + count - 1 > Num Then SetVertexCount(toIdx + count - 1, True)
-            Array.Copy(Vertici, fromIdx, Vertici, toIdx, count)
+            Array.Copy(VertexCoords, fromIdx, VertexCoords, toIdx, count)
         End Sub
 
         ''' <summary>True for a vertex that holds parameters, not a position.</summary>
@@ -152,9 +152,9 @@ Namespace CubeDoc.Types
         Public Sub TranslateVertices(dx As Double, dy As Double, dz As Double)
             For i = 1 To Num
                 If Not IsSpecialVertex(i) Then
-                    Vertici(i).x += dx
-                    Vertici(i).y += dy
-                    Vertici(i).z += dz
+                    VertexCoords(i).x += dx
+                    VertexCoords(i).y += dy
+                    VertexCoords(i).z += dz
                 End If
             Next
         End Sub
@@ -163,9 +163,9 @@ Namespace CubeDoc.Types
         Public Function LunghezzaSpezzata(closed As Boolean) As Double
             Dim l As Double = 0
             For i = 1 To Num - 1
-                l += Dist2D(Vertici(i), Vertici(i + 1))
+                l += Dist2D(VertexCoords(i), VertexCoords(i + 1))
             Next
-            If closed AndAlso Num > 2 Then l += Dist2D(Vertici(Num), Vertici(1))
+            If closed AndAlso Num > 2 Then l += Dist2D(VertexCoords(Num), VertexCoords(1))
             Return l
         End Function
 
@@ -176,7 +176,7 @@ Namespace CubeDoc.Types
         Public Function AreaPoligono(Optional ByRef Perimetro As Double = 0, Optional PaggX As Double = 0, Optional PaggY As Double = 0) As Double
             Dim v As New List(Of co3d)
             For i = 1 To Num
-                v.Add(Vertici(i))
+                v.Add(VertexCoords(i))
             Next
             If PaggX <> 0 OrElse PaggY <> 0 Then v.Add(New co3d(PaggX, PaggY, 0))
             Perimetro = 0
@@ -195,9 +195,9 @@ Namespace CubeDoc.Types
             AreaProiez = 0
             For i = 1 To 3
                 Dim j = If(i = 3, 1, i + 1)
-                AreaProiez += (Vertici(j).y + Vertici(i).y) * (Vertici(j).x - Vertici(i).x) / 2
+                AreaProiez += (VertexCoords(j).y + VertexCoords(i).y) * (VertexCoords(j).x - VertexCoords(i).x) / 2
             Next
-            Dim a = Vertici(1).Dist3D(Vertici(2)), b = Vertici(2).Dist3D(Vertici(3)), c = Vertici(3).Dist3D(Vertici(1))
+            Dim a = VertexCoords(1).Dist3D(VertexCoords(2)), b = VertexCoords(2).Dist3D(VertexCoords(3)), c = VertexCoords(3).Dist3D(VertexCoords(1))
             Dim s = (a + b + c) / 2
             AreaReal = Math.Sqrt(Math.Max(0, s * (s - a) * (s - b) * (s - c)))
         End Sub
@@ -213,9 +213,9 @@ Namespace CubeDoc.Types
             If stepLen <= 0 Then Return
             Dim ring As New List(Of co3d)
             For i = 1 To Num
-                ring.Add(Vertici(i))
+                ring.Add(VertexCoords(i))
             Next
-            If closed Then ring.Add(Vertici(1))
+            If closed Then ring.Add(VertexCoords(1))
             Dim target = stepLen, walked = 0.0
             For i = 0 To ring.Count - 2
                 Dim a = ring(i), b = ring(i + 1)
@@ -241,7 +241,7 @@ Namespace CubeDoc.Types
             Dim c = Disegno.Create(t)
             c.Layer = Layer : c.Colore = Colore : c.TipoLin = TipoLin : c.Spessore = Spessore
             c.Flags = Flags : c.NumBlocco = NumBlocco : c.Stri = Stri : c.StriNomi = StriNomi
-            c.Vertici = CType(Vertici.Clone(), co3d())
+            c.VertexCoords = CType(VertexCoords.Clone(), co3d())
             CopyExtraTo(c)
             Return c
         End Function

@@ -36,6 +36,10 @@ Namespace CubeDoc.Types
             Return Not (Double.IsNaN(x) OrElse Double.IsNaN(y) OrElse Double.IsInfinity(x) OrElse Double.IsInfinity(y))
         End Function
 
+        Public Function IsValid() As Boolean
+            Return IsValidXY() AndAlso Not (Double.IsNaN(z) OrElse Double.IsInfinity(z))
+        End Function
+
         Public Function Dist2D(p As co3d) As Double
             Return Math.Sqrt((p.x - x) ^ 2 + (p.y - y) ^ 2)
         End Function
