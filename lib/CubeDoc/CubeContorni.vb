@@ -54,6 +54,7 @@ Namespace CubeDoc
         Inherits CubeList(Of Contorno)
 
         Public LastUID As Long
+        Friend Doc As CubeBaseDocument
 
         Protected Overrides ReadOnly Property Base1 As Boolean
             Get
@@ -68,6 +69,7 @@ Namespace CubeDoc
         Public Function AddNewContorno_AutoUID() As Contorno
             LastUID += 1
             Dim c As New Contorno With {.UID = LastUID}
+            If Doc IsNot Nothing Then c.layer = Doc.GetActiveLayerIndex()
             Items.Add(c)
             Return c
         End Function

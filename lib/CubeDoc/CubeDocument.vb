@@ -28,6 +28,7 @@ Namespace CubeDoc
             PuntiTopo.Doc = Me
             EntDisPianta.Doc = Me
             Fieldbook.Doc = Me
+            Contorni.Doc = Me
         End Sub
 
         Public Function GetLayers() As CubeLayers

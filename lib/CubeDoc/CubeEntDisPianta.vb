@@ -22,9 +22,10 @@ Namespace CubeDoc
             Return ItemAt(i)
         End Function
 
-        ''' <summary>Appends a new entity of type t (of the class that type needs) with a new UID.</summary>
+        ''' <summary>Appends a new entity of type t (of the class that type needs) with a new UID, on the active layer.</summary>
         Public Function AddNewEntityOfType_AutoUID(t As EntityTypeEnum) As Disegno
             Dim d = Disegno.Create(t)
+            If Doc IsNot Nothing Then d.Layer = Doc.GetActiveLayerIndex()
             AddExisting(d)
             Return d
         End Function

@@ -349,9 +349,10 @@ Namespace CubeDoc
             Loop
         End Function
 
-        ''' <summary>Appends a point with this name (unchecked).</summary>
+        ''' <summary>Appends a point with this name (unchecked), on the active layer.</summary>
         Public Function AddNewPoint(nome As String, Optional uid As Long = -1) As CubePuntoTopo
             Dim p As New CubePuntoTopo With {.Nome = nome, .Owner = Me}
+            If Doc IsNot Nothing Then p.Layer = Doc.GetActiveLayerIndex()
             Items.Add(p)
             Notify(PuntiTopoObsNotifyReason.Added)
             Return p

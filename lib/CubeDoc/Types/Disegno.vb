@@ -10,7 +10,7 @@ Namespace CubeDoc.Types
         Public Layer As Short
         Public Colore As Integer = -1
         Public TipoLin As Integer = -1
-        Public Spessore As Integer
+        Public Spessore As Integer = -1
         Public Flags As Short
         Public Sel As Boolean
         Public NumBlocco As Integer
