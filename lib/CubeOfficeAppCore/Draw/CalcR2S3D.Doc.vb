@@ -1,0 +1,9 @@
+Namespace CubeOfficeAppCore
+
+    Partial Public Class CalcR2S3D
+
+        Public OrigineVista3D As CubeDoc.Types.co3d
+
+    End Class
+
+End Namespace
