@@ -1,0 +1,17 @@
+' What the drawing windows tell rito about themselves (Rito2: HandleCAD2DUserAction, HandleCAD3DUserAction).
+
+Public Enum CAD2DUserActionEventId
+    uaeidFormCreated
+    uaeidCloseForm
+    uaeidFormClosed
+End Enum
+
+Public Delegate Sub CAD2DUserActionEvent(ByVal form As frm_CAD2D, ByVal id As CAD2DUserActionEventId, ByVal param As Object)
+
+Public Enum CAD3DUserActionEventId
+    uaeidFormCreated
+    uaeidCloseForm
+    uaeidFormClosed
+End Enum
+
+Public Delegate Sub CAD3DUserActionEvent(ByVal form As frm_CAD3D, ByVal id As CAD3DUserActionEventId, ByVal param As Object)
