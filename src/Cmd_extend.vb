@@ -1,5 +1,5 @@
 Imports CubeDoc.Types
-Imports CubeOffice.CubeOfficeAppCore
+Imports CubeOfficeAppCore
 Imports System.IO
 Imports AppShared
 

@@ -1,5 +1,5 @@
 Imports System.Windows.Forms
-Imports CubeOffice.CubeOfficeAppCore
+Imports CubeOfficeAppCore
 Imports CubeDoc
 Imports AppShared
 Imports AppSharedCS

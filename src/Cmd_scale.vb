@@ -1,6 +1,6 @@
 Imports CubeDoc
 Imports System.Windows.Forms
-Imports CubeOffice.CubeOfficeAppCore
+Imports CubeOfficeAppCore
 Imports AppShared
 
 Class Cmd_scale

@@ -23,7 +23,7 @@ Partial Public Class rito
         ' Suggests the current name without its extension.
         OpenDialog1.FileName = System.IO.Path.ChangeExtension(FileThpAperto, Nothing)
 
-        OpenDialog1.Filter = MsgLoaderImp.GetMsg(593) & " (*." & fileExtens & ")|*." & fileExtens
+        OpenDialog1.Filter = MsgLoaderImp.GetMsg(593) & " (*." & AppStartup.fileExtens & ")|*." & AppStartup.fileExtens
 
         OpenDialog1.FilterIndex = 0
 
@@ -34,7 +34,7 @@ Partial Public Class rito
 
             ' Appends the project extension when the chosen name lacks it. The check ignores case
             ' in the chosen name.
-            If FileLavoro.ToLower.EndsWith("." & fileExtens) = False Then FileLavoro = FileLavoro & "." & fileExtens
+            If FileLavoro.ToLower.EndsWith("." & AppStartup.fileExtens) = False Then FileLavoro = FileLavoro & "." & AppStartup.fileExtens
 
             ' Saving the copy over the file currently open is refused. The comparison is exact
             ' string equality.

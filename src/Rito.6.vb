@@ -1,17 +1,17 @@
 Option Strict Off
 Option Explicit On
 
-Imports CubeOffice.CubeOfficeAppCore.CmdInputState
+Imports CubeOfficeAppCore.CmdInputState
 Imports System.IO
 Imports System.Runtime.InteropServices
 Imports Microsoft.Win32
 Imports System.Data.OleDb
-Imports CubeOffice.CubeOfficeAppCore
-Imports CubeOffice.CubeOfficeAppCore.InOutData
-Imports CubeOffice.CubeOfficeAppCore.SelezionaCAD
-Imports CubeOffice.CubeOfficeAppCore.UpperLayerInterop.WindowsCtrlInterop
+Imports CubeOfficeAppCore
+Imports CubeOfficeAppCore.InOutData
+Imports CubeOfficeAppCore.SelezionaCAD
+Imports CubeOfficeAppCore.UpperLayerInterop.WindowsCtrlInterop
 Imports UpperInteroperability.CubeDocInterop
-Imports CubeOffice.CubeOfficeAppCore.UpperLayerInterop
+Imports CubeOfficeAppCore.UpperLayerInterop
 Imports z.rcview
 
 Partial Public Class rito : Inherits System.Windows.Forms.RibbonForm : Implements CubeOfficeAppCore.RitoInterfaceDef

@@ -252,8 +252,8 @@ Partial Public Class frm_CAD2D
         Dim RectRes As Rectangle
         Dim RectDest As Rectangle
         ' Nothing happens while the zoom window is closed.
-        If Not IsNothing(frm_ZoomFin) Then
-            Dim dZoom As Short = CShort(frm_ZoomFin.TrakZoom.Value)
+        If Not IsNothing(var_global.frm_ZoomFin) Then
+            Dim dZoom As Short = CShort(var_global.frm_ZoomFin.TrakZoom.Value)
             ' The cursor is clamped so that the source square of side 2×dZoom stays inside the
             ' buffer. For example, with dZoom 20 on an 800 px wide buffer, X is kept between 20
             ' and 780.
@@ -279,7 +279,7 @@ Partial Public Class frm_CAD2D
             ' at 5× magnification.
             RectRes.Width = 200
             RectRes.Height = 200
-            frm_ZoomFin.PicZoom.CreateGraphics.DrawImage(GBuffers.BufferBitmapTemp, RectRes, RectDest, GraphicsUnit.Pixel)
+            var_global.frm_ZoomFin.PicZoom.CreateGraphics.DrawImage(GBuffers.BufferBitmapTemp, RectRes, RectDest, GraphicsUnit.Pixel)
         End If
     End Sub
     ''' <summary>

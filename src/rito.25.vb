@@ -6,7 +6,7 @@ Imports AppShared
 Imports CubeDoc
 Imports CubeOfficeAppCore.CmdInputState
 Imports AppSharedCS
-Imports CmdExternalData = CubeOfficeAppCore.CmdExternalData
+Imports CmdExternalData = CubeOffice.CmdExternalData
 Imports CubeOfficeAppCore.Types
 Imports CubeOfficeAppCore
 
@@ -400,7 +400,7 @@ Partial Public Class rito
                                 ' so numEntCAD is the entity count from before this command's
                                 ' faces.
                                 CubeOfficeAppCore.var_global.ReindirFileUndo()
-                                CubeOfficeAppCore.var_global.MemUndo.Write(CType(CubeOfficeAppCore.Types.CmdCodeEnum.CmdAddElUndoCode, Short))
+                                CubeOfficeAppCore.var_global.MemUndo.Write(CType(CubeOfficeAppCore.UndoIds.UndoCreaNuovoDisegno, Short))
                                 CubeOfficeAppCore.var_global.MemUndo.Write(CType(ActiveWin, Short))
                                 CubeOfficeAppCore.var_global.MemUndo.Write(numEntCAD)
                                 CubeOfficeAppCore.var_global.MemUndo.Close()

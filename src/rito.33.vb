@@ -4,7 +4,7 @@ Imports System.IO
 Imports CubeOfficeAppCore.AppReferences
 Imports CubeOfficeAppCore.CmdInputState
 Imports CubeOfficeAppCore.CmdInput
-Imports CubeOfficeAppCore.CmdExternalData
+Imports CubeOffice.CmdExternalData
 Imports ActivationCube
 Imports CubeNativeUtilsInterop
 Imports CubeOfficeAppCore.MsgLoaderImp

@@ -524,7 +524,7 @@ Partial Public Class rito
 				frmSelezioneBasi.ShowDialog()
 				If frmSelezioneBasi.Memorizza_e_basta Then
 					RibbonCheckBoxFbSchemaOnOff.Checked = True
-					schemaLibrettoOn = True
+					mSchemaLibretto.schemaLibrettoOn = True
 
 					AppReferences.RitoIntf.DoRigeneraGrafica(False)
 				End If
@@ -832,7 +832,7 @@ Partial Public Class rito
 						InOutData.importaGpsComePuntiTopo(Survey, nSurvey, False, True, False, False)
 
 						RibbonCheckBoxFbSchemaOnOff.Checked = True
-						schemaLibrettoOn = True
+						mSchemaLibretto.schemaLibrettoOn = True
 						AppReferences.RitoIntf.DoRigeneraGrafica(False)
 						PopolaListaLayer()
 						AggiornaAutoGestioneProgetto()

@@ -303,9 +303,9 @@ Partial Public Class rito
                 Dim dx As Double
                 Dim dy As Double
                 Dim dz As Double
-                dx = var_global.P2Click.x - CmdExternalData.P1Click.x
-                dy = var_global.P2Click.y - CmdExternalData.P1Click.y
-                dz = var_global.P2Click.z - CmdExternalData.P1Click.z
+                dx = CmdExternalData.P2Click.x - CmdExternalData.P1Click.x
+                dy = CmdExternalData.P2Click.y - CmdExternalData.P1Click.y
+                dz = CmdExternalData.P2Click.z - CmdExternalData.P1Click.z
                 ' Points that coincide in plan, within Teta, are rejected. The azimuth and the
                 ' zenith division below both need a non-zero horizontal distance.
                 If Abs(dx) < Teta And Abs(dy) <= Teta Then ' Condizione orizzontale
@@ -353,8 +353,8 @@ Partial Public Class rito
                 CmdExternalData.P2Click = co
                 Dim dx As Double
                 Dim dy As Double
-                dx = var_global.P1Click.x - CmdExternalData.P2Click.x
-                dy = var_global.P1Click.y - CmdExternalData.P2Click.y
+                dx = CmdExternalData.P1Click.x - CmdExternalData.P2Click.x
+                dy = CmdExternalData.P1Click.y - CmdExternalData.P2Click.y
                 ' The first side must have non-zero length in plan, otherwise it has no
                 ' azimuth.
                 If Abs(dx) < Teta And Abs(dy) <= Teta Then ' Condizione orizzontale
@@ -373,8 +373,8 @@ Partial Public Class rito
                 Dim az1 As Double
                 Dim Ampl As Double
                 Dim StriOut As String
-                dx = var_global.P1Click.x - CmdExternalData.P2Click.x
-                dy = var_global.P1Click.y - CmdExternalData.P2Click.y
+                dx = CmdExternalData.P1Click.x - CmdExternalData.P2Click.x
+                dy = CmdExternalData.P1Click.y - CmdExternalData.P2Click.y
                 ThpCAD.Azimut(dx, dy, az)
                 dx = co.x - CmdExternalData.P2Click.x
                 dy = co.y - CmdExternalData.P2Click.y
