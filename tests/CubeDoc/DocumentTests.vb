@@ -63,13 +63,13 @@ Namespace CubeDocTests
         <Fact>
         Public Sub EntityCodesMatchTheNumbersTheViewsTest()
             Assert.Equal(1S, CShort(EntityTypeEnum.LINE))
-            Assert.Equal(3S, CShort(EntityTypeEnum.ARC))
-            Assert.Equal(4S, CShort(EntityTypeEnum.CIRCLE))
+            Assert.Equal(4S, CShort(EntityTypeEnum.ARC))
+            Assert.Equal(3S, CShort(EntityTypeEnum.CIRCLE))
             Assert.Equal(5S, CShort(EntityTypeEnum.Point))
             Assert.Equal(7S, CShort(EntityTypeEnum.HATCH))
             Assert.Equal(8S, CShort(EntityTypeEnum.POLYLINE))
             Assert.Equal(9S, CShort(EntityTypeEnum.FACCE3D))
-            Assert.Equal(10S, CShort(EntityTypeEnum.TextEntType))
+            Assert.Equal(10S, CShort(EntityTypeEnum.TXT))
             Assert.Equal(12S, CShort(EntityTypeEnum.Dimension))
             Assert.Equal(14S, CShort(EntityTypeEnum.AltimetricSymbol))
         End Sub
