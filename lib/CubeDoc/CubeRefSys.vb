@@ -36,17 +36,18 @@ Namespace CubeDoc
         Public Class ProiezioneParams
             Public NomeTrasformazione As String = ""
             Public NumeroProiezione As Integer
-            Public Lat As Double
-            Public [Long] As Double
+            Public Lat0 As Double
+            Public Long0 As Double
             Public Meridiano As Double
             Public MeridianoLong As Double
-            Public Est As Double
-            Public Nord As Double
+            Public Est0 As Double
+            Public Nord0 As Double
             Public FattoreScala As Double = 1
             Public Az As Double
             Public RectG As Double
             Public Pnord As Double
             Public Psud As Double
+
         End Class
 
         ''' <summary>A named reference system (country, datum, ellipsoid, projection).</summary>
@@ -99,8 +100,8 @@ Namespace CubeDoc
                     .ProiezioneR.Meridiano = zone * 6 - 183
                     .ProiezioneR.MeridianoLong = .ProiezioneR.Meridiano
                     .ProiezioneR.FattoreScala = 0.9996
-                    .ProiezioneR.Est = 500000
-                    .ProiezioneR.Nord = If(lat < 0, 10000000, 0)
+                    .ProiezioneR.Est0 = 500000
+                    .ProiezioneR.Nord0 = If(lat < 0, 10000000, 0)
                 End With
                 If automatic Then refSysType = RefSysTypeEnum.RstGeoAuto
             End Sub
