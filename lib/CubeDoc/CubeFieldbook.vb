@@ -188,8 +188,15 @@ Namespace CubeDoc
             Return Book.NewUID(uid)
         End Function
 
-        ''' <summary>Empties the survey of stations (before it is read again).</summary>
+        ''' <summary>Empties the survey of stations (before it is read again); the survey points forget
+        ''' the origins that came from them.</summary>
         Public Sub Clear()
+            If Book IsNot Nothing AndAlso Book.Doc IsNot Nothing Then
+                Dim pts = Book.Doc.GetPuntiTopo()
+                For i = 1 To pts.GetCount()
+                    pts.PointByIndex(i).CoordSources.RemoveAll(Function(s) Book.SurveyOfUID(s.UID) Is Me)
+                Next
+            End If
             TPSStations.Clear()
             GPSStations.Clear()
         End Sub

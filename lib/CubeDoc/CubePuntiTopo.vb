@@ -57,7 +57,8 @@ Namespace CubeDoc
         Public Code As String = ""
         Public Etichetta As String = ""
         Public Risorsa As String = ""
-        Public Property Pos As co3d
+        ''' <summary>The coordinates fixed by the user or by a command (used while FixedCoords is set).</summary>
+        Public FixedPos As co3d
         Public Tipo As Short
         Public Layer As Short
         Public OffsetX As Double
@@ -76,7 +77,10 @@ Namespace CubeDoc
         Public VertSimb As PointF() = New PointF() {}
         Public Deleted As Boolean
         Public FixedCoords As Boolean
+        ''' <summary>FixedCoords as it was at the last CubePuntiTopo.SavePreviusStatusOfPts.</summary>
         Public BeforeClearHadFixedCoord As Boolean
+        ''' <summary>An origin was added by the import under way (cleared by CubePuntiTopo.ResetOriginNewFlags).</summary>
+        Public OriginNew As Boolean
         Public CoordSources As New List(Of PointCoordSource)
         ''' <summary>The description that came with the survey, kept when the user edits it.</summary>
         Public OriginDescrizione As String = ""
@@ -93,6 +97,14 @@ Namespace CubeDoc
                 mSel = value
                 If Owner IsNot Nothing Then Owner.SelectionChanged(Me)
             End Set
+        End Property
+
+        ''' <summary>Where the point is: its fixed coordinates, or else the mean of its origins.</summary>
+        Public ReadOnly Property Pos As co3d
+            Get
+                If FixedCoords OrElse CoordSources.Count = 0 Then Return FixedPos
+                Return MeanOfSources()
+            End Get
         End Property
 
         Public Function IsDeleted() As Boolean
@@ -128,21 +140,21 @@ Namespace CubeDoc
             Return CoordSources(i).UID
         End Function
 
-        ''' <summary>Records an origin; setPos also moves the point there.</summary>
-        Public Sub AddCoordSource(setPos As Boolean, t As PointCoordSourceType, uid As Long, coords As co3d)
+        ''' <summary>Records an origin of the coordinates; isNew marks it as coming from the import under way.</summary>
+        Public Sub AddCoordSource(isNew As Boolean, t As PointCoordSourceType, uid As Long, coords As co3d)
             CoordSources.Add(New PointCoordSource With {.SourceType = t, .UID = uid, .Coords = coords})
-            If setPos Then Pos = coords
+            If isNew Then OriginNew = True
         End Sub
 
-        ''' <summary>Fixes the point at coords; keepSources False also forgets the survey origins.</summary>
-        Public Sub AddFixedCoords(keepSources As Boolean, coords As co3d)
-            If Not keepSources Then CoordSources.Clear()
-            Pos = coords
+        ''' <summary>Fixes the point at coords (the origins are kept); isNew as in AddCoordSource.</summary>
+        Public Sub AddFixedCoords(isNew As Boolean, coords As co3d)
+            FixedPos = coords
             FixedCoords = True
+            If isNew Then OriginNew = True
         End Sub
 
-        Public Sub AddFixedCoords(keepSources As Boolean, xy As co2d, z As Double)
-            AddFixedCoords(keepSources, New co3d(xy.x, xy.y, z))
+        Public Sub AddFixedCoords(isNew As Boolean, xy As co2d, z As Double)
+            AddFixedCoords(isNew, New co3d(xy.x, xy.y, z))
         End Sub
 
         Public Function HasFixedCoords() As Boolean
@@ -150,7 +162,6 @@ Namespace CubeDoc
         End Function
 
         Public Sub RemoveFixedCoords()
-            BeforeClearHadFixedCoord = FixedCoords
             FixedCoords = False
         End Sub
 
@@ -162,9 +173,13 @@ Namespace CubeDoc
             Return -1
         End Function
 
-        ''' <summary>The mean of the origins' coordinates; Pos for a fixed point or one without origins.</summary>
+        ''' <summary>The mean of the origins' coordinates; Pos for a point without origins.</summary>
         Public Function avgPos() As co3d
-            If FixedCoords OrElse CoordSources.Count = 0 Then Return Pos
+            If CoordSources.Count = 0 Then Return Pos
+            Return MeanOfSources()
+        End Function
+
+        Private Function MeanOfSources() As co3d
             Dim a As co3d
             For Each s In CoordSources
                 a.x += s.Coords.x : a.y += s.Coords.y : a.z += s.Coords.z
@@ -229,7 +244,7 @@ Namespace CubeDoc
         ''' <summary>Writes the point's data, in the order ReadDataFromUndoStream reads it back.</summary>
         Public Sub WriteDataToUndoStream(w As IO.BinaryWriter)
             w.Write(Nome) : w.Write(Descrizione) : w.Write(Code) : w.Write(Etichetta) : w.Write(Risorsa)
-            w.Write(Pos.x) : w.Write(Pos.y) : w.Write(Pos.z)
+            w.Write(FixedPos.x) : w.Write(FixedPos.y) : w.Write(FixedPos.z)
             w.Write(Tipo) : w.Write(Layer) : w.Write(OffsetX) : w.Write(OffsetY)
             w.Write(Simbolo) : w.Write(DimSimb) : w.Write(RotSimb) : w.Write(HFont) : w.Write(NomeFont)
             w.Write(ColoreTxt) : w.Write(ColoreSimb) : w.Write(sqmE) : w.Write(sqmN) : w.Write(sqmZ)
@@ -238,7 +253,7 @@ Namespace CubeDoc
 
         Public Sub ReadDataFromUndoStream(r As IO.BinaryReader)
             Nome = r.ReadString() : Descrizione = r.ReadString() : Code = r.ReadString() : Etichetta = r.ReadString() : Risorsa = r.ReadString()
-            Pos = New co3d(r.ReadDouble(), r.ReadDouble(), r.ReadDouble())
+            FixedPos = New co3d(r.ReadDouble(), r.ReadDouble(), r.ReadDouble())
             Tipo = r.ReadInt16() : Layer = r.ReadInt16() : OffsetX = r.ReadDouble() : OffsetY = r.ReadDouble()
             Simbolo = r.ReadInt16() : DimSimb = r.ReadDouble() : RotSimb = r.ReadDouble() : HFont = r.ReadSingle() : NomeFont = r.ReadString()
             ColoreTxt = r.ReadInt32() : ColoreSimb = r.ReadInt32() : sqmE = r.ReadDouble() : sqmN = r.ReadDouble() : sqmZ = r.ReadDouble()
@@ -275,7 +290,6 @@ Namespace CubeDoc
         Private ReadOnly mSelected As New LinkedList(Of CubePuntoTopo)
         Private mPaused As Integer
         Private mSavedCoords As Dictionary(Of CubePuntoTopo, co3d)
-        Private mSavedFixed As Dictionary(Of CubePuntoTopo, Boolean)
 
         ''' <summary>Raised when points are added, deleted or (de)selected, unless notifications are paused.</summary>
         Public Event PointsChanged(reason As PuntiTopoObsNotifyReason)
@@ -421,10 +435,10 @@ Namespace CubeDoc
             Next
         End Sub
 
+        ''' <summary>Keeps each point's FixedCoords in BeforeClearHadFixedCoord (before a survey is read again).</summary>
         Public Sub SavePreviusStatusOfPts()
-            mSavedFixed = New Dictionary(Of CubePuntoTopo, Boolean)
             For Each p In Items
-                mSavedFixed(p) = p.FixedCoords
+                p.BeforeClearHadFixedCoord = p.FixedCoords
             Next
         End Sub
 
@@ -437,7 +451,7 @@ Namespace CubeDoc
 
         Public Sub ResetOriginNewFlags()
             For Each p In Items
-                p.BeforeClearHadFixedCoord = False
+                p.OriginNew = False
             Next
         End Sub
 

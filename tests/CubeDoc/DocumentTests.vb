@@ -231,6 +231,27 @@ Namespace CubeDocTests
         End Sub
 
         <Fact>
+        Public Sub PointPositionIsFixedOrTheMeanOfItsOrigins()
+            Dim doc = NewDoc()
+            Dim s = doc.GetFieldbook().AddNewSurvey("s")
+            Dim st = s.AddNewTPStation("S1")
+            Dim m1 = st.AddNewTPSMeasure("P"), m2 = st.AddNewTPSMeasure("P")
+            Dim p = doc.GetPuntiTopo().AddNewPoint("P")
+            p.AddCoordSource(True, PointCoordSourceType.PointCoordSourceTPSMeas, m1.GetUIDValue(), New co3d(0, 0, 0))
+            p.AddCoordSource(True, PointCoordSourceType.PointCoordSourceTPSMeas, m2.GetUIDValue(), New co3d(2, 4, 6))
+            Assert.Equal(New co3d(1, 2, 3), p.Pos)
+            p.AddFixedCoords(False, New co3d(9, 9, 9))
+            Assert.Equal(New co3d(9, 9, 9), p.Pos)
+            Assert.Equal(New co3d(1, 2, 3), p.avgPos())
+            doc.GetPuntiTopo().SavePreviusStatusOfPts()
+            p.RemoveFixedCoords()
+            Assert.True(p.BeforeClearHadFixedCoord)
+            Assert.Equal(New co3d(1, 2, 3), p.Pos)
+            s.Clear()
+            Assert.False(p.HasAnyCoordSources())
+        End Sub
+
+        <Fact>
         Public Sub GeographicRoundTrip()
             Dim st = NewDoc().GetFieldbook().AddNewSurvey("s").AddNewGPSStation("B")
             Dim g As co3g
