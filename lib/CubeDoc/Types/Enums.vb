@@ -63,6 +63,7 @@ Namespace CubeDoc.Types
         [cubeCIRCONFERENZA] = Cerchio
         [CubeDTxtQuotaOld] = Cerchio
         [DE_CIRCLE] = Cerchio
+        [Ellipse] = Cerchio
         [Ellisse] = Cerchio
         [ENT_CIRC_FULL] = Cerchio
         [MEASURE_POINT_TYPE] = Cerchio
@@ -77,7 +78,6 @@ Namespace CubeDoc.Types
         [cubeARCO] = Arco
         [CubeDTxtQuota] = Arco
         [DE_COLUMN] = Arco
-        [Ellipse] = Arco
         [EllipseEnt] = Arco
         [Ellisse_Arco] = Arco
         [ENT_ARC] = Arco
