@@ -62,12 +62,6 @@ Namespace CubeDoc
             Return ItemAt(i)
         End Function
 
-        Public Function AddNewDEM() As CubeDEM
-            Dim d As New CubeDEM
-            Items.Add(d)
-            Return d
-        End Function
-
         ''' <summary>Sets p.z from the first loaded model that covers (p.x, p.y); TipoQt becomes 1 when it does.</summary>
         Public Sub QuotaDaDEMAttivo(ByRef p As co3d, ByRef TipoQt As Short)
             For Each d In Items
