@@ -63,13 +63,13 @@ Namespace CubeDocTests
         <Fact>
         Public Sub EntityCodesMatchTheNumbersTheViewsTest()
             Assert.Equal(1S, CShort(EntityTypeEnum.LINE))
-            Assert.Equal(3S, CShort(EntityTypeEnum.ARC))
-            Assert.Equal(4S, CShort(EntityTypeEnum.CIRCLE))
+            Assert.Equal(4S, CShort(EntityTypeEnum.ARC))
+            Assert.Equal(3S, CShort(EntityTypeEnum.CIRCLE))
             Assert.Equal(5S, CShort(EntityTypeEnum.Point))
             Assert.Equal(7S, CShort(EntityTypeEnum.HATCH))
             Assert.Equal(8S, CShort(EntityTypeEnum.POLYLINE))
             Assert.Equal(9S, CShort(EntityTypeEnum.FACCE3D))
-            Assert.Equal(10S, CShort(EntityTypeEnum.TextEntType))
+            Assert.Equal(10S, CShort(EntityTypeEnum.TXT))
             Assert.Equal(12S, CShort(EntityTypeEnum.Dimension))
             Assert.Equal(14S, CShort(EntityTypeEnum.AltimetricSymbol))
         End Sub
@@ -228,6 +228,27 @@ Namespace CubeDocTests
             Assert.Equal(0, p.FindLastCoordSourceOfTypeGPS())
             s.SelectAllPoints()
             Assert.True(p.Sel)
+        End Sub
+
+        <Fact>
+        Public Sub PointPositionIsFixedOrTheMeanOfItsOrigins()
+            Dim doc = NewDoc()
+            Dim s = doc.GetFieldbook().AddNewSurvey("s")
+            Dim st = s.AddNewTPStation("S1")
+            Dim m1 = st.AddNewTPSMeasure("P"), m2 = st.AddNewTPSMeasure("P")
+            Dim p = doc.GetPuntiTopo().AddNewPoint("P")
+            p.AddCoordSource(True, PointCoordSourceType.PointCoordSourceTPSMeas, m1.GetUIDValue(), New co3d(0, 0, 0))
+            p.AddCoordSource(True, PointCoordSourceType.PointCoordSourceTPSMeas, m2.GetUIDValue(), New co3d(2, 4, 6))
+            Assert.Equal(New co3d(1, 2, 3), p.Pos)
+            p.AddFixedCoords(False, New co3d(9, 9, 9))
+            Assert.Equal(New co3d(9, 9, 9), p.Pos)
+            Assert.Equal(New co3d(1, 2, 3), p.avgPos())
+            doc.GetPuntiTopo().SavePreviusStatusOfPts()
+            p.RemoveFixedCoords()
+            Assert.True(p.BeforeClearHadFixedCoord)
+            Assert.Equal(New co3d(1, 2, 3), p.Pos)
+            s.Clear()
+            Assert.False(p.HasAnyCoordSources())
         End Sub
 
         <Fact>
