@@ -8,7 +8,7 @@ Namespace CubeOfficeAppCore
         Public schemaLibrettoOn As Boolean
         Public LineeSchemaLibrettoGPS As New List(Of LineaSchemaLib)
         Public LineeSchemaLibrettoTPS As New List(Of LineaSchemaLib)
-        Public variabiliSchemaLibretto As New VariabiliSchemaLibretto
+        Public variabiliSchemaLibretto As New OpzioniSchemaLibretto
 
         Public Sub Clear()
             LineeSchemaLibrettoGPS.Clear()
@@ -26,7 +26,7 @@ Namespace CubeOfficeAppCore
     End Structure
 
     ' The scheme's options, kept in the user settings.
-    Public Class VariabiliSchemaLibretto
+    Public Class OpzioniSchemaLibretto
         Public visualizzaCollegamentiGPS As Boolean = True
         Public visualizzaCollegamentiPolare As Boolean = True
         Public ColoreGPS As Short = 3

@@ -42,6 +42,20 @@ Namespace CubeOfficeAppCore
             Return OpzioniDiCalcolo.OpzioniDiCalcolo(frm, pagina, titolo, testo, predefinito, Nothing)
         End Function
 
+        ' True while a fieldbook survey waits to be recomputed.
+        Public Function verificaLibrettiDaRielaborare(ByVal doc As CubeDoc.CubeDocument) As Boolean
+            Dim fb As CubeDoc.CubeFieldbook = doc.GetFieldbook()
+            For i As Integer = 1 To fb.GetSurveyCount()
+                If fb.SurveyByIndex(i).daRielaborare Then Return True
+            Next
+            Return False
+        End Function
+
+        ' The system's on-screen keyboard, for tablet mode.
+        Public Sub MostraTastiera()
+            Process.Start("osk.exe")
+        End Sub
+
         Public Salvato As Boolean = True
         Public Annulla As Boolean
         Public FileThpAperto As String = ""
@@ -55,6 +69,7 @@ Namespace CubeOfficeAppCore
         Public PubInteger(2) As Integer
         Public PubPoint As CubeDoc.Types.co3d
 
+        Public Impostazioni As New ImpostazioniGenerali
         Public Teta As Double = 0.0001
         Public CharFact As Double = 1
         Public Const PIGRECO As Double = Math.PI
@@ -142,9 +157,17 @@ Namespace CubeOfficeAppCore
         Public ParamColoreBordo As Short
         Public ParamColoreAngoli As Short
         Public ParamBordoEsterno As Boolean
+        ' Entities the grid writes per node, the first named "parametratura" (see rito.CancellaParametratura).
+        Public NumeroElementiParametratura As Integer = 3
 #End Region
 
     End Module
+
+    ' Text sizes of the section and wire-frame views that a new job starts with.
+    Public Class ImpostazioniGenerali
+        Public FontSezTrasv As Single = 2.0F
+        Public FontModWireFrame As Single = 2.0F
+    End Class
 
     ' GPS and geodesy values shared by the survey windows.
     Public Module var_globalGPS
