@@ -108,7 +108,7 @@ Namespace CubeOfficeAppCore
 
         Public Sub CheckForUpdates(ByVal silenzioso As Boolean)
             If silenzioso Then Return
-            MessageBox.Show(String.Format(MsgLoaderImp.GetMsg(69002), mVersionMajor), AppStartupClass.NomeProdotto, MessageBoxButtons.OK, MessageBoxIcon.Information)
+            MessageBox.Show(String.Format(MsgLoaderImp.GetMsg(69010), mVersionMajor), MsgLoaderImp.GetMsg(1577), MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Sub
 
     End Class

@@ -1,5 +1,14 @@
 Imports System.IO
 
+Namespace AppShared
+    ' The record codes the command files take from AppShared (same numbering as below).
+    Public Enum TipoComandoUndo As Short
+        ComandoSingolo = 1
+        ComandoMacroCancellazione = 6
+        ComandoMacroModificaPuntiTopo = 32
+    End Enum
+End Namespace
+
 Namespace CubeOfficeAppCore
 
     ' Record codes named by the command files. They share one numbering with the plain numbers the other
@@ -7,12 +16,6 @@ Namespace CubeOfficeAppCore
     Public Enum UndoIds As Short
         UndoCreaNuovoDisegno = 1
         UndoModificaDisegno = 2
-    End Enum
-
-    Public Enum TipoComandoUndo As Short
-        ComandoSingolo = 1
-        ComandoMacroCancellazione = 6
-        ComandoMacroModificaPuntiTopo = 32
     End Enum
 
     Public Enum CubeUndoOpCode As Short
@@ -97,7 +100,7 @@ Namespace CubeOfficeAppCore
                 Case 1, 4, 8, 38, 40, UndoStack.ElementType.CADCopy
                     ' Entities added after the count are removed.
                     ents.DeleteAllPointsAfterIndex(r.ReadInt32())
-                Case 3, 5, 6, 7, 9, 10, 16, 19, 24, 25, 27, 37, UndoStack.ElementType.DimensionsSet
+                Case 3, 5, AppShared.TipoComandoUndo.ComandoMacroCancellazione, 7, 9, 10, 16, 19, 24, 25, 27, 37, UndoStack.ElementType.DimensionsSet
                     For i As Integer = 1 To r.ReadInt32()
                         RipristinaEntita(r, ents)
                     Next
@@ -115,7 +118,6 @@ Namespace CubeOfficeAppCore
                     For j As Integer = 1 To n
                         d.set_VertexCoords(j, LeggiPunto(r))
                     Next
-                    d.Num = n
                 Case 28
                     Dim coppie(r.ReadInt32() - 1, 1) As Integer
                     For i As Integer = 0 To coppie.GetUpperBound(0)
@@ -176,14 +178,15 @@ Namespace CubeOfficeAppCore
         End Sub
 
         ' One record of rito.MemorizzaDatiUndoCAD: index, type, the style fields, the two strings and the
-        ' vertices 0..n. Each field is read with the type it has on the entity, as it was written.
+        ' vertices 0..n. Each field is read with the type it has on the entity, as it was written; Num
+        ' (the vertex count) follows from the vertices.
         Private Shared Sub RipristinaEntita(ByVal r As BinaryReader, ByVal ents As CubeDoc.CubeEntDisPianta)
             Dim d As CubeDoc.Types.Disegno = ents.EntDisPiantaByIndex(r.ReadInt32())
             d.EntityType = r.ReadInt16()
             d.Colore = LeggiCome(r, d.Colore)
             d.Flags = LeggiCome(r, d.Flags)
             d.Layer = LeggiCome(r, d.Layer)
-            Dim num As Object = LeggiCome(r, d.Num)
+            LeggiCome(r, d.Num)
             d.NumBlocco = LeggiCome(r, d.NumBlocco)
             d.Spessore = LeggiCome(r, d.Spessore)
             d.TipoLin = LeggiCome(r, d.TipoLin)
@@ -194,7 +197,6 @@ Namespace CubeOfficeAppCore
             For j As Integer = 0 To n
                 d.set_VertexCoords(j, LeggiPunto(r))
             Next
-            d.Num = num
         End Sub
 
         ' The layout of rito.MemorizzaDatiUndoRaster.
