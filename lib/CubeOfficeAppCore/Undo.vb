@@ -97,10 +97,12 @@ Namespace CubeOfficeAppCore
         Private Shared Sub Applica(ByVal code As Short, ByVal r As BinaryReader, ByVal doc As CubeDoc.CubeDocument)
             Dim ents As CubeDoc.CubeEntDisPianta = doc.GetEntDisPianta()
             Select Case code
-                Case 1, 4, 8, 38, 40, UndoStack.ElementType.CADCopy
+                Case 1, 4, 8, 38, 40, UndoStack.ElementType.CADCopy, CubeDoc.Types.UndoEvents.urDelPoly
                     ' Entities added after the count are removed.
                     ents.DeleteAllPointsAfterIndex(r.ReadInt32())
-                Case 3, 5, AppShared.TipoComandoUndo.ComandoMacroCancellazione, 7, 9, 10, 16, 19, 24, 25, 27, 37, UndoStack.ElementType.DimensionsSet
+                Case 3, 5, AppShared.TipoComandoUndo.ComandoMacroCancellazione, 7, 9, 10, 16, 19, 24, 25, 26, 27, 37, 48, 97, 210,
+                     UndoStack.ElementType.DimensionsSet, CubeDoc.Types.UndoEvents.urModPoly,
+                     CubeDoc.Types.UndoCodici.SelIns_UnisciPolilinee, CubeDoc.Types.UndoCodici.ModifCont_PolilineeQuota
                     For i As Integer = 1 To r.ReadInt32()
                         RipristinaEntita(r, ents)
                     Next
@@ -127,21 +129,23 @@ Namespace CubeOfficeAppCore
                     For i As Integer = coppie.GetUpperBound(0) To 0 Step -1
                         ents.SwapEntities(coppie(i, 0), coppie(i, 1))
                     Next
-                Case 32, 33, 34, UndoStack.ElementType.TopoPointsZModifyAll
+                Case 31, 32, 33, 34, 35, 54, 98, 124, 134, UndoStack.ElementType.TopoPointsZModifyAll
                     Dim punti As CubeDoc.CubePuntiTopo = doc.GetPuntiTopo()
                     For i As Integer = 1 To r.ReadInt32()
                         punti.PointByIndex(r.ReadInt32()).ReadDataFromUndoStream(r)
                     Next
-                Case 43, 44, 45
+                Case 43, 44, 45, 135, CubeDoc.Types.FunctionsInterCode.ModificaStatoContorni
                     Dim contorni As CubeDoc.CubeContorni = doc.GetContorni()
                     For i As Integer = 1 To r.ReadInt32()
                         contorni.ContornoByIndex(r.ReadInt32()).ReadDataFromUndoStream(r)
                     Next
-                Case CubeUndoOpCode.UNDO_UNDOGROUP
+                    ' 135 (outline split) ends with the count before the new outlines.
+                    If code = 135 Then contorni.DeleteAllContorniAfterIndex(r.ReadInt32())
+                Case CubeUndoOpCode.UNDO_UNDOGROUP, 136
                     ents.DeleteAllPointsAfterIndex(r.ReadInt32())
                     doc.GetPuntiTopo().DeleteAllPointsAfterIndex(r.ReadInt32())
                     doc.GetLayers().DeleteAllLayersAfterIndex(r.ReadInt32())
-                Case CubeUndoOpCode.UNDO_EQUIDISTANCEPOINTS4
+                Case CubeUndoOpCode.UNDO_EQUIDISTANCEPOINTS4, 30, 50
                     Dim punti As CubeDoc.CubePuntiTopo = doc.GetPuntiTopo()
                     Dim n As Integer = r.ReadInt32()
                     punti.DeleteAllPointsAfterIndex(n)
@@ -156,13 +160,13 @@ Namespace CubeOfficeAppCore
                     For i As Integer = n To dems.GetCount() - 1
                         dems.DEMByIndex(i).MarkAsDeleted()
                     Next
-                Case 41
+                Case 41, CubeDoc.Types.UndoEvents.urDelCnt
                     doc.GetContorni().DeleteAllContorniAfterIndex(r.ReadInt32())
                 Case 128
                     doc.GetLayers().DeleteAllLayersAfterIndex(r.ReadInt32())
                 Case UndoCodeEnum.UndoPiazzaRaster
                     doc.GetEntRaster().DeleteAllEntRasterAfterIndex(r.ReadInt32())
-                Case 13, 14, 15, 22, UndoCodeEnum.UndoGeoreferenziaRaster, UndoCodeEnum.UndoJoinPictureToDocumentCoordinates
+                Case 13, 14, 15, 22, 49, UndoCodeEnum.UndoGeoreferenziaRaster, UndoCodeEnum.UndoJoinPictureToDocumentCoordinates
                     RipristinaRaster(r, doc.GetEntRaster())
                 Case 20
                     Dim layers As CubeDoc.CubeLayers = doc.GetLayers()
