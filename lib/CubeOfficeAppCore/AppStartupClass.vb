@@ -15,11 +15,8 @@ Namespace CubeOfficeAppCore
             Me.Settings = settings
         End Sub
 
-        Public Shared ReadOnly Property NomeProdotto As String
-            Get
-                Return Application.ProductName
-            End Get
-        End Property
+        ' rito names the edition at load (catalogue text).
+        Public Shared NomeProdotto As String = Application.ProductName
 
         ' Project files; their templates; the copy kept of a project when it is opened.
         Public Shared ReadOnly Property fileExtens As String = "thp"
