@@ -63,8 +63,8 @@ Namespace CubeOfficeAppCore
         Public CartellaFoto As String = ""
         Public CartellaDB As String = ""
 
-        ' Drawing defaults of new entities: 1 colour, 2 line type, 3 weight.
-        Public ImpostDis() As Short = {0, 7, 0, 0}
+        ' Drawing defaults of new entities: 1 colour, 2 line type, 3 weight; -1 takes the active layer's.
+        Public ImpostDis() As Short = {0, -1, -1, -1}
         ' Hatch dialog outputs: 0 pattern, 1 flags, 2 mode; PubPoint the picked point.
         Public PubInteger(2) As Integer
         Public PubPoint As CubeDoc.Types.co3d
