@@ -15,11 +15,8 @@ Namespace CubeOfficeAppCore
             Me.Settings = settings
         End Sub
 
-        Public Shared ReadOnly Property NomeProdotto As String
-            Get
-                Return Application.ProductName
-            End Get
-        End Property
+        ' rito names the edition at load (catalogue text).
+        Public Shared NomeProdotto As String = Application.ProductName
 
         ' Project files; their templates; the copy kept of a project when it is opened.
         Public Shared ReadOnly Property fileExtens As String = "thp"
@@ -108,7 +105,7 @@ Namespace CubeOfficeAppCore
 
         Public Sub CheckForUpdates(ByVal silenzioso As Boolean)
             If silenzioso Then Return
-            MessageBox.Show(String.Format(MsgLoaderImp.GetMsg(69002), mVersionMajor), AppStartupClass.NomeProdotto, MessageBoxButtons.OK, MessageBoxIcon.Information)
+            MessageBox.Show(String.Format(MsgLoaderImp.GetMsg(69010), mVersionMajor), MsgLoaderImp.GetMsg(1577), MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Sub
 
     End Class
