@@ -175,6 +175,15 @@ Namespace CubeOfficeAppCore
         Public Sub DrawCurve(ByVal p As Pen, ByVal pts() As PointF, ByVal tension As Single)
             Graphics.DrawCurve(p, pts, tension)
         End Sub
+        Public Sub DrawCurve(ByVal p As Pen, ByVal pts() As Point, ByVal tension As Single)
+            Graphics.DrawCurve(p, pts, tension)
+        End Sub
+        Public Sub DrawClosedCurve(ByVal p As Pen, ByVal pts() As PointF, ByVal tension As Single, ByVal mode As FillMode)
+            Graphics.DrawClosedCurve(p, pts, tension, mode)
+        End Sub
+        Public Sub DrawClosedCurve(ByVal p As Pen, ByVal pts() As Point, ByVal tension As Single, ByVal mode As FillMode)
+            Graphics.DrawClosedCurve(p, pts, tension, mode)
+        End Sub
         Public Sub DrawClosedCurve(ByVal p As Pen, ByVal pts() As PointF)
             Graphics.DrawClosedCurve(p, pts)
         End Sub
