@@ -216,6 +216,12 @@ Namespace CubeOfficeAppCore
         Public Sub DrawImage(ByVal img As Image, ByVal dest As Rectangle, ByVal srcX As Single, ByVal srcY As Single, ByVal srcW As Single, ByVal srcH As Single, ByVal unit As GraphicsUnit, ByVal attr As ImageAttributes)
             Graphics.DrawImage(img, dest, srcX, srcY, srcW, srcH, unit, attr)
         End Sub
+        Public Sub DrawImage(ByVal img As Image, ByVal dest As Rectangle, ByVal src As Rectangle, ByVal unit As GraphicsUnit)
+            Graphics.DrawImage(img, dest, src, unit)
+        End Sub
+        Public Sub DrawImage(ByVal img As Image, ByVal dest As RectangleF, ByVal src As RectangleF, ByVal unit As GraphicsUnit)
+            Graphics.DrawImage(img, dest, src, unit)
+        End Sub
         Public Sub DrawImage(ByVal img As Image, ByVal dest() As Point, ByVal src As Rectangle, ByVal unit As GraphicsUnit)
             Graphics.DrawImage(img, dest, src, unit)
         End Sub

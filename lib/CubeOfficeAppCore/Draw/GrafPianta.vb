@@ -29,7 +29,9 @@ Namespace CubeOfficeAppCore
             For Each pl As co3d() In polilinee
                 If pl.Length = 1 Then
                     Dim p As PointF = Scr(r, pl(0))
-                    g.FillRectangle(New SolidBrush(pen.Color), p.X - 1, p.Y - 1, 3, 3)
+                    Using b As New SolidBrush(pen.Color)
+                        g.FillRectangle(b, p.X - 1, p.Y - 1, 3, 3)
+                    End Using
                 ElseIf pl.Length > 1 Then
                     Dim pts(pl.Length - 1) As PointF
                     For i As Integer = 0 To pl.Length - 1

@@ -14,7 +14,7 @@ Namespace CubeOfficeAppCore
         Public scale_pattern As Double = 1
 
         Public Sub fill_polygon(ByVal pattern As Integer, ByVal x() As Double, ByVal y() As Double, ByVal n As Integer, ByVal z As Double, ByVal dati As HatchData)
-            dati.Clear()
+            dati.lines.Clear()
             If pattern <= 0 OrElse n < 3 Then Return
             Dim passo As Double = If(scale_pattern > 0, scale_pattern, 1) * ((pattern + 1) \ 2)
             Dim ang As Double = angle_pattern * PI / 180
@@ -42,7 +42,10 @@ Namespace CubeOfficeAppCore
                 Next
                 tagli.Sort()
                 For k As Integer = 0 To tagli.Count - 2 Step 2
-                    dati.AddLine(tagli(k) * ca - riga * sa, tagli(k) * sa + riga * ca, tagli(k + 1) * ca - riga * sa, tagli(k + 1) * sa + riga * ca)
+                    Dim l As New HatchLine
+                    l.x1 = tagli(k) * ca - riga * sa : l.y1 = tagli(k) * sa + riga * ca
+                    l.x2 = tagli(k + 1) * ca - riga * sa : l.y2 = tagli(k + 1) * sa + riga * ca
+                    dati.lines.Add(l)
                 Next
                 riga += passo
             End While
