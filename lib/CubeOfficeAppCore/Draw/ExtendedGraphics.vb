@@ -175,6 +175,15 @@ Namespace CubeOfficeAppCore
         Public Sub DrawCurve(ByVal p As Pen, ByVal pts() As PointF, ByVal tension As Single)
             Graphics.DrawCurve(p, pts, tension)
         End Sub
+        Public Sub DrawCurve(ByVal p As Pen, ByVal pts() As Point, ByVal tension As Single)
+            Graphics.DrawCurve(p, pts, tension)
+        End Sub
+        Public Sub DrawClosedCurve(ByVal p As Pen, ByVal pts() As PointF, ByVal tension As Single, ByVal mode As FillMode)
+            Graphics.DrawClosedCurve(p, pts, tension, mode)
+        End Sub
+        Public Sub DrawClosedCurve(ByVal p As Pen, ByVal pts() As Point, ByVal tension As Single, ByVal mode As FillMode)
+            Graphics.DrawClosedCurve(p, pts, tension, mode)
+        End Sub
         Public Sub DrawClosedCurve(ByVal p As Pen, ByVal pts() As PointF)
             Graphics.DrawClosedCurve(p, pts)
         End Sub
@@ -206,6 +215,12 @@ Namespace CubeOfficeAppCore
         End Sub
         Public Sub DrawImage(ByVal img As Image, ByVal dest As Rectangle, ByVal srcX As Single, ByVal srcY As Single, ByVal srcW As Single, ByVal srcH As Single, ByVal unit As GraphicsUnit, ByVal attr As ImageAttributes)
             Graphics.DrawImage(img, dest, srcX, srcY, srcW, srcH, unit, attr)
+        End Sub
+        Public Sub DrawImage(ByVal img As Image, ByVal dest As Rectangle, ByVal src As Rectangle, ByVal unit As GraphicsUnit)
+            Graphics.DrawImage(img, dest, src, unit)
+        End Sub
+        Public Sub DrawImage(ByVal img As Image, ByVal dest As RectangleF, ByVal src As RectangleF, ByVal unit As GraphicsUnit)
+            Graphics.DrawImage(img, dest, src, unit)
         End Sub
         Public Sub DrawImage(ByVal img As Image, ByVal dest() As Point, ByVal src As Rectangle, ByVal unit As GraphicsUnit)
             Graphics.DrawImage(img, dest, src, unit)
