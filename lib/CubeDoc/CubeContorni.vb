@@ -39,6 +39,32 @@ Namespace CubeDoc
             Return Tipo = TipoContorno.Deleted
         End Function
 
+        Public Sub WriteDataToUndoStream(w As IO.BinaryWriter)
+            w.Write(Tipo) : w.Write(layer) : w.Write(sel) : w.Write(NumV)
+            For i = 0 To NumV
+                w.Write(vertex(i).x) : w.Write(vertex(i).y) : w.Write(vertex(i).z) : w.Write(ColTl(i))
+            Next
+            For Each t In {StriPunti, Nome, Qualita, Madre, AreeInterne, PhotoCT, Proprietario, Località, Nota1, Nota2}
+                w.Write(t)
+            Next
+            For Each d In {SupCens, SupCensEsposta, Perimetro, PerimetroInclinato, RA, RD}
+                w.Write(d)
+            Next
+            w.Write(Ditta) : w.Write(Classe) : w.Write(idLibretto) : w.Write(UID)
+        End Sub
+
+        Public Sub ReadDataFromUndoStream(r As IO.BinaryReader)
+            Tipo = r.ReadInt16() : layer = r.ReadInt16() : sel = r.ReadBoolean() : NumV = r.ReadInt32()
+            ReDim vertex(NumV) : ReDim ColTl(NumV)
+            For i = 0 To NumV
+                vertex(i) = New co3d(r.ReadDouble(), r.ReadDouble(), r.ReadDouble()) : ColTl(i) = r.ReadInt16()
+            Next
+            StriPunti = r.ReadString() : Nome = r.ReadString() : Qualita = r.ReadString() : Madre = r.ReadString() : AreeInterne = r.ReadString()
+            PhotoCT = r.ReadString() : Proprietario = r.ReadString() : Località = r.ReadString() : Nota1 = r.ReadString() : Nota2 = r.ReadString()
+            SupCens = r.ReadDouble() : SupCensEsposta = r.ReadDouble() : Perimetro = r.ReadDouble() : PerimetroInclinato = r.ReadDouble() : RA = r.ReadDouble() : RD = r.ReadDouble()
+            Ditta = r.ReadInt16() : Classe = r.ReadInt16() : idLibretto = r.ReadInt32() : UID = r.ReadInt64()
+        End Sub
+
         Public Function HasInternArea(nome As String) As Boolean
             Return AreeInterne.Split("|"c).Contains(nome)
         End Function

@@ -18,6 +18,11 @@ Namespace CubeDoc
             Return ItemAt(i)
         End Function
 
+        Public Sub DeleteAllLayersAfterIndex(idx As Integer)
+            DeleteAfter(idx)
+            If ActiveLayerIndex > Items.Count Then ActiveLayerIndex = CShort(Math.Max(Items.Count, 1))
+        End Sub
+
         Public Function LayerByIndexNoThrow(i As Integer) As Layer
             If i < 1 OrElse i > Items.Count Then Return Nothing
             Return ItemAt(i)

@@ -107,6 +107,12 @@ Namespace CubeDoc
             Return ItemAt(i)
         End Function
 
+        Public Sub DeleteAllPointCloudsAfterIndex(idx As Integer)
+            Dim keep = Math.Max(idx + 1, 0)
+            If keep < Names.Count Then Names.RemoveRange(keep, Names.Count - keep) : Files.RemoveRange(keep, Files.Count - keep)
+            DeleteAfter(idx)
+        End Sub
+
         Public Sub AddNewPointCloudPCL(nome As String, file As String, cloud As Object)
             Items.Add(cloud)
             Names.Add(nome)

@@ -351,6 +351,13 @@ Namespace CubeDoc.Types
         ModificaStatoContorni = 142
     End Enum
 
+    ''' <summary>Undo record codes of the polyline edits in rito.3.</summary>
+    Public Enum UndoEvents As Short
+        urModPoly = 143
+        urDelPoly = 144
+        urDelCnt = 145
+    End Enum
+
     ''' <summary>Disegno.Flags of a polyline.</summary>
     Public Enum EntFlagsEnum As Short
         openPolyline = 0
