@@ -112,7 +112,7 @@ Friend Class Cmd_align
                         MemorizzaDatiUndoCAD(KK, ED, j)
 
                         Select Case ED.EntityType
-                            Case Types.EntityTypeEnum.LineEnt, Types.EntityTypeEnum.RoundedRectangleEnt, Types.EntityTypeEnum.ArcEnt, Types.EntityTypeEnum.Face3DEnt, Types.EntityTypeEnum.PolyArcEnt, Types.EntityTypeEnum.CampituraEnt, Types.EntityTypeEnum.BoxEnt
+                            Case Types.EntityTypeEnum.LineEnt, Types.EntityTypeEnum.RoundedRectangleEnt, Types.EntityTypeEnum.Face3DEnt, Types.EntityTypeEnum.PolyArcEnt, Types.EntityTypeEnum.CampituraEnt, Types.EntityTypeEnum.BoxEnt
                                 For i = 1 To ED.Num
                                     vc.x = PDx1 + ED.get_VertexCoords(i).x * Math.Cos(rotaz) + ED.get_VertexCoords(i).y * Math.Sin(rotaz)
                                     vc.y = PDy1 - ED.get_VertexCoords(i).x * Math.Sin(rotaz) + ED.get_VertexCoords(i).y * Math.Cos(rotaz)

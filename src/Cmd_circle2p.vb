@@ -66,7 +66,7 @@ Friend Class Cmd_circle2p
 
                     CountDraw += 1
                     ' A circle is an ARC entity: vertex 1 is the centre and vertex 2.x the radius.
-                    Dim l2 As CubeDoc.Types.Disegno = entGrafiche.AddNewEntityOfType_AutoUID(CubeDoc.Types.EntityTypeEnum.ARC)
+                    Dim l2 As CubeDoc.Types.Disegno = entGrafiche.AddNewEntityOfType_AutoUID(CubeDoc.Types.EntityTypeEnum.CIRCLE)
 
                     l2.SetVertexCount(2)
                     ' Colour, line type and thickness come from the current drawing settings.

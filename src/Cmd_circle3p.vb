@@ -70,7 +70,7 @@ Friend Class Cmd_circle3p
                     '--------------------------------------------
 
                     CountDraw += 1
-                    Dim l2 As CubeDoc.Types.Disegno = entGrafiche.AddNewEntityOfType_AutoUID(CubeDoc.Types.EntityTypeEnum.ARC)
+                    Dim l2 As CubeDoc.Types.Disegno = entGrafiche.AddNewEntityOfType_AutoUID(CubeDoc.Types.EntityTypeEnum.CIRCLE)
 
                     l2.SetVertexCount(2)
                     l2.Colore = CubeOfficeAppCore.var_global.ImpostDis(1)

@@ -49,7 +49,7 @@ Friend Class Cmd_circlece
                     '--------------------------------------------
 
                     CountDraw += 1
-                    Dim l2 As CubeDoc.Types.Disegno = entGrafiche.AddNewEntityOfType_AutoUID(CubeDoc.Types.EntityTypeEnum.ARC)
+                    Dim l2 As CubeDoc.Types.Disegno = entGrafiche.AddNewEntityOfType_AutoUID(CubeDoc.Types.EntityTypeEnum.CIRCLE)
 
                     l2.SetVertexCount(2)
                     l2.Colore = CubeOfficeAppCore.var_global.ImpostDis(1)
@@ -80,7 +80,7 @@ Friend Class Cmd_circlece
                     '--------------------------------------------
 
                     CountDraw += 1
-                    Dim l2 As CubeDoc.Types.Disegno = entGrafiche.AddNewEntityOfType_AutoUID(CubeDoc.Types.EntityTypeEnum.ARC)
+                    Dim l2 As CubeDoc.Types.Disegno = entGrafiche.AddNewEntityOfType_AutoUID(CubeDoc.Types.EntityTypeEnum.CIRCLE)
 
                     l2.SetVertexCount(2)
                     l2.Colore = CubeOfficeAppCore.var_global.ImpostDis(1)

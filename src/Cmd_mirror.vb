@@ -91,11 +91,11 @@ Friend Class Cmd_mirror
                                                 .SetVertexX(i, PDest.x)
                                                 .SetVertexY(i, PDest.y)
                                             Next i
-                                        Case Types.EntityTypeEnum.ARCO
+                                        Case Types.EntityTypeEnum.CIRCLE
                                             fCAD.Simmetrico(P1Click.x, P1Click.y, P2Click.x, P2Click.y, .VertexCoords(1).x, .VertexCoords(1).y, PDest.x, PDest.y)
                                             .SetVertexX(1, PDest.x)
                                             .SetVertexY(1, PDest.y)
-                                        Case Types.EntityTypeEnum.CERCHIO
+                                        Case Types.EntityTypeEnum.ARC
                                             fCAD.Simmetrico(P1Click.x, P1Click.y, P2Click.x, P2Click.y, .VertexCoords(1).x, .VertexCoords(1).y, PDest.x, PDest.y)
                                             ' A point on the circle, at the stored direction plus
                                             ' a quarter turn, is mirrored together with the centre
@@ -119,7 +119,7 @@ Friend Class Cmd_mirror
                                             fCAD.Simmetrico(P1Click.x, P1Click.y, P2Click.x, P2Click.y, .VertexCoords(1).x, .VertexCoords(1).y, PDest.x, PDest.y)
                                             .SetVertexX(1, PDest.x)
                                             .SetVertexY(1, PDest.y)
-                                        Case Types.EntityTypeEnum.TESTO
+                                        Case Types.EntityTypeEnum.HATCH
                                             ' With TipoLin above 0, every vertex from
                                             ' GetVertexCount is mirrored; with 0, -1 or -2, the
                                             ' first Num vertices are mirrored; any other value

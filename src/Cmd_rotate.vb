@@ -18,7 +18,7 @@ Class Cmd_rotate
 
         dwgDoc = var_global.getActiveDocument
 
-        Dim G As CubeDoc.Types.Layer() 'Dichiarazione Array di Layer
+        Dim G As CubeDoc.CubeLayers 'Dichiarazione Array di Layer
         G = dwgDoc.GetLayers()
 
         Dim puntiTopo As CubePuntiTopo = dwgDoc.GetPuntiTopo()
@@ -151,7 +151,7 @@ Class Cmd_rotate
                                         ThpCAD.Azimut(Xo, Yo, apS)
                                         .SetVertexX(1, CmdExternalData.P1Click.x + (Math.Sqrt((Xo * Xo + Yo * Yo))) * Math.Sin(apS + AngRad))
                                         .SetVertexY(1, CmdExternalData.P1Click.y + (Math.Sqrt((Xo * Xo + Yo * Yo))) * Math.Cos(apS + AngRad))
-                                    Case CubeDoc.Types.EntityTypeEnum.Cerchio
+                                    Case CubeDoc.Types.EntityTypeEnum.Arco
                                         Xo = .get_VertexCoords(1).x - CmdExternalData.P1Click.x
                                         Yo = .get_VertexCoords(1).y - CmdExternalData.P1Click.y
                                         ThpCAD.Azimut(Xo, Yo, apS)
@@ -171,7 +171,7 @@ Class Cmd_rotate
                                         ThpCAD.Azimut(Xo, Yo, apS)
                                         .SetVertexX(1, CmdExternalData.P1Click.x + (Math.Sqrt((Xo * Xo + Yo * Yo))) * Math.Sin(apS + AngRad))
                                         .SetVertexY(1, CmdExternalData.P1Click.y + (Math.Sqrt((Xo * Xo + Yo * Yo))) * Math.Cos(apS + AngRad))
-                                    Case CubeDoc.Types.EntityTypeEnum.Poly
+                                    Case CubeDoc.Types.EntityTypeEnum.HATCH
                                         ' TipoLin > 0 walks GetVertexCount vertices, and TipoLin
                                         ' 0, -1 and -2 walk Num. Any other TipoLin keeps its
                                         ' vertices but is still written to undo and deselected.

@@ -91,7 +91,7 @@ Class Cmd_scale
                                     .SetVertexY(i, .get_VertexCoords(i).y * R - Yo)
                                     .SetVertexZ(i, .get_VertexCoords(i).z * R - Zo)
                                 Next
-                            Case CubeDoc.Types.EntityTypeEnum.Cerchietto, CubeDoc.Types.EntityTypeEnum.Cerchio
+                            Case CubeDoc.Types.EntityTypeEnum.Cerchietto, CubeDoc.Types.EntityTypeEnum.Arco
                                 .SetVertexX(1, .get_VertexCoords(1).x * R - Xo)
                                 .SetVertexY(1, .get_VertexCoords(1).y * R - Yo)
                                 .SetVertexZ(1, .get_VertexCoords(1).z * R - Zo)
@@ -102,7 +102,7 @@ Class Cmd_scale
                                 .SetVertexX(1, .get_VertexCoords(1).x * R - Xo)
                                 .SetVertexY(1, .get_VertexCoords(1).y * R - Yo)
                                 .SetVertexZ(1, .get_VertexCoords(1).z * R - Zo)
-                            Case CubeDoc.Types.EntityTypeEnum.Poly
+                            Case CubeDoc.Types.EntityTypeEnum.HATCH
                                 If .TipoLin > 0 Then
                                     For i = 1 To CType(.GetVertexCount, Integer)
                                         .SetVertexX(i, .get_VertexCoords(i).x * R - Xo)

@@ -242,7 +242,6 @@ Partial Public Class rito : Inherits System.Windows.Forms.RibbonForm : Implement
         Dim NRighe As Integer
         Dim NCol As Integer
         Dim dimcella As Double
-        Dim Frame As CubeDoc.CubeFrame
         Dim p0 As CubeDoc.Types.co3d
 
         ActiveW = CubeOfficeAppCore.getActiveWindow

@@ -286,7 +286,7 @@ Partial Public Class frm_CAD2D
                 ' keeps its initial 0 and CoordMouse stays at the raw cursor.
                 SelezionaContorno(e.X, e.Y, ContEnt, ContEnt1)    'ricerca contorno
                 If ContEnt > 0 Then   ' contorno trovato
-                    Dim mioContorno As Types.Disegno = Contorni.ContornoByIndex(ContEnt)
+                    Dim mioContorno As Contorno = Contorni.ContornoByIndex(ContEnt)
                     If Not mioContorno.Sel Then
                         EvidenziaContorno2D(ContEnt, G)
                     End If

@@ -175,7 +175,7 @@ Partial Public Class frm_CAD2D
                     Case CubeDoc.Types.EntityTypeEnum.Punto
                         ' A one-pixel diagonal line stands in for a point.
                         GBuffers.BufferGraphicTemp.DrawLine(EraDin, R2S2D.RealToScreenX(Disegno.VertexCoords(1).x), R2S2D.RealToScreenY(Disegno.VertexCoords(1).y), R2S2D.RealToScreenX(Disegno.VertexCoords(1).x) + 1, R2S2D.RealToScreenY(Disegno.VertexCoords(1).y) + 1)
-                    Case CubeDoc.Types.EntityTypeEnum.Polilinea
+                    Case CubeDoc.Types.EntityTypeEnum.Spline
                         ReDim Punto(Disegno.Num - 1)
 
                         For Np = 1 To Disegno.Num

@@ -67,7 +67,7 @@ Partial Class frm_CAD3D
                 ' A polyline hit with Snap_Sub_i = 0 names no edge, and the polyline code needs a
                 ' vertex index of 1 to 3. Such a hit is dropped and picked again. The same test
                 ' runs after the pick because the pick itself can return such a hit.
-                If EntDis.EntDisPiantaByIndex(Snap_i).EntityType = CubeDoc.Types.EntityTypeEnum.PoliLinea And Snap_Sub_i = 0 Then
+                If EntDis.EntDisPiantaByIndex(Snap_i).EntityType = CubeDoc.Types.EntityTypeEnum.FACCE3D And Snap_Sub_i = 0 Then
                     Snap_i = 0
                 End If
             End If
@@ -75,14 +75,14 @@ Partial Class frm_CAD3D
                 Call SelezioneCAD3D(CurPos.X, CurPos.Y, Snap_i, Snap_Sub_i, 0)
             End If
             If Snap_i > 0 Then
-                If EntDis.EntDisPiantaByIndex(Snap_i).EntityType = CubeDoc.Types.EntityTypeEnum.PoliLinea And Snap_Sub_i = 0 Then
+                If EntDis.EntDisPiantaByIndex(Snap_i).EntityType = CubeDoc.Types.EntityTypeEnum.FACCE3D And Snap_Sub_i = 0 Then
                     Snap_i = 0
                 End If
             End If
             If Snap_i > 0 Then
                 With EntDis.EntDisPiantaByIndex(Snap_i)
                     Select Case .EntityType
-                        Case CubeDoc.Types.EntityTypeEnum.Segment, CubeDoc.Types.EntityTypeEnum.Hatch
+                        Case CubeDoc.Types.EntityTypeEnum.Segment, CubeDoc.Types.EntityTypeEnum.QUOTE
                             ' Distances are measured between projected positions in the view
                             ' plane, so the endpoint chosen is the one nearer on screen, not in
                             ' space.
@@ -154,7 +154,7 @@ Partial Class frm_CAD3D
                             Valori3D(UltimoSubSnap) = .VertexCoords(1)
                             IndiciEnt(UltimoSubSnap) = Snap_i
 
-                        Case CubeDoc.Types.EntityTypeEnum.PoliLinea
+                        Case CubeDoc.Types.EntityTypeEnum.FACCE3D
 
                             ' Polyline edges run over vertices 1 to 3 and close back. Snap_Sub_i =
                             ' 3 gives PrimoSubSnap = 4, which wraps to 1, so edge 3 joins vertex 3
@@ -238,7 +238,7 @@ Partial Class frm_CAD3D
 
         If rito.Osnap(3) Then
             If Snap_i > 0 Then
-                If EntDis.EntDisPiantaByIndex(Snap_i).EntityType = CubeDoc.Types.EntityTypeEnum.PoliLinea And Snap_Sub_i = 0 Then
+                If EntDis.EntDisPiantaByIndex(Snap_i).EntityType = CubeDoc.Types.EntityTypeEnum.FACCE3D And Snap_Sub_i = 0 Then
                     Snap_i = 0
                 End If
             End If
@@ -246,14 +246,14 @@ Partial Class frm_CAD3D
                 Call SelezioneCAD3D(CurPos.X, CurPos.Y, Snap_i, Snap_Sub_i, 0)
             End If
             If Snap_i > 0 Then
-                If EntDis.EntDisPiantaByIndex(Snap_i).EntityType = CubeDoc.Types.EntityTypeEnum.PoliLinea And Snap_Sub_i = 0 Then
+                If EntDis.EntDisPiantaByIndex(Snap_i).EntityType = CubeDoc.Types.EntityTypeEnum.FACCE3D And Snap_Sub_i = 0 Then
                     Snap_i = 0
                 End If
             End If
             If Snap_i > 0 Then
                 With EntDis.EntDisPiantaByIndex(Snap_i)
                     Select Case .EntityType
-                        Case CubeDoc.Types.EntityTypeEnum.Segment, CubeDoc.Types.EntityTypeEnum.Hatch
+                        Case CubeDoc.Types.EntityTypeEnum.Segment, CubeDoc.Types.EntityTypeEnum.QUOTE
                             UltimoSubSnap += 1
                             ReDim Preserve Valori3D(UltimoSubSnap)
                             ReDim Preserve IndiciEnt(UltimoSubSnap)
@@ -277,7 +277,7 @@ Partial Class frm_CAD3D
                             Valori3D(UltimoSubSnap).z = (.VertexCoords(Snap_Sub_i).z + .VertexCoords(Snap_Sub_i + 1).z) / 2
                             IndiciEnt(UltimoSubSnap) = Snap_i
 
-                        Case CubeDoc.Types.EntityTypeEnum.PoliLinea
+                        Case CubeDoc.Types.EntityTypeEnum.FACCE3D
 
                             PrimoSubSnap = Snap_Sub_i + 1
                             If PrimoSubSnap = 4 Then PrimoSubSnap = 1
@@ -368,7 +368,7 @@ Partial Class frm_CAD3D
 
         If rito.Osnap(6) Then
             If Snap_i > 0 Then
-                If EntDis.EntDisPiantaByIndex(Snap_i).EntityType = CubeDoc.Types.EntityTypeEnum.PoliLinea And Snap_Sub_i = 0 Then
+                If EntDis.EntDisPiantaByIndex(Snap_i).EntityType = CubeDoc.Types.EntityTypeEnum.FACCE3D And Snap_Sub_i = 0 Then
                     Snap_i = 0
                 End If
             End If
@@ -376,7 +376,7 @@ Partial Class frm_CAD3D
                 Call SelezioneCAD3D(CurPos.X, CurPos.Y, Snap_i, Snap_Sub_i, 0)
             End If
             If Snap_i > 0 Then
-                If EntDis.EntDisPiantaByIndex(Snap_i).EntityType = CubeDoc.Types.EntityTypeEnum.PoliLinea And Snap_Sub_i = 0 Then
+                If EntDis.EntDisPiantaByIndex(Snap_i).EntityType = CubeDoc.Types.EntityTypeEnum.FACCE3D And Snap_Sub_i = 0 Then
                     Snap_i = 0
                 End If
             End If
@@ -396,7 +396,7 @@ Partial Class frm_CAD3D
                     .EntityType = CubeDoc.Types.EntityTypeEnum.pnone
                     SelezioneCAD3D(CurPos.X, CurPos.Y, Snap_i, Snap_Sub_i, 0)
                     If Snap_i > 0 Then
-                        If EntDis.EntDisPiantaByIndex(Snap_i).EntityType = CubeDoc.Types.EntityTypeEnum.PoliLinea And Snap_Sub_i = 0 Then
+                        If EntDis.EntDisPiantaByIndex(Snap_i).EntityType = CubeDoc.Types.EntityTypeEnum.FACCE3D And Snap_Sub_i = 0 Then
                             Snap_i = 0
                         End If
                     End If
@@ -432,7 +432,7 @@ Partial Class frm_CAD3D
 
         If rito.Osnap(7) Then
             If Snap_i > 0 Then
-                If EntDis.EntDisPiantaByIndex(Snap_i).EntityType = CubeDoc.Types.EntityTypeEnum.PoliLinea And Snap_Sub_i = 0 Then
+                If EntDis.EntDisPiantaByIndex(Snap_i).EntityType = CubeDoc.Types.EntityTypeEnum.FACCE3D And Snap_Sub_i = 0 Then
                     Snap_i = 0
                 End If
             End If
@@ -440,13 +440,13 @@ Partial Class frm_CAD3D
                 Call SelezioneCAD3D(CurPos.X, CurPos.Y, Snap_i, Snap_Sub_i, 0)
             End If
             If Snap_i > 0 Then
-                If EntDis.EntDisPiantaByIndex(Snap_i).EntityType = CubeDoc.Types.EntityTypeEnum.PoliLinea And Snap_Sub_i = 0 Then
+                If EntDis.EntDisPiantaByIndex(Snap_i).EntityType = CubeDoc.Types.EntityTypeEnum.FACCE3D And Snap_Sub_i = 0 Then
                     Snap_i = 0
                 End If
             End If
             If Snap_i > 0 Then
                 With EntDis.EntDisPiantaByIndex(Snap_i)
-                    If .EntityType = CubeDoc.Types.EntityTypeEnum.Segment Or .EntityType = CubeDoc.Types.EntityTypeEnum.Hatch Then
+                    If .EntityType = CubeDoc.Types.EntityTypeEnum.Segment Or .EntityType = CubeDoc.Types.EntityTypeEnum.QUOTE Then
                         par1 = .VertexCoords(2).x - .VertexCoords(1).x
                         par2 = .VertexCoords(2).y - .VertexCoords(1).y
                         VPtFig(2).x = Math.Sqrt(par1 * par1 + par2 * par2)
@@ -527,7 +527,7 @@ Partial Class frm_CAD3D
 
                     ' This is the same construction on the polyline edge, with the wrap from
                     ' vertex 3 to vertex 1.
-                    ElseIf .EntityType = CubeDoc.Types.EntityTypeEnum.PoliLinea Then
+                    ElseIf .EntityType = CubeDoc.Types.EntityTypeEnum.FACCE3D Then
                         PrimoSubSnap = Snap_Sub_i + 1
                         If PrimoSubSnap = 4 Then PrimoSubSnap = 1
                         par1 = .VertexCoords(PrimoSubSnap).x - .VertexCoords(Snap_Sub_i).x
@@ -566,7 +566,7 @@ Partial Class frm_CAD3D
 
                 If Snap_i > 0 Then
                     With EntDis.EntDisPiantaByIndex(Snap_i)
-                        If .EntityType = CubeDoc.Types.EntityTypeEnum.Segment Or .EntityType = CubeDoc.Types.EntityTypeEnum.Hatch Then
+                        If .EntityType = CubeDoc.Types.EntityTypeEnum.Segment Or .EntityType = CubeDoc.Types.EntityTypeEnum.QUOTE Then
 
                             ' This is the foot of the perpendicular from P1Click onto the
                             ' segment's line, in plan. Its z is taken from P1Click, not from the
@@ -678,8 +678,8 @@ Partial Class frm_CAD3D
 
                         Select Case .EntityType
                             ' These types add no parallel candidate.
-                            Case CubeDoc.Types.EntityTypeEnum.PoliLinea, CubeDoc.Types.EntityTypeEnum.DimensionManager, CubeDoc.Types.EntityTypeEnum.CoordinataGPS
-                            Case CubeDoc.Types.EntityTypeEnum.Segment, CubeDoc.Types.EntityTypeEnum.Hatch
+                            Case CubeDoc.Types.EntityTypeEnum.FACCE3D, CubeDoc.Types.EntityTypeEnum.DimensionManager, CubeDoc.Types.EntityTypeEnum.CoordinataGPS
+                            Case CubeDoc.Types.EntityTypeEnum.Segment, CubeDoc.Types.EntityTypeEnum.QUOTE
 
                                 VPtFig(2).x = Math.Sqrt(Math.Pow(VPtFig(1).x - .VertexCoords(1).x, 2) + Math.Pow(VPtFig(1).y - .VertexCoords(1).y, 2))
                                 VPtFig(3).x = Math.Sqrt(Math.Pow(VPtFig(1).x - .VertexCoords(2).x, 2) + Math.Pow(VPtFig(1).y - .VertexCoords(2).y, 2))
@@ -754,9 +754,9 @@ Partial Class frm_CAD3D
                         Select Case .EntityType
                             ' These types add no candidate. Unlike section 10, SymbolAnnotation is
                             ' among them.
-                            Case CubeDoc.Types.EntityTypeEnum.PoliLinea, CubeDoc.Types.EntityTypeEnum.DimensionManager, CubeDoc.Types.EntityTypeEnum.SymbolAnnotation, CubeDoc.Types.EntityTypeEnum.CoordinataGPS
+                            Case CubeDoc.Types.EntityTypeEnum.FACCE3D, CubeDoc.Types.EntityTypeEnum.DimensionManager, CubeDoc.Types.EntityTypeEnum.SymbolAnnotation, CubeDoc.Types.EntityTypeEnum.CoordinataGPS
 
-                            Case CubeDoc.Types.EntityTypeEnum.Segment, CubeDoc.Types.EntityTypeEnum.Hatch
+                            Case CubeDoc.Types.EntityTypeEnum.Segment, CubeDoc.Types.EntityTypeEnum.QUOTE
 
                                 ' The candidate comes back in VPtFig(2), and its z is taken from
                                 ' P1Click.
@@ -795,7 +795,7 @@ Partial Class frm_CAD3D
                 If Snap_i = 0 Then Call SelezioneCAD3D(CurPos.X, CurPos.Y, Snap_i, Snap_Sub_i, 0)
                 If Snap_i > 0 Then
                     With EntDis.EntDisPiantaByIndex(Snap_i)
-                        If .EntityType = CubeDoc.Types.EntityTypeEnum.PoliLinea Then
+                        If .EntityType = CubeDoc.Types.EntityTypeEnum.FACCE3D Then
 
                             ' The plane through polyline vertices 1, 2 and 3 comes back in i, N
                             ' and par3, which only feed ProiectionPointOnPlane. N is reused later

@@ -35,7 +35,7 @@ Partial Public Class frm_CAD3D
 
 
         Dim doc As CubeDoc.CubeDocument = CubeOfficeAppCore.var_global.getActiveDocument()
-        Dim layers As List(Of CubeDoc.Layer) = doc.GetLayers()
+        Dim layers As CubeDoc.CubeLayers = doc.GetLayers()
         Dim ptitopo As CubeDoc.CubeEntPuntiTopo = doc.GetPuntiTopo()
         Dim linetable As CubeDoc.CubeEntLineTableList = doc.GetLineTable()
         Dim EntDisPianta As CubeDoc.CubeEntDisPianta = doc.GetEntDisPianta()

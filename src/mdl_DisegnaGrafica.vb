@@ -289,7 +289,7 @@ Public Module mdl_DisegnaGrafica
                                 End If
 
                             End If
-                        Case EntityTypeEnum.POINT
+                        Case EntityTypeEnum.CIRCLE
                             If ent.VertexCoords(2).x > Teta Then
 
                                 If Not params.Fast Then params.ElemVista += 1
@@ -325,7 +325,7 @@ Public Module mdl_DisegnaGrafica
                                 End If
                             End If
 
-                        Case EntityTypeEnum.CIRCLE
+                        Case EntityTypeEnum.ARC
                             If ent.VertexCoords(2).x > Teta Then
                                 If Not params.Fast Then params.ElemVista = params.ElemVista + 1
 

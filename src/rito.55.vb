@@ -150,7 +150,7 @@ Partial Public Class rito
                     .Stri = StrQt ' Valore del testo
                     ' The label geometry is built only after font, sizes and text are on the
                     ' entity. The buffer is then updated with the finished entity.
-                    CType(Ent, ZDimensionEntity).CostruisciQuotaturaAltim(StrQt)
+                    CostruisciQuotaturaAltim(CType(Ent, ZDimensionEntity), StrQt)
                     UpgradeBuffer(Ent)
                 End With
             End If

@@ -895,7 +895,7 @@ Partial Public Class rito
 
                     tempRaster = obj.AddNewEntRaster()
                     ' The new entry is the last one, so its index is GetCount() - 1.
-                    Rasterindex = obj.GetCount() - 1
+                    Rasterindex = obj.GetCount()
 
                     '###########################################
                     '#########
@@ -1139,7 +1139,7 @@ Partial Public Class rito
 
                             tempRaster = obj.AddNewEntRaster()
 
-                            Rasterindex = obj.GetCount() - 1
+                            Rasterindex = obj.GetCount()
 
 
                             ' The scanned file is loaded from a temp copy, the same way as a
