@@ -90,7 +90,7 @@ Public Class Cmd_SelAllInterPoints
                         If itemContorno.EntType = 2 Then
                             'Select the point if it is inside the circle mode
                             Dim distance As Double = itemContorno.ListOfVertices(1).x * itemContorno.ListOfVertices(1).x
-                            If (Math.Abs(itemContorno.ListOfVertices(0).Dist2DSquared(LocPoint.Pos) <= (distance + var_global.Teta / 10))) Then
+                            If (Math.Abs(itemContorno.ListOfVertices(0).Dist2DSquared(LocPoint.Pos)) <= (distance + var_global.Teta / 10)) Then
                                 LocPoint.Sel = True
                             End If
                         End If

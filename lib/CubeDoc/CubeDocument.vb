@@ -7,7 +7,7 @@ Namespace CubeDoc
     ''' alias class that inherits the real one, so both spellings hold it.</remarks>
     Public Class CubeBaseDocument
         Public Layers As CubeLayers = New CubeGeoLayer
-        Public LineTable As CubeLineTable = New CubeEntLineTableList
+        Public LineTable As CubeLineTable = New CubeTabStyleLT
         Public PuntiTopo As CubePuntiTopo = New CubeEntPuntiTopo
         Public EntDisPianta As New CubeEntDisPianta
         Public Contorni As New CubeContorni

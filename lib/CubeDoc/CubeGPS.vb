@@ -2,6 +2,17 @@ Imports CubeDoc.Types
 
 Namespace CubeDoc
 
+    ''' <summary>A satellite count over an occupation: its least, greatest and mean value.</summary>
+    Public Structure SatCount
+        Public minCount As Integer
+        Public maxCount As Integer
+        Public avgCount As Double
+
+        Public Sub setAllTo(n As Integer)
+            minCount = n : maxCount = n : avgCount = n
+        End Sub
+    End Structure
+
     ''' <summary>
     ''' What GPS stations and baselines share: the position at ground (ECEF, metres), its plane
     ''' coordinates, quality figures and how the point is drawn.
@@ -24,8 +35,8 @@ Namespace CubeDoc
         Public solutionStatus As String = ""
         Public gpsMat As String = ""
         Public gpsEpoche As Integer
-        Public satLockedCount As Integer
-        Public satTrackedCount As Integer
+        Public satLockedCount As SatCount
+        Public satTrackedCount As SatCount
         Public startWeek As Short
         Public startSeconds As Double
         Public endWeek As Short

@@ -101,6 +101,11 @@ Namespace CubeDoc
             End Get
         End Property
 
+        ''' <summary>0-based index of the line type with this name, -1 when none.</summary>
+        Public Function LineTypeIndexByName(nome As String) As Integer
+            Return Items.FindIndex(Function(t) String.Equals(t.Nome, nome, StringComparison.OrdinalIgnoreCase))
+        End Function
+
         Public Function LineTypeByIndex(i As Integer) As TipoLinea
             Return ItemAt(i)
         End Function

@@ -96,7 +96,7 @@ Namespace CubeDoc
     End Class
 
     ''' <summary>Which product runs; the module flags are set only by the licence check.</summary>
-    Public NotInheritable Class ModuleAppID
+    Public Module ModuleAppID
         Public Enum appIDEnum
             _cubelink_ = 0
             CubeLink = _cubelink_
@@ -104,43 +104,43 @@ Namespace CubeDoc
             CubeManager = _cubemgr_
         End Enum
 
-        Public Shared appID As appIDEnum
-        Public Shared ManagerKeyType As Integer
-        Public Shared ManagerDaysLeft As Integer
-        Public Shared ModuleEnabled_P_L1 As Boolean
-        Public Shared ModuleEnabled_P_L2 As Boolean
-        Public Shared ModuleEnabled_T As Boolean
-        Public Shared ModuleEnabled_M As Boolean
-        Public Shared ModuleEnabled_F As Boolean
+        Public appID As appIDEnum
+        Public ManagerKeyType As Integer
+        Public ManagerDaysLeft As Integer
+        Public ModuleEnabled_P_L1 As Boolean
+        Public ModuleEnabled_P_L2 As Boolean
+        Public ModuleEnabled_T As Boolean
+        Public ModuleEnabled_M As Boolean
+        Public ModuleEnabled_F As Boolean
 
-        Public Shared Function isCubeLink() As Boolean
+        Public Function isCubeLink() As Boolean
             Return appID = appIDEnum._cubelink_
         End Function
 
-        Public Shared Function isCubeManager() As Boolean
+        Public Function isCubeManager() As Boolean
             Return appID = appIDEnum._cubemgr_
         End Function
 
-        Public Shared Function isModuleEnabled_P_L1() As Boolean
+        Public Function isModuleEnabled_P_L1() As Boolean
             Return ModuleEnabled_P_L1
         End Function
 
-        Public Shared Function isModuleEnabled_P_L2() As Boolean
+        Public Function isModuleEnabled_P_L2() As Boolean
             Return ModuleEnabled_P_L2
         End Function
 
-        Public Shared Function isModuleEnabled_T() As Boolean
+        Public Function isModuleEnabled_T() As Boolean
             Return ModuleEnabled_T
         End Function
 
-        Public Shared Function isModuleEnabled_M() As Boolean
+        Public Function isModuleEnabled_M() As Boolean
             Return ModuleEnabled_M
         End Function
 
-        Public Shared Function isModuleEnabled_F() As Boolean
+        Public Function isModuleEnabled_F() As Boolean
             Return ModuleEnabled_F
         End Function
-    End Class
+    End Module
 
     ''' <summary>Control points with geographic and local coordinates, for fitting a local system.</summary>
     Public Class GeoPlusLocalsPt
@@ -179,9 +179,14 @@ Namespace CubeDoc
         Inherits CubeEntLayerM
     End Class
 
-    ''' <summary>The other spelling of CubeLineTable (frm_CAD3D.9); the document holds this class.</summary>
+    ''' <summary>The other spelling of CubeLineTable (frm_CAD3D.9).</summary>
     Public Class CubeEntLineTableList
         Inherits CubeLineTable
+    End Class
+
+    ''' <summary>The spelling of CubeLineTable in frm_CAD3D.13; the document holds this class.</summary>
+    Public Class CubeTabStyleLT
+        Inherits CubeEntLineTableList
     End Class
 
 End Namespace

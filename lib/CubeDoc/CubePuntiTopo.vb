@@ -153,6 +153,10 @@ Namespace CubeDoc
             If isNew Then OriginNew = True
         End Sub
 
+        Public Sub AddFixedCoords(isNew As Boolean, x As Double, y As Double, z As Double)
+            AddFixedCoords(isNew, New co3d(x, y, z))
+        End Sub
+
         Public Sub AddFixedCoords(isNew As Boolean, xy As co2d, z As Double)
             AddFixedCoords(isNew, New co3d(xy.x, xy.y, z))
         End Sub

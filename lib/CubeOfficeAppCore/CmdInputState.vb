@@ -7,7 +7,7 @@ Namespace CubeOfficeAppCore.CmdInputState
 
         Public ReadOnly Name As String
         Public VarCmdP As String = ""
-        Public VarCmdS As Integer
+        Public Property VarCmdS As Integer
         Public VarCmdOpDef As String = ""
         Public CmdTrasp As Boolean
         Public IstruzMem As String = ""

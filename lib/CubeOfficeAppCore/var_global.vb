@@ -190,6 +190,10 @@ Namespace CubeOfficeAppCore
             AppReferences.RitoIntf.FattoreScalaPixel2D(keepViewport)
         End Sub
 
+        Public Sub FattoreScalaPixel3D()
+            AppReferences.RitoIntf.FattoreScalaPixel3D()
+        End Sub
+
         Public Function InternalGetDataFolder() As String
             Return AppSharedCS.AppParameterSet.GetDataFolder()
         End Function
