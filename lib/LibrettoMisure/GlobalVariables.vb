@@ -1,21 +1,25 @@
-Namespace LibrettoMisure.globalVariables_LibrettiMisure
+Namespace LibrettoMisure
 
-    ''' <summary>Values the program hands over at start: strings 0 product name, 1-3 extensions, 4 temporary folder; integer 0 language.</summary>
-    Public Class globalVariables
-        Private Shared ReadOnly stringhe(4) As String
-        Private Shared ReadOnly interi(0) As Integer
+    Public Class globalVariables_LibrettiMisure
 
-        Public Shared Sub setExternalStrValue(indice As Integer, valore As String)
-            stringhe(indice) = valore
-        End Sub
+        ''' <summary>Values the program hands over at start: strings 0 product name, 1-3 extensions, 4 temporary folder; integer 0 language.</summary>
+        Public Class globalVariables
+            Private Shared ReadOnly stringhe(4) As String
+            Private Shared ReadOnly interi(0) As Integer
 
-        Public Shared Function getExternalStrValue(indice As Integer) As String
-            Return stringhe(indice)
-        End Function
+            Public Shared Sub setExternalStrValue(indice As Integer, valore As String)
+                stringhe(indice) = valore
+            End Sub
 
-        Public Shared Sub setExternalIntValue(indice As Integer, valore As Integer)
-            interi(indice) = valore
-        End Sub
+            Public Shared Function getExternalStrValue(indice As Integer) As String
+                Return stringhe(indice)
+            End Function
+
+            Public Shared Sub setExternalIntValue(indice As Integer, valore As Integer)
+                interi(indice) = valore
+            End Sub
+        End Class
+
     End Class
 
 End Namespace

@@ -1,16 +1,20 @@
-Namespace RefSystemDatum.globalVariables_RefSystemDatum
+Namespace RefSystemDatum
 
-    ''' <summary>Strings the program hands over at start: 0 product name, 1 project, 2 template, 3 backup extension.</summary>
-    Public Class globalVariables
-        Private Shared ReadOnly valori(3) As String
+    Public Class globalVariables_RefSystemDatum
 
-        Public Shared Sub setExternalStrValue(indice As Integer, valore As String)
-            valori(indice) = valore
-        End Sub
+        ''' <summary>Strings the program hands over at start: 0 product name, 1 project, 2 template, 3 backup extension.</summary>
+        Public Class globalVariables
+            Private Shared ReadOnly valori(3) As String
 
-        Public Shared Function getExternalStrValue(indice As Integer) As String
-            Return valori(indice)
-        End Function
+            Public Shared Sub setExternalStrValue(indice As Integer, valore As String)
+                valori(indice) = valore
+            End Sub
+
+            Public Shared Function getExternalStrValue(indice As Integer) As String
+                Return valori(indice)
+            End Function
+        End Class
+
     End Class
 
 End Namespace
