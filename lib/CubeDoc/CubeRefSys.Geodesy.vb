@@ -18,7 +18,23 @@ Namespace CubeDoc
             CS_PREDEF = 1
             refsystypePredefined = CS_PREDEF
             RstGeoAuto = 2
+            ''' <summary>Local system: the grid of gps_predef carried onto the job's own axes by Locale.</summary>
+            CS_LOCAL = 3
         End Enum
+
+        ''' <summary>
+        ''' Plane similarity from grid (x, y) to local (X, Y) about the two centroids, plus a height
+        ''' shift: X = XcL + a(x - XcG) - b(y - YcG), Y = YcL + b(x - XcG) + a(y - YcG), Z = h + dQuota.
+        ''' </summary>
+        Public Structure ParametriLocali
+            Public XcG As Double
+            Public YcG As Double
+            Public XcL As Double
+            Public YcL As Double
+            Public a As Double
+            Public b As Double
+            Public dQuota As Double
+        End Structure
 
         Public Structure DatumParams
             Public AsseA As Double
@@ -69,6 +85,7 @@ Namespace CubeDoc
         Public Class RefSysParams
             Public refSysType As RefSysTypeEnum
             Public gps_predef As SistemaRiferimento
+            Public Locale As ParametriLocali
 
             Public Sub New()
                 Me.New(RefSysTypeEnum.CS_DEFAULT_RS)
@@ -134,13 +151,25 @@ Namespace CubeDoc
             End If
             Geodesia.Proietta(s, fi, lam, grid.x, grid.y)
             grid.z = h
+            If mParams.refSysType = RefSysTypeEnum.CS_LOCAL Then
+                Dim l = mParams.Locale, dx = grid.x - l.XcG, dy = grid.y - l.YcG
+                grid.x = l.XcL + l.a * dx - l.b * dy
+                grid.y = l.YcL + l.b * dx + l.a * dy
+                grid.z += l.dQuota
+            End If
         End Sub
 
         ''' <summary>The inverse of ConvertGPSLLHToGrid.</summary>
         Public Sub ConvertGridToGPSLLH(grid As co3d, ByRef llh As co3g, Optional onLocalEllipsoid As Boolean = False)
             Dim s = mParams.gps_predef
-            Dim fi, lam As Double, h = grid.z
-            Geodesia.ProiettaInversa(s, grid.x, grid.y, fi, lam)
+            Dim fi, lam As Double, h = grid.z, e = grid.x, n = grid.y
+            If mParams.refSysType = RefSysTypeEnum.CS_LOCAL Then
+                Dim l = mParams.Locale, dx = e - l.XcL, dy = n - l.YcL, q = l.a * l.a + l.b * l.b
+                e = l.XcG + (l.a * dx + l.b * dy) / q
+                n = l.YcG + (-l.b * dx + l.a * dy) / q
+                h -= l.dQuota
+            End If
+            Geodesia.ProiettaInversa(s, e, n, fi, lam)
             If Not onLocalEllipsoid Then
                 Dim x, y, z As Double
                 Geodesia.Da_Geografiche_a_Geocentriche(fi, lam, h, x, y, z, s.DatumR.Active_AsseMaggiore, s.DatumR.Ecc * s.DatumR.Ecc)
@@ -159,6 +188,7 @@ Namespace CubeDoc
             Dim s As Object = p.gps_predef
             Dim d As Object = p.gps_predef.DatumR
             Dim pr As Object = p.gps_predef.ProiezioneR
+            Dim lo As Object = p.Locale
             Try
                 For Each riga In File.ReadAllLines(fileName)
                     Dim i = riga.IndexOf("="c)
@@ -170,6 +200,8 @@ Namespace CubeDoc
                         ImpostaCampo(d, chiave.Substring(7), valore)
                     ElseIf chiave.StartsWith("ProiezioneR.") Then
                         ImpostaCampo(pr, chiave.Substring(12), valore)
+                    ElseIf chiave.StartsWith("Locale.") Then
+                        ImpostaCampo(lo, chiave.Substring(7), valore)
                     Else
                         ImpostaCampo(s, chiave, valore)
                     End If
@@ -181,6 +213,7 @@ Namespace CubeDoc
             sr.DatumR = CType(d, DatumParams)
             sr.ProiezioneR = CType(pr, ProiezioneParams)
             p.gps_predef = sr
+            p.Locale = CType(lo, ParametriLocali)
             SetRefSysParams(p)
             Return True
         End Function
@@ -190,6 +223,7 @@ Namespace CubeDoc
             ScriviCampi(righe, "", mParams.gps_predef)
             ScriviCampi(righe, "DatumR.", mParams.gps_predef.DatumR)
             ScriviCampi(righe, "ProiezioneR.", mParams.gps_predef.ProiezioneR)
+            ScriviCampi(righe, "Locale.", mParams.Locale)
             Directory.CreateDirectory(Path.GetDirectoryName(fileName))
             File.WriteAllLines(fileName, righe)
         End Sub

@@ -180,7 +180,16 @@ Namespace RefSystemDatum
                 Case Else
                     Fi = N * Math.PI / 180
                     Lam = E * Math.PI / 180
+                    Return
             End Select
+            ' The series leave some tenths of a millimetre: two steps of the forward formulas take them off.
+            For i = 1 To 2
+                Dim e1, n1 As Double
+                Proietta(s, Fi, Lam, e1, n1)
+                Dim w = 1 - e2 * Math.Sin(Fi) ^ 2
+                Fi += (N - n1) / (k0 * a * (1 - e2) / w ^ 1.5)
+                Lam += (E - e1) / (k0 * a / Math.Sqrt(w) * Math.Cos(Fi))
+            Next
         End Sub
 
         Private Function ArcoMeridiano(fi As Double, a As Double, e2 As Double) As Double

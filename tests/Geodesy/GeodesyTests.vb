@@ -67,9 +67,30 @@ Public Class GeodesyTests
         Assert.InRange(g.x, 1514000, 1516500)
         Assert.InRange(g.y, 5033000, 5035500)
         rs.ConvertGridToGPSLLH(g, back)
-        Assert.Equal(45.4642, back.Lat, 8)
-        Assert.Equal(9.19, back.Lon, 8)
+        Assert.Equal(45.4642, back.Lat, 9)
+        Assert.Equal(9.19, back.Lon, 9)
         Assert.Equal(150, back.Alt, 3)
+    End Sub
+
+    <Fact>
+    Public Sub LocalSystem_SimilarityOnTheGridAndBack()
+        Dim utm = RefSysUTM(45, 9)
+        Dim p = utm.GetRefSysParams(True)
+        p.refSysType = CubeRefSys.RefSysTypeEnum.CS_LOCAL
+        p.Locale = New CubeRefSys.ParametriLocali With {.XcG = 500000, .YcG = 4982950, .XcL = 1000, .YcL = 2000, .a = 0, .b = 1, .dQuota = -10}
+        Dim loc As New CubeRefSys
+        loc.SetRefSysParams(p)
+        Dim llh As New co3g With {.Lat = 45.001, .Lon = 9.002, .Alt = 120}
+        Dim g, l As co3d, back As co3g
+        utm.ConvertGPSLLHToGrid(llh, g)
+        loc.ConvertGPSLLHToGrid(llh, l)
+        ' A quarter turn: grid east becomes local north.
+        Assert.Equal(1000 - (g.y - 4982950), l.x, 6)
+        Assert.Equal(2000 + (g.x - 500000), l.y, 6)
+        Assert.Equal(110, l.z, 6)
+        loc.ConvertGridToGPSLLH(l, back)
+        Assert.Equal(45.001, back.Lat, 9)
+        Assert.Equal(9.002, back.Lon, 9)
     End Sub
 
     <Fact>
