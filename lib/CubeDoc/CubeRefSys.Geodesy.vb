@@ -185,10 +185,10 @@ Namespace CubeDoc
         Public Function ReadFromFile(fileName As String) As Boolean
             If Not File.Exists(fileName) Then Return False
             Dim p As New RefSysParams
-            Dim s As Object = p.gps_predef
-            Dim d As Object = p.gps_predef.DatumR
-            Dim pr As Object = p.gps_predef.ProiezioneR
-            Dim lo As Object = p.Locale
+            Dim s As ValueType = p.gps_predef
+            Dim d As ValueType = p.gps_predef.DatumR
+            Dim pr As ValueType = p.gps_predef.ProiezioneR
+            Dim lo As ValueType = p.Locale
             Try
                 For Each riga In File.ReadAllLines(fileName)
                     Dim i = riga.IndexOf("="c)
@@ -236,7 +236,7 @@ Namespace CubeDoc
             Next
         End Sub
 
-        Private Shared Sub ImpostaCampo(box As Object, nome As String, valore As String)
+        Private Shared Sub ImpostaCampo(box As ValueType, nome As String, valore As String)
             Dim f = box.GetType().GetField(nome)
             If f Is Nothing Then Return
             f.SetValue(box, Convert.ChangeType(valore, f.FieldType, CultureInfo.InvariantCulture))

@@ -94,6 +94,46 @@ Public Class GeodesyTests
     End Sub
 
     <Fact>
+    Public Sub CoordinateConversion_UTMPointIntoGaussBoaga()
+        Dim sorgente = RefSysUTM(45, 9)
+        Dim s As CubeRefSys.SistemaRiferimento
+        Geodesia.LeggeDatumProiezioni("Italia", "Gauss-Boaga Fuso Ovest", "Roma40", s)
+        Dim dest As New CubeRefSys
+        dest.SetRefSysParams(New CubeRefSys.RefSysParams(CubeRefSys.RefSysTypeEnum.CS_PREDEF) With {.gps_predef = s})
+        Dim llh As New co3g With {.Lat = 45.2, .Lon = 9.3, .Alt = 100}
+        Dim utm, gb As co3d
+        sorgente.ConvertGPSLLHToGrid(llh, utm)
+        dest.ConvertGPSLLHToGrid(llh, gb)
+        Using f As New ConversioneCoordinate.Frm_ConversioneCoordinate
+            f.LineeGrigliaCartesiane = 1
+            f.RisultatiCartesiane = {New ConversioneCoordinate.Frm_ConversioneCoordinate.RisultatoCartesiano With {.Nome = "1", .CoordinateOrigine = utm}}
+            f.Converti(sorgente, dest)
+            Dim r = f.RisultatiCartesiane(0)
+            Assert.Equal(45.2, r.CoordinateProvvisorie.Lat, 9)
+            Assert.Equal(9.3, r.CoordinateProvvisorie.Lon, 9)
+            Assert.Equal(gb.x, r.CoordinateModificate.x, 4)
+            Assert.Equal(gb.y, r.CoordinateModificate.y, 4)
+            ' Gauss-Boaga west is UTM 32 on another datum with 1 000 000 m more false east.
+            Assert.InRange(r.CoordinateModificate.x - utm.x, 999900, 1000100)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DefaultSystemFile_WrittenAndReadBack()
+        Dim f = IO.Path.Combine(IO.Path.GetTempPath(), "geo_" & Guid.NewGuid().ToString("N"), "CubeMgrRefSys.ini")
+        Assert.False(New CubeRefSys().ReadFromFile(f))
+        Dim rs = RefSysUTM(-33.9, 18.4)
+        rs.WriteOnFile(f)
+        Dim letto As New CubeRefSys
+        Assert.True(letto.ReadFromFile(f))
+        Dim p = letto.GetRefSysParams(False)
+        Assert.Equal("UTM zone 34S", p.gps_predef.Proiezione)
+        Assert.Equal(CubeRefSys.RefSysTypeEnum.RstGeoAuto, p.refSysType)
+        Assert.Equal(10000000, p.gps_predef.ProiezioneR.Nord0)
+        IO.Directory.Delete(IO.Path.GetDirectoryName(f), True)
+    End Sub
+
+    <Fact>
     Public Sub SevenParameters_HelmertNormalEquationsRecoverTheShift()
         ' Local geocentric points made from WGS84 ones with a known shift; the form's unknowns in its
         ' order (scale, Rx, Ry, Rz, Tx, Ty, Tz), coordinates scaled by 1e-6 as the form does.
