@@ -134,6 +134,21 @@ Public Class GeodesyTests
     End Sub
 
     <Fact>
+    Public Sub PredefinedSystemDialog_ConfirmsTheSelectedSystem()
+        Dim s As CubeRefSys.SistemaRiferimento
+        Geodesia.LeggeDatumProiezioni("Italia", "UTM zone 33N", "ED50", s)
+        Dim params As New CubeOfficeAppCore.Frm_refDatum.RefDatumDlgParams With {.SistemaRiferimento = s}
+        Using f As New CubeOfficeAppCore.Frm_refDatum(params, False)
+            params.SistemaRiferimento = Nothing
+            f.Show()
+            f.Controls.OfType(Of Button).First(Function(b) b.Text = "OK").PerformClick()
+            Assert.False(f.Annulla)
+            Assert.Equal("ED50", params.SistemaRiferimento.Datum)
+            Assert.Equal(15, params.SistemaRiferimento.ProiezioneR.Long0)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SevenParameters_HelmertNormalEquationsRecoverTheShift()
         ' Local geocentric points made from WGS84 ones with a known shift; the form's unknowns in its
         ' order (scale, Rx, Ry, Rz, Tx, Ty, Tz), coordinates scaled by 1e-6 as the form does.
