@@ -11,10 +11,6 @@ Namespace LibrettoMisure
                 stringhe(indice) = valore
             End Sub
 
-            Public Shared Function getExternalStrValue(indice As Integer) As String
-                Return stringhe(indice)
-            End Function
-
             Public Shared Sub setExternalIntValue(indice As Integer, valore As Integer)
                 interi(indice) = valore
             End Sub

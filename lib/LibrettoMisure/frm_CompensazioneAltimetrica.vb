@@ -48,7 +48,7 @@ Namespace LibrettoMisure
 
         ''' <summary>Adjusted heights of PuntiIncogniti, in the same order, after Calcola.</summary>
         Public QuoteCompensate() As Double
-        Public Sigma0 As Double
+        Private Sigma0 As Double
 
         Public WithEvents DataGridViewMisure As New DataGridView
         Private ReadOnly DataGridViewQuote As New DataGridView

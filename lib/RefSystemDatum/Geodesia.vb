@@ -14,7 +14,6 @@ Namespace RefSystemDatum
         Public ReadOnly AsseMinoreWGS84 As Double = AsseMaggioreWGS84 * (1 - 1 / InvFlatWGS84)
         Public ReadOnly Ecc2WGS84 As Double = (2 - 1 / InvFlatWGS84) / InvFlatWGS84
 
-        Public Const PROIEZIONE_NESSUNA As Integer = 0
         Public Const PROIEZIONE_TM As Integer = 1
         Public Const PROIEZIONE_LAMBERT As Integer = 2
         Public Const PROIEZIONE_CASSINI As Integer = 3

@@ -9,10 +9,6 @@ Namespace RefSystemDatum
             Public Shared Sub setExternalStrValue(indice As Integer, valore As String)
                 valori(indice) = valore
             End Sub
-
-            Public Shared Function getExternalStrValue(indice As Integer) As String
-                Return valori(indice)
-            End Function
         End Class
 
     End Class
