@@ -1,41 +1,53 @@
 Namespace LibrettoMisure
 
-    ' The normal equations of the least-squares fits (Frm_Calcolo7Parametri): Uda is the normal
-    ' matrix, Udl the known terms; CalcoloMatrice leaves the solution in Udl.
-    Public Class VarGlobal
+    ''' <summary>The normal system shared by the least-squares jobs: Uda·x = Udl.</summary>
+    Public Module VarGlobal
 
-        Public Shared Uda(,) As Double
-        Public Shared Udl() As Double
+        Public Uda(,) As Double
+        Public Udl() As Double
 
-        ' Gauss-Jordan elimination with partial pivoting on the first n unknowns.
-        Public Shared Sub CalcoloMatrice(ByVal n As Integer)
-            Dim a(,) As Double = CType(Uda.Clone(), Double(,))
-            For k As Integer = 0 To n - 1
-                Dim p As Integer = k
-                For r As Integer = k + 1 To n - 1
-                    If Math.Abs(a(r, k)) > Math.Abs(a(p, k)) Then p = r
+        ''' <summary>
+        ''' Solves the n×n system Uda·x = Udl by Gaussian elimination with partial pivoting; Udl
+        ''' receives x and Uda is overwritten. False (Udl unchanged) when the matrix is singular.
+        ''' </summary>
+        Public Function CalcoloMatrice(n As Integer) As Boolean
+            Dim a = CType(Uda.Clone(), Double(,)), b = CType(Udl.Clone(), Double())
+            Dim scala = 0.0
+            For i = 0 To n - 1
+                scala = Math.Max(scala, Math.Abs(a(i, i)))
+            Next
+            For k = 0 To n - 1
+                Dim p = k
+                For i = k + 1 To n - 1
+                    If Math.Abs(a(i, k)) > Math.Abs(a(p, k)) Then p = i
                 Next
+                If Math.Abs(a(p, k)) <= scala * 0.000000000001 Then Return False
                 If p <> k Then
-                    For c As Integer = 0 To n - 1
-                        Dim t As Double = a(k, c) : a(k, c) = a(p, c) : a(p, c) = t
+                    For j = 0 To n - 1
+                        Dim t = a(k, j) : a(k, j) = a(p, j) : a(p, j) = t
                     Next
-                    Dim tl As Double = Udl(k) : Udl(k) = Udl(p) : Udl(p) = tl
+                    Dim tb = b(k) : b(k) = b(p) : b(p) = tb
                 End If
-                For r As Integer = 0 To n - 1
-                    If r <> k Then
-                        Dim f As Double = a(r, k) / a(k, k)
-                        For c As Integer = k To n - 1
-                            a(r, c) -= f * a(k, c)
-                        Next
-                        Udl(r) -= f * Udl(k)
-                    End If
+                For i = k + 1 To n - 1
+                    Dim f = a(i, k) / a(k, k)
+                    For j = k To n - 1
+                        a(i, j) -= f * a(k, j)
+                    Next
+                    b(i) -= f * b(k)
                 Next
             Next
-            For k As Integer = 0 To n - 1
-                Udl(k) /= a(k, k)
+            For k = n - 1 To 0 Step -1
+                Dim s = b(k)
+                For j = k + 1 To n - 1
+                    s -= a(k, j) * b(j)
+                Next
+                b(k) = s / a(k, k)
             Next
-        End Sub
+            Uda = a
+            Array.Copy(b, Udl, n)
+            Return True
+        End Function
 
-    End Class
+    End Module
 
 End Namespace
