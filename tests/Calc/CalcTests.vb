@@ -1,0 +1,94 @@
+Imports Xunit
+Imports CubeDoc.Types
+Imports CubeOfficeAppCore
+
+Namespace CalcTests
+
+    Public Class CalcTests
+
+        Private Shared Function Triangola(x As Double(), y As Double(), nContorno As Integer, ByRef tx As Double(), ByRef ty As Double()) As Boolean
+            Dim z(x.Length - 1) As Double
+            Dim pq(nContorno) As Integer
+            For i = 1 To nContorno
+                pq(i) = i
+            Next
+            Dim tz() As Double = Nothing
+            Return New ClassTri().TriangolaPunti(x, y, z, pq, nContorno, Nothing, Nothing, tx, ty, tz, 0)
+        End Function
+
+        <Fact>
+        Public Sub SquareWithCentreGivesFourTrianglesAndDuplicateIsLogged()
+            Dim tx() As Double = Nothing, ty() As Double = Nothing
+            Dim t As New ClassTri
+            Dim x = {0.0, 0, 10, 10, 0, 5, 5}, y = {0.0, 0, 0, 10, 10, 5, 5}
+            Dim z(6) As Double, tz() As Double = Nothing
+            Assert.True(t.TriangolaPunti(x, y, z, {0, 1, 2, 3, 4}, 4, Nothing, Nothing, tx, ty, tz, 0))
+            Assert.Equal(12, tx.GetUpperBound(0))
+            Assert.False(t.ErroreTri)
+        End Sub
+
+        <Fact>
+        Public Sub TrianglesAreDelaunay()
+            Dim x = {0.0, 0, 10, 12, 1, 5, 3}, y = {0.0, 0, 0, 9, 11, 6, 2}
+            Dim tx() As Double = Nothing, ty() As Double = Nothing
+            Assert.True(Triangola(x, y, 4, tx, ty))
+            For f = 1 To tx.GetUpperBound(0) \ 3
+                Dim ax = tx(3 * f - 2), ay = ty(3 * f - 2), bx = tx(3 * f - 1), by = ty(3 * f - 1), cx = tx(3 * f), cy = ty(3 * f)
+                Dim d = 2 * (ax * (by - cy) + bx * (cy - ay) + cx * (ay - by))
+                Dim ux = ((ax * ax + ay * ay) * (by - cy) + (bx * bx + by * by) * (cy - ay) + (cx * cx + cy * cy) * (ay - by)) / d
+                Dim uy = ((ax * ax + ay * ay) * (cx - bx) + (bx * bx + by * by) * (ax - cx) + (cx * cx + cy * cy) * (bx - ax)) / d
+                Dim r = Math.Sqrt((ax - ux) ^ 2 + (ay - uy) ^ 2)
+                For i = 1 To 6
+                    Assert.True(Math.Sqrt((x(i) - ux) ^ 2 + (y(i) - uy) ^ 2) >= r - 0.000001)
+                Next
+            Next
+        End Sub
+
+        <Fact>
+        Public Sub ConcaveOutlineKeepsOnlyInsideTriangles()
+            ' an L: its area (75) is the sum of the triangles kept
+            Dim x = {0.0, 0, 10, 10, 5, 5, 0}, y = {0.0, 0, 0, 5, 5, 10, 10}
+            Dim tx() As Double = Nothing, ty() As Double = Nothing
+            Assert.True(Triangola(x, y, 6, tx, ty))
+            Dim area = 0.0
+            For f = 1 To tx.GetUpperBound(0) \ 3
+                area += Math.Abs((tx(3 * f - 1) - tx(3 * f - 2)) * (ty(3 * f) - ty(3 * f - 2)) - (ty(3 * f - 1) - ty(3 * f - 2)) * (tx(3 * f) - tx(3 * f - 2))) / 2
+            Next
+            Assert.Equal(75, area, 6)
+        End Sub
+
+        <Fact>
+        Public Sub BreakLineBecomesATriangleSide()
+            ' a diamond whose Delaunay diagonal is 2-4; the break line 1-3 forces the other one
+            Dim x = {0.0, 0, 5, 10, 5}, y = {0.0, 0, -1, 0, 1}, z(4) As Double
+            Dim tx() As Double = Nothing, ty() As Double = Nothing, tz() As Double = Nothing
+            Assert.True(New ClassTri().TriangolaPunti(x, y, z, {0, 1, 2, 3, 4, 1, 3}, 4, Nothing, {0, 2}, tx, ty, tz, 0))
+            Assert.Equal(6, tx.GetUpperBound(0))
+            For f = 1 To 2
+                Assert.Contains(0.0, {tx(3 * f - 2), tx(3 * f - 1), tx(3 * f)})
+                Assert.Contains(10.0, {tx(3 * f - 2), tx(3 * f - 1), tx(3 * f)})
+            Next
+        End Sub
+
+        Private Shared Function Quadrato(z As Double) As List(Of co3d())
+            Dim a As New co3d(0, 0, z), b As New co3d(10, 0, z), c As New co3d(10, 10, z), d As New co3d(0, 10, z)
+            Return New List(Of co3d()) From {New co3d() {a, b, c}, New co3d() {a, c, d}}
+        End Function
+
+        <Fact>
+        Public Sub VolumeOfAPrismAndOfTheOverlapOnly()
+            Dim sopra, sotto, area As Double
+            CalcDTM.VolumeTraSuperfici(Quadrato(0), Quadrato(5), sopra, sotto, area)
+            Assert.Equal(500, sopra, 6)
+            Assert.Equal(0, sotto, 6)
+            Assert.Equal(100, area, 6)
+            ' a face of one triangle, half the square, sloping from -1 to +1 across it
+            Dim inclinata As New List(Of co3d()) From {New co3d() {New co3d(0, 0, -1), New co3d(10, 0, 1), New co3d(10, 10, 1)}}
+            CalcDTM.VolumeTraSuperfici(Quadrato(0), inclinata, sopra, sotto, area)
+            Assert.Equal(50, area, 6)
+            Assert.Equal(sopra, sotto + 50 * (1.0 / 3), 6)
+        End Sub
+
+    End Class
+
+End Namespace
