@@ -89,6 +89,24 @@ Namespace CalcTests
             Assert.Equal(sopra, sotto + 50 * (1.0 / 3), 6)
         End Sub
 
+        <Fact>
+        Public Sub ContourOfAPlaneTinIsOneJoinedLine()
+            ' z = x over the square 0..10: level 2.5 is the line x = 2.5 across both triangles
+            Dim a As New co3d(0, 0, 0), b As New co3d(10, 0, 10), c As New co3d(10, 10, 10), d As New co3d(0, 10, 0)
+            Dim facce As New List(Of co3d()) From {New co3d() {a, b, c}, New co3d() {a, c, d}}
+            Dim linee = CalcCurve.CurveDiLivello(facce, 2.5)
+            Assert.Single(linee)
+            Assert.Equal(3, linee(0).Count)
+            Assert.All(linee(0), Sub(p) Assert.Equal(2.5, p.x, 9))
+            Assert.Equal(10, Math.Abs(linee(0)(0).y - linee(0)(2).y), 9)
+            ' a level through an inner vertex: one line through it, no piece twice
+            Dim e As New co3d(5, 5, 5)
+            Dim ventaglio As New List(Of co3d()) From {New co3d() {a, b, e}, New co3d() {b, c, e}, New co3d() {c, d, e}, New co3d() {d, a, e}}
+            linee = CalcCurve.CurveDiLivello(ventaglio, 5)
+            Assert.Single(linee)
+            Assert.Equal(3, linee(0).Count)
+        End Sub
+
     End Class
 
 End Namespace
