@@ -107,6 +107,21 @@ Namespace CalcTests
             Assert.Equal(3, linee(0).Count)
         End Sub
 
+        <Fact>
+        Public Sub HatchOfASquare()
+            Dim x = {0.0, 0, 10, 10, 0}, y = {0.0, 0, 0, 10, 10}
+            Dim h As New HatchData
+            Dim pg As New fillPolygon With {.angle_pattern = 90, .scale_pattern = 2}
+            pg.fill_polygon(1, x, y, 4, 0, h)
+            ' vertical lines x = 2, 4, 6, 8 from bottom to top
+            Assert.Equal(4, h.used)
+            Assert.Equal({2.0, 4, 6, 8}, h.lines.Select(Function(l) Math.Round(l.x1, 9)).OrderBy(Function(v) v).ToArray())
+            Assert.All(h.lines, Sub(l) Assert.Equal(10, Math.Abs(l.y2 - l.y1), 9))
+            ' the square grid pattern adds the crossing family
+            pg.fill_polygon(2, x, y, 4, 0, h)
+            Assert.Equal(8, h.used)
+        End Sub
+
     End Class
 
 End Namespace
