@@ -122,6 +122,55 @@ Namespace CalcTests
             Assert.Equal(8, h.used)
         End Sub
 
+        <Fact>
+        Public Sub ImageCropResizeAndRotate()
+            Dim bmp As New Bitmap(4, 4)
+            Using g = Graphics.FromImage(bmp)
+                g.Clear(Color.White)
+            End Using
+            bmp.SetPixel(2, 1, Color.Red)
+            Dim c As New CalcRaster
+            ' corners in any order
+            Assert.True(c.RitagliaImmagine(bmp, New Point(3, 3), New Point(1, 0), Color.Black))
+            Assert.Equal(New Size(2, 3), bmp.Size)
+            Assert.Equal(Color.Red.ToArgb(), bmp.GetPixel(1, 1).ToArgb())
+            Assert.False(c.RitagliaImmagine(bmp, New Point(1, 1), New Point(1, 2), Color.Black))
+            Assert.True(c.RidimensionaImmagine(bmp, 2, Color.Black))
+            Assert.Equal(New Size(4, 6), bmp.Size)
+            Dim ox, oy As Integer
+            Assert.True(c.RuotaImmagine(bmp, Math.PI / 2, Color.Black, ox, oy))
+            Assert.Equal(New Size(6, 4), bmp.Size)
+            Assert.Equal(0, ox)
+            Assert.Equal(4, oy)
+        End Sub
+
+        <Fact>
+        Public Sub PreviewRoundTripKeepsOnlyTheDrawnPart()
+            Dim bmp As New Bitmap(50, 40)
+            Using g = Graphics.FromImage(bmp)
+                g.Clear(Color.White)
+                g.FillRectangle(Brushes.Blue, 10, 10, 8, 5)
+            End Using
+            Dim s As String = Nothing
+            Dim c As New CalcRaster
+            Assert.True(c.StringPreview(bmp, Color.White, s))
+            Dim letta As Bitmap = Nothing
+            Assert.True(c.BitmapPreview(letta, s))
+            Assert.Equal(New Size(8, 5), letta.Size)
+            Assert.False(c.StringPreview(New Bitmap(3, 3), Color.FromArgb(0, 0, 0, 0), s))
+        End Sub
+
+        <Fact>
+        Public Sub GeoreferenceProposalFromTwoPairs()
+            ' map = image turned 90 degrees anticlockwise, doubled, shifted by (100, 200)
+            Dim rx = {0.0, 0, 1}, ry = {0.0, 0, 0}, ax = {0.0, 100, 100}, ay = {0.0, 200, 202}
+            Dim x = 0.0, y = 1.0
+            Assert.True(New CalcRaster().NuoveCoordinateProposte(x, y, rx, ry, ax, ay, 3, 0))
+            Assert.Equal(98, x, 9)
+            Assert.Equal(200, y, 9)
+            Assert.False(New CalcRaster().NuoveCoordinateProposte(x, y, rx, ry, ax, ay, 2, 0))
+        End Sub
+
     End Class
 
 End Namespace
