@@ -171,6 +171,20 @@ Namespace CalcTests
             Assert.False(New CalcRaster().NuoveCoordinateProposte(x, y, rx, ry, ax, ay, 2, 0))
         End Sub
 
+        <Fact>
+        Public Sub VectorisingGivesTheOutlineCornersOfEachDarkArea()
+            Dim bmp As New Bitmap(6, 4)
+            Using g = Graphics.FromImage(bmp)
+                g.Clear(Color.White)
+                g.FillRectangle(Brushes.Black, 1, 1, 2, 2)
+            End Using
+            bmp.SetPixel(5, 0, Color.Black)
+            Dim anelli = ras_vect.Contorni(ras_vect.Inchiostro(bmp), 0)
+            Assert.Equal(2, anelli.Count)
+            Dim blocco = anelli.First(Function(a) a.Contains(New Point(1, 1)))
+            Assert.Equal({New Point(1, 1), New Point(3, 1), New Point(3, 3), New Point(1, 3)}.OrderBy(Function(p) p.X * 10 + p.Y), blocco.OrderBy(Function(p) p.X * 10 + p.Y))
+        End Sub
+
     End Class
 
 End Namespace
