@@ -185,6 +185,28 @@ Namespace CalcTests
             Assert.Equal({New Point(1, 1), New Point(3, 1), New Point(3, 3), New Point(1, 3)}.OrderBy(Function(p) p.X * 10 + p.Y), blocco.OrderBy(Function(p) p.X * 10 + p.Y))
         End Sub
 
+        <Fact>
+        Public Sub CharacteristicPointsAtLineEndsAndCrossingsOnce()
+            var_global.createAndActivateDocument(New CubeDoc.CubeDocument.CreateCubeDocumentOptions With {.createLayer0 = True})
+            Dim ents = var_global.getActiveDocument().GetEntDisPianta()
+            For Each l In {New Double() {0, 0, 10, 10}, New Double() {0, 10, 10, 0}, New Double() {10, 10, 20, 10}}
+                Dim e = ents.AddNewEntityOfType_AutoUID(EntityTypeEnum.Linea)
+                e.SetVertexCount(2, False)
+                e.VertexCoords(1) = New co3d(l(0), l(1), 0)
+                e.VertexCoords(2) = New co3d(l(2), l(3), 4)
+                e.Sel = True
+            Next
+            Dim nome = "P0"
+            Call New PtiTopo().CreaPuntiCaratteristici(nome, 0, False, True, False, False, False, False, False, False, True, True)
+            Dim punti = var_global.getActiveDocument().GetPuntiTopo()
+            ' 5 distinct ends (10,10 is shared) plus the crossing at (5,5), with its height on the first line
+            Assert.Equal(6, punti.GetCount())
+            Assert.Equal("P1", punti.PointByIndex(1).Nome)
+            Dim incrocio = punti.PointByName("P6")
+            Assert.Equal(5, incrocio.Pos.x, 9)
+            Assert.Equal(2, incrocio.Pos.z, 9)
+        End Sub
+
     End Class
 
 End Namespace
