@@ -207,6 +207,23 @@ Namespace CalcTests
             Assert.Equal(2, incrocio.Pos.z, 9)
         End Sub
 
+        <Fact>
+        Public Sub FilletOfARightAngleIsTangentAtRadiusDistance()
+            var_global.createAndActivateDocument(New CubeDoc.CubeDocument.CreateCubeDocumentOptions With {.createLayer0 = True})
+            Dim e = var_global.getActiveDocument().GetEntDisPianta().AddNewEntityOfType_AutoUID(EntityTypeEnum.Polilinea)
+            e.SetVertexCount(3, False)
+            e.VertexCoords(1) = New co3d(0, 0, 0) : e.VertexCoords(2) = New co3d(10, 0, 0) : e.VertexCoords(3) = New co3d(10, 10, 0)
+            Call New cls_raccordi().RaccordoCircolarePlanim(1, 2, 2, 3)
+            Assert.Equal(5, e.Num)
+            Assert.Equal(8, e.VertexCoords(2).x, 9) : Assert.Equal(0, e.VertexCoords(2).y, 9)
+            Assert.Equal(8 + Math.Sqrt(2), e.VertexCoords(3).x, 9)
+            Assert.Equal(10, e.VertexCoords(4).x, 9) : Assert.Equal(2, e.VertexCoords(4).y, 9)
+            ' the undo record puts the corner back
+            Call New undo().annulla_azione()
+            Assert.Equal(3, e.Num)
+            Assert.Equal(10, e.VertexCoords(2).x, 9)
+        End Sub
+
     End Class
 
 End Namespace
