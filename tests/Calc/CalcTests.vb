@@ -224,6 +224,17 @@ Namespace CalcTests
             Assert.Equal(10, e.VertexCoords(2).x, 9)
         End Sub
 
+        <Fact>
+        Public Sub ProfileOverAPlaneTin()
+            Dim a As New co3d(0, 0, 0), b As New co3d(10, 0, 10), c As New co3d(10, 10, 10), d As New co3d(0, 10, 0)
+            Dim facce As New List(Of co3d()) From {New co3d() {a, b, c}, New co3d() {a, c, d}}
+            Dim asse As New List(Of co3d) From {New co3d(0, 5, 0), New co3d(10, 5, 0), New co3d(10, 20, 0)}
+            Dim p = CalcProfilo.Profilo(asse, facce, True)
+            ' the start, the diagonal at (5,5), the corner once, the last corner of the faces; beyond them no height
+            Assert.Equal({0.0F, 5, 10, 15}, p.Select(Function(v) v.X).ToArray())
+            Assert.Equal({0.0F, 5, 10, 10}, p.Select(Function(v) v.Y).ToArray())
+        End Sub
+
     End Class
 
 End Namespace
