@@ -235,6 +235,33 @@ Namespace CalcTests
             Assert.Equal({0.0F, 5, 10, 10}, p.Select(Function(v) v.Y).ToArray())
         End Sub
 
+        <Fact>
+        Public Sub OutlineFromItsPointsAndItsTinRebuiltWhenAPointMoves()
+            var_global.createAndActivateDocument(New CubeDoc.CubeDocument.CreateCubeDocumentOptions With {.createLayer0 = True})
+            Dim doc = var_global.getActiveDocument()
+            For Each p In {New Double() {0, 0, 1}, New Double() {10, 0, 1}, New Double() {10, 10, 1}, New Double() {0, 10, 1}, New Double() {4, 5, 9}}
+                doc.GetPuntiTopo().AddNewPointWithUniqueName("P1", False).AddFixedCoords(False, New co3d(p(0), p(1), p(2)))
+            Next
+            Dim c = doc.GetContorni().AddNewContorno_AutoUID()
+            c.StriPunti = "P1|P2|P3|P4|"
+            CalcDTM.ElaboraContorno(1)
+            Assert.False(CalcDTM.ContornoChiuso(1))
+            c.StriPunti &= "P1|"
+            CalcDTM.ElaboraContorno(1)
+            Assert.True(CalcDTM.ContornoChiuso(1))
+            Assert.Equal(5, c.NumV)
+            Assert.Equal(100, c.SupCensEsposta, 9)
+            Assert.Equal(40, c.Perimetro, 9)
+            CalcDTM.TriangolaPuntiInContorno(1, Nothing)
+            Dim facce = Function() Enumerable.Range(1, doc.GetEntDisPianta().GetCount()).Select(Function(i) doc.GetEntDisPianta().EntDisPiantaByIndex(i)).Where(Function(e) Not e.IsDeleted()).ToList()
+            Assert.Equal(4, facce().Count)
+            ' the inner point moves: the outline's TIN follows it
+            doc.GetPuntiTopo().PointByName("P5").AddFixedCoords(False, New co3d(6, 5, 3))
+            CalcDTM.ElaboraContornoForTINOnly(1)
+            Assert.Equal(4, facce().Count)
+            Assert.Contains(facce(), Function(e) e.VertexCoords.Skip(1).Any(Function(v) v.x = 6 AndAlso v.z = 3))
+        End Sub
+
     End Class
 
 End Namespace
