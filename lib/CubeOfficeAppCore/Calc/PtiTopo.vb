@@ -49,12 +49,9 @@ Namespace CubeOfficeAppCore
             simboli.LoadSimboli()
         End Sub
 
-        ''' <summary>Symbol n of the library to point idx (its outline for the custom symbols).</summary>
+        ''' <summary>Symbol n of the library to point idx.</summary>
         Public Sub AttribuisciSimboloPunto(ByVal idx As Integer, ByVal n As Short)
-            Dim p = Punti().PointByIndex(idx)
-            p.Simbolo = n
-            Dim v = simboli.Simbolo(n)
-            If v IsNot Nothing Then p.VertSimb = CType(v.Clone(), PointF())
+            Punti().PointByIndex(idx).Simbolo = n
         End Sub
 
         ''' <summary>A block file chosen by the user added to the resources of the selected points.</summary>
@@ -180,47 +177,6 @@ Namespace CubeOfficeAppCore
             Next
             var_global.MemUndo.Close()
         End Sub
-
-    End Class
-
-    ''' <summary>
-    ''' The point symbol library, the text file simboli.sim in the data folder (its language's copy when
-    ''' there is one). Each symbol starts with a line "[n]name"; each following line "x1 y1 x2 y2" is one
-    ''' segment, in units of the symbol size. The outline is kept as CubePuntoTopo.VertSimb wants it:
-    ''' slot 0 unused, then the segment ends in pairs.
-    ''' </summary>
-    Public Class DrawSimbManager
-
-        Private Shared tabella As New Dictionary(Of Short, PointF())
-
-        Public Sub LoadSimboli()
-            tabella.Clear()
-            Dim file = var_globalGPS.GetLocalizedFile(IO.Path.Combine(var_globalGPS.InternalGetDataFolder(), "simboli.sim"))
-            If Not IO.File.Exists(file) Then Return
-            Dim n As Short = -1
-            Dim vert As New List(Of PointF)
-            For Each riga In IO.File.ReadAllLines(file).Concat({"[-1]"})
-                riga = riga.Trim()
-                If riga.StartsWith("[") AndAlso riga.Contains("]") Then
-                    If n >= 0 Then tabella(n) = vert.ToArray()
-                    n = CShort(Val(riga.Substring(1, riga.IndexOf("]") - 1)))
-                    vert = New List(Of PointF) From {PointF.Empty}
-                ElseIf n >= 0 Then
-                    Dim c = riga.Split({" "c, ControlChars.Tab}, StringSplitOptions.RemoveEmptyEntries)
-                    If c.Length = 4 Then
-                        vert.Add(New PointF(CSng(Val(c(0))), CSng(Val(c(1)))))
-                        vert.Add(New PointF(CSng(Val(c(2))), CSng(Val(c(3)))))
-                    End If
-                End If
-            Next
-        End Sub
-
-        ''' <summary>The outline of symbol n, Nothing when the library has none.</summary>
-        Public Function Simbolo(ByVal n As Short) As PointF()
-            Dim v As PointF() = Nothing
-            tabella.TryGetValue(n, v)
-            Return v
-        End Function
 
     End Class
 

@@ -131,7 +131,7 @@ Namespace CubeOfficeAppCore
                 Dim n As co3d
                 doc.GetRefSys().ConvertGPSLLHToGrid(g, n)
                 vecchi.Add(pt.Pos) : nuovi.Add(n)
-                pt.Pos = n
+                pt.AddFixedCoords(False, n)
             Next
             If vecchi.Count > 0 Then
                 Dim rx = {0.0}.Concat(vecchi.Select(Function(v) v.x)).ToArray(), ry = {0.0}.Concat(vecchi.Select(Function(v) v.y)).ToArray()
