@@ -494,7 +494,7 @@ Partial Public Class rito
             ' Contours with an empty name or marked deleted are skipped, but the original index i
             ' is still passed, so positions stay aligned with the collection.
             If (Con.Nome <> "") And (Not Con.IsDeleted()) Then
-                ElaboraContorno(i)
+                CalcDTM.ElaboraContorno(i)
             End If
         Next
 

@@ -323,7 +323,7 @@ Partial Public Class rito
                 Select Case CmdIS.VarCmdP
                     Case MsgLoaderImp.GetMsg(1298)
                         Dim framOpCalc As New frm_OpCalc
-                        If OpzioniDiCalcolo.OpzioniDiCalcolo(framOpCalc, 11, _
+                        If CubeOfficeAppCore.OpzioniDiCalcolo.OpzioniDiCalcolo(framOpCalc, 11, _
                             MsgLoaderImp.GetMsg(2470) _
                             , MsgLoaderImp.GetMsg(2471), ctd, Nothing) Then
                             Cursor.Current = Cursors.WaitCursor

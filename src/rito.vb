@@ -226,7 +226,6 @@ Partial Public Class rito
     Public StazCeleClick As Short
 
 
-    Public fGPS_Ric As CalcGPS
 
 #End Region
 

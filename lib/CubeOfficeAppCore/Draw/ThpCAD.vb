@@ -245,15 +245,4 @@ Namespace CubeOfficeAppCore
         End Function
     End Module
 
-    ''' <summary>Line through two points written as x = m*y + k (reale False for a horizontal line).</summary>
-    Public Class EqRetta
-        Public Shared Sub EquazioneRetta(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double,
-                                         ByRef m As Double, ByRef k As Double, ByRef reale As Boolean)
-            reale = (y2 <> y1)
-            If Not reale Then Return
-            m = (x2 - x1) / (y2 - y1)
-            k = x1 - m * y1
-        End Sub
-    End Class
-
 End Namespace
