@@ -44,7 +44,7 @@ Namespace Draw
         End Sub
 
         <Fact>
-        Public Sub AzimuthIsClockwiseFromNorthAndDirectionCounterClockwiseFromEast()
+        Public Sub AzimuthIsClockwiseFromNorthAndDirectionClockwiseFromEast()
             Dim az As Double
             ThpCAD.Azimut(1, 0, az)
             Assert.Equal(Math.PI / 2, az, 9)
@@ -52,7 +52,10 @@ Namespace Draw
             Assert.Equal(3 * Math.PI / 2, az, 9)
             ThpCAD.Azimut(0, 1, az)
             ThpCAD.AzimutToDirez(az)
-            Assert.Equal(Math.PI / 2, az, 9)
+            Assert.Equal(3 * Math.PI / 2, az, 9)
+            ThpCAD.Azimut(1, -1, az)
+            ThpCAD.AzimutToDirez(az)
+            Assert.Equal(Math.PI / 4, az, 9)
         End Sub
 
         <Fact>

@@ -453,23 +453,29 @@ Namespace CubeOfficeAppCore
             DisegnaArcoMondo(g, Punto(cx, cy, p1z), r, 0, 2 * PI)
         End Sub
 
-        ''' <summary>Arc preview: mode 0 centre P1 from P2 to the direction of P (counter-clockwise), else through P1, P2 and P.</summary>
+        ''' <summary>
+        ''' Arc preview on the circle through P1, P2 and P, clockwise as arcs are stored: mode 0 from P1 to P (the three-point
+        ''' arc of Cmd_arc3p), else from P1 to P2 on the side of P.
+        ''' </summary>
         Public Sub DisegnaArco3D(ByVal g As ExtendedGraphics, ByVal px As Double, ByVal py As Double, ByVal pz As Double,
                                  ByVal p1x As Double, ByVal p1y As Double, ByVal p1z As Double,
                                  ByVal p2x As Double, ByVal p2y As Double, ByVal p2z As Double, ByVal modo As Short)
-            Dim cx, cy, r, aIni, aFin, aMed As Double
+            Dim cx, cy, r As Double
+            If Not New ThpCAD().CerchioPer3Pti(p1x, p1y, p2x, p2y, px, py, cx, cy, r) Then Return
+            Dim dirOrario = Function(x As Double, y As Double) -Atan2(y - cy, x - cx)
+            Dim giro = Function(a As Double) a - 2 * PI * Floor(a / (2 * PI))
+            Dim aIni As Double = dirOrario(p1x, p1y)
+            Dim sweep As Double
             If modo = 0 Then
-                cx = p1x : cy = p1y : r = Sqrt((p2x - p1x) ^ 2 + (p2y - p1y) ^ 2)
-                aIni = Atan2(p2y - cy, p2x - cx) : aFin = Atan2(py - cy, px - cx)
-                If aFin < aIni Then aFin += 2 * PI
+                sweep = giro(dirOrario(px, py) - aIni)
             Else
-                If Not New ThpCAD().CerchioPer3Pti(p1x, p1y, p2x, p2y, px, py, cx, cy, r) Then Return
-                aIni = Atan2(p1y - cy, p1x - cx) : aMed = Atan2(p2y - cy, p2x - cx) : aFin = Atan2(py - cy, px - cx)
-                While aMed < aIni : aMed += 2 * PI : End While
-                While aFin < aIni : aFin += 2 * PI : End While
-                If aMed > aFin Then aFin -= 2 * PI
+                sweep = giro(dirOrario(p2x, p2y) - aIni)
+                If giro(dirOrario(px, py) - aIni) > sweep Then
+                    aIni = dirOrario(p2x, p2y)
+                    sweep = 2 * PI - sweep
+                End If
             End If
-            DisegnaArcoMondo(g, Punto(cx, cy, p1z), r, -aIni, -(aFin - aIni))
+            DisegnaArcoMondo(g, Punto(cx, cy, p1z), r, aIni, sweep)
         End Sub
 
         Private Sub DisegnaArcoMondo(ByVal g As ExtendedGraphics, ByVal c As co3d, ByVal r As Double, ByVal a0 As Double, ByVal sweep As Double)

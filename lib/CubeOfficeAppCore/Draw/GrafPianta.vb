@@ -292,11 +292,11 @@ Namespace CubeOfficeAppCore
             Dim az As Double
             ThpCAD.Azimut(b.x - a.x, b.y - a.y, az)
             ThpCAD.AzimutToDirez(az)
-            If az > PI / 2 AndAlso az <= 3 * PI / 2 Then az -= PI
+            If az > PI / 2 AndAlso az < 3 * PI / 2 Then az -= PI
             Dim r = R2S
             Using f As New Font("Arial", Math.Max(dimFont, 6))
                 g.TranslateTransform(r.RealToScreenX((a.x + b.x) / 2), r.RealToScreenY((a.y + b.y) / 2))
-                g.RotateTransform(CSng(-az * 180 / PI))
+                g.RotateTransform(CSng(az * 180 / PI))
                 g.DrawString(AppSharedCS.NumFormat.MyOutFormat(Sqrt((b.x - a.x) ^ 2 + (b.y - a.y) ^ 2), var_global.dec_mis, 0), f, Brushes.Red, 0, -f.Height)
                 g.ResetTransform()
             End Using

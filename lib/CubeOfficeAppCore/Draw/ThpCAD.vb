@@ -17,9 +17,12 @@ Namespace CubeOfficeAppCore
             If az < 0 Then az += 2 * PI
         End Sub
 
-        ''' <summary>Azimuth (clockwise from +Y) to direction (counter-clockwise from +X), in [0, 2PI).</summary>
+        ''' <summary>
+        ''' Azimuth (clockwise from +Y) to direction: clockwise from +X, in [0, 2PI), the angle the renderers give arcs
+        ''' (x = r cos a, y = -r sin a) and RotateTransform gives texts.
+        ''' </summary>
         Public Shared Sub AzimutToDirez(ByRef az As Double)
-            az = PI / 2 - az
+            az = az - PI / 2
             While az < 0
                 az += 2 * PI
             End While
