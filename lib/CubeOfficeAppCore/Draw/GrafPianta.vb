@@ -467,9 +467,11 @@ Namespace CubeOfficeAppCore
 
         ''' <summary>
         ''' Builds the reference grid (var_global.Parametratura, ParamMin/Max, ParamPasso, ParamDmCroce, ParamLayer) as drawing
-        ''' entities: crosses at the nodes (modes 1, 2, 5; border only in 3), coordinates as texts when ParamScriveSuParametri
-        ''' (every node in 1, the border in 2 to 5), the frame in 4 and 5. The first entity is named "parametratura" and
-        ''' NumeroElementiParametratura counts the block, so rito.CancellaParametratura removes it. Then redraws.
+        ''' entities in blocks of four, each block's first entity named "parametratura" so that rito.CancellaParametratura
+        ''' removes NumeroElementiParametratura (4) entities from it: a node is its cross and its two coordinates (empty
+        ''' texts where the mode writes none; written only with ParamScriveSuParametri), the frame is its four sides.
+        ''' Modes (as DisParametratura documents them): 1 every node labelled, 2 labels on the border only, 3 crosses and
+        ''' labels on the border only, 4 as 3 with the frame, 5 as 2 with the frame. Then redraws.
         ''' </summary>
         Public Shared Sub DisegnaParametratura_1()
             If var_global.ParamMinX >= var_global.ParamMaxX OrElse var_global.ParamMinY >= var_global.ParamMaxY OrElse
@@ -477,53 +479,52 @@ Namespace CubeOfficeAppCore
             Dim ents As CubeEntDisPianta = Documento().GetEntDisPianta()
             Dim modo As Integer = var_global.Parametratura
             Dim mezza As Double = var_global.ParamDmCroce / 2
-            Dim n As Integer = 0
-            Dim linea = Sub(x1 As Double, y1 As Double, x2 As Double, y2 As Double)
-                            Dim e As Disegno = ents.AddNewEntityOfType_AutoUID(EntityTypeEnum.LINE)
+            Dim nel As Integer = 0
+            Dim nuova = Function(tipo As EntityTypeEnum) As Disegno
+                            Dim e As Disegno = ents.AddNewEntityOfType_AutoUID(tipo)
                             e.SetVertexCount(2, False)
+                            e.Layer = var_global.ParamLayer : e.Colore = -1
+                            If nel Mod 4 = 0 Then e.StriNomi = "parametratura"
+                            nel += 1
+                            Return e
+                        End Function
+            Dim linea = Sub(x1 As Double, y1 As Double, x2 As Double, y2 As Double)
+                            Dim e As Disegno = nuova(EntityTypeEnum.LINE)
                             e.SetVertexX(1, x1) : e.SetVertexY(1, y1) : e.SetVertexZ(1, 0)
                             e.SetVertexX(2, x2) : e.SetVertexY(2, y2) : e.SetVertexZ(2, 0)
-                            e.Layer = var_global.ParamLayer : e.Colore = -1 : e.TipoLin = -1 : e.Spessore = -1
-                            If n = 0 Then e.StriNomi = "parametratura"
-                            n += 1
                         End Sub
             Dim testo = Sub(x As Double, y As Double, s As String, ang As Double)
-                            Dim e As Disegno = ents.AddNewEntityOfType_AutoUID(EntityTypeEnum.TEXT)
-                            e.SetVertexCount(2, True)
+                            Dim e As Disegno = nuova(EntityTypeEnum.TEXT)
                             e.SetVertexX(1, x) : e.SetVertexY(1, y) : e.SetVertexZ(1, 0)
                             e.SetVertexX(2, var_global.ParamDmFont / 1000) : e.SetVertexY(2, ang) : e.SetVertexZ(2, 0)
-                            e.Layer = var_global.ParamLayer : e.Colore = -1 : e.TipoLin = 0 : e.Spessore = 0
-                            e.StriNomi = var_global.ParamNomeFont
+                            e.TipoLin = 0 : e.Spessore = 0
+                            If e.StriNomi = "" Then e.StriNomi = var_global.ParamNomeFont
                             e.Stri = s
-                            If n = 0 Then e.StriNomi = "parametratura"
-                            n += 1
                         End Sub
             Dim x0 As Double = Ceiling(var_global.ParamMinX / var_global.ParamPassoX) * var_global.ParamPassoX
             Dim y0 As Double = Ceiling(var_global.ParamMinY / var_global.ParamPassoY) * var_global.ParamPassoY
             Dim nx As Integer = CInt(Floor((var_global.ParamMaxX - x0) / var_global.ParamPassoX + 0.000001))
             Dim ny As Integer = CInt(Floor((var_global.ParamMaxY - y0) / var_global.ParamPassoY + 0.000001))
+            Dim dec As Integer = var_global.dec_coord
+            For ix As Integer = 0 To nx
+                For iy As Integer = 0 To ny
+                    Dim x As Double = x0 + ix * var_global.ParamPassoX, y As Double = y0 + iy * var_global.ParamPassoY
+                    Dim bordo As Boolean = ix = 0 OrElse iy = 0 OrElse ix = nx OrElse iy = ny
+                    If (modo = 3 OrElse modo = 4) AndAlso Not bordo Then Continue For
+                    Dim scrive As Boolean = var_global.ParamScriveSuParametri AndAlso (modo = 1 OrElse bordo)
+                    linea(x - mezza, y, x + mezza, y)
+                    linea(x, y - mezza, x, y + mezza)
+                    testo(x + mezza, y + mezza, If(scrive, AppSharedCS.NumFormat.MyOutFormat(y, dec, 0), ""), 0)
+                    testo(x - mezza, y + mezza, If(scrive, AppSharedCS.NumFormat.MyOutFormat(x, dec, 0), ""), -PI / 2)
+                Next
+            Next
             If modo = 4 OrElse modo = 5 Then
                 linea(var_global.ParamMinX, var_global.ParamMinY, var_global.ParamMaxX, var_global.ParamMinY)
                 linea(var_global.ParamMaxX, var_global.ParamMinY, var_global.ParamMaxX, var_global.ParamMaxY)
                 linea(var_global.ParamMaxX, var_global.ParamMaxY, var_global.ParamMinX, var_global.ParamMaxY)
                 linea(var_global.ParamMinX, var_global.ParamMaxY, var_global.ParamMinX, var_global.ParamMinY)
             End If
-            For ix As Integer = 0 To nx
-                For iy As Integer = 0 To ny
-                    Dim x As Double = x0 + ix * var_global.ParamPassoX, y As Double = y0 + iy * var_global.ParamPassoY
-                    Dim bordo As Boolean = ix = 0 OrElse iy = 0 OrElse ix = nx OrElse iy = ny
-                    If modo = 1 OrElse modo = 2 OrElse modo = 5 OrElse (modo = 3 AndAlso bordo) Then
-                        linea(x - mezza, y, x + mezza, y)
-                        linea(x, y - mezza, x, y + mezza)
-                    End If
-                    If var_global.ParamScriveSuParametri AndAlso (modo = 1 OrElse bordo) Then
-                        Dim dec As Integer = var_global.dec_coord
-                        testo(x + mezza, y + mezza, AppSharedCS.NumFormat.MyOutFormat(y, dec, 0), 0)
-                        testo(x - mezza, y + mezza, AppSharedCS.NumFormat.MyOutFormat(x, dec, 0), -PI / 2)
-                    End If
-                Next
-            Next
-            var_global.NumeroElementiParametratura = n
+            var_global.NumeroElementiParametratura = 4
             AppReferences.RitoIntf.DoRigeneraGrafica(False)
         End Sub
 
