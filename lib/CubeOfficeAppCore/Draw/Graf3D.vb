@@ -181,7 +181,7 @@ Namespace CubeOfficeAppCore
             Next
         End Sub
 
-        ''' <summary>Contours on visible layers: sides in their ColTl styles, selected ones filled and outlined with penSel.</summary>
+        ''' <summary>Contours on visible layers: sides in their ColTl styles on their layer's colour, selected ones filled and outlined with penSel.</summary>
         Public Sub DisegnaContorni(ByVal g As ExtendedGraphics, ByVal brushEtic As Brush, ByVal brushSel As Brush, ByVal pen As Pen, ByVal penSel As Pen)
             Dim doc As CubeDocument = Documento()
             Dim cs As CubeContorni = doc.GetContorni()
@@ -193,7 +193,9 @@ Namespace CubeOfficeAppCore
                     pts(v - 1) = Proietta(c.vertex(v))
                 Next
                 If c.sel Then g.FillPolygon(brushSel, pts)
-                DisegnaContorno(g, c, pen, pts)
+                Using p As New Pen(Colore(doc.GetLayers().LayerByIndex(c.layer).Colore), pen.Width)
+                    DisegnaContorno(g, c, p, pts)
+                End Using
                 If c.sel Then g.DrawLines(penSel, pts)
                 If Not String.IsNullOrEmpty(c.Nome) Then
                     Using f As New Font("Arial", 8)

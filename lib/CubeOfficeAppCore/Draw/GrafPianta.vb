@@ -193,8 +193,8 @@ Namespace CubeOfficeAppCore
         End Function
 
         ''' <summary>
-        ''' Draws the contours on visible layers: sides in their ColTl styles with pen, selected ones filled with brushSel
-        ''' and outlined with penSel; the name at the centre with brushEtic.
+        ''' Draws the contours on visible layers: sides in their ColTl styles on their layer's colour (pen gives the width),
+        ''' selected ones filled with brushSel and outlined with penSel; the name at the centre with brushEtic.
         ''' </summary>
         Public Shared Sub DisegnaContorni(ByVal g As ExtendedGraphics, ByVal brushEtic As Brush, ByVal brushSel As Brush, ByVal pen As Pen, ByVal penSel As Pen)
             Dim doc As CubeDocument = Documento()
@@ -205,7 +205,9 @@ Namespace CubeOfficeAppCore
                 If c.IsDeleted OrElse c.NumV < 2 OrElse Not doc.GetLayers().IsLayerVisible(c.layer) Then Continue For
                 Dim pts As PointF() = PoligonoContorno(c, r)
                 If c.sel Then g.FillPolygon(brushSel, pts)
-                DisegnaContorno(g, c, pen, r)
+                Using p As New Pen(Colore(doc.GetLayers().LayerByIndex(c.layer).Colore), pen.Width)
+                    DisegnaContorno(g, c, p, r)
+                End Using
                 If c.sel Then g.DrawLines(penSel, pts)
                 If Not String.IsNullOrEmpty(c.Nome) Then
                     Dim cx As Single = pts.Average(Function(p) p.X), cy As Single = pts.Average(Function(p) p.Y)
