@@ -163,9 +163,7 @@ Namespace CubeOfficeAppCore
         ''' <summary>The label of a survey point, its placeholders filled in.</summary>
         Friend Function TestoEtichetta(ByVal pt As CubePuntoTopo, ByVal nomeLayer As String) As String
             Dim fmt = Function(v As Double, dec As Integer) AppSharedCS.NumFormat.MyOutFormat(v, dec, 0)
-            Dim s As String = If(pt.Etichetta, "")
-            If s = "" Then s = "[nome]"
-            Return s.Replace("[nome]", pt.Nome).Replace("[descrizione]", pt.Descrizione).Replace("[codice]", pt.Code).
+            Return If(pt.Etichetta, "").Replace("[nome]", pt.Nome).Replace("[descrizione]", pt.Descrizione).Replace("[codice]", pt.Code).
                 Replace("[coordx]", fmt(pt.Pos.x, var_global.dec_coordScreen)).Replace("[coordy]", fmt(pt.Pos.y, var_global.dec_coordScreen)).
                 Replace("[quota]", fmt(pt.Pos.z, var_global.dec_quotaScreen)).Replace("[layer]", nomeLayer).
                 Replace("[sqmx]", fmt(pt.sqmE, var_global.dec_scarti)).Replace("[sqmy]", fmt(pt.sqmN, var_global.dec_scarti)).
