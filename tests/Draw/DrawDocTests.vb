@@ -36,5 +36,23 @@ Namespace Draw
             Assert.Equal(8.0, h.getLine(4).y1, 9)
         End Sub
 
+        <Fact>
+        Public Sub FilletReplacesTheCornerOnlyWhenTheRadiusFits()
+            var_global.createAndActivateDocument(New CubeDoc.CubeDocument.CreateCubeDocumentOptions())
+            Dim pl As Disegno = var_global.getActiveDocument().GetEntDisPianta().AddNewEntityOfType_AutoUID(EntityTypeEnum.POLIGONO)
+            pl.SetVertexCount(3)
+            pl.SetVertexCoords(1, 0, 10, 0)
+            pl.SetVertexCoords(2, 0, 0, 0)
+            pl.SetVertexCoords(3, 10, 0, 0)
+            Dim racc As New cls_raccordi
+            Assert.False(racc.RaccordoCircolarePlanim(1, 2, 50, 3))
+            Assert.Equal(3, pl.Num)
+            Assert.True(racc.RaccordoCircolarePlanim(1, 2, 2, 3))
+            Assert.Equal(5, pl.Num)
+            Assert.Equal(2.0, pl.VertexCoords(2).y, 9)
+            Assert.Equal(2 - Math.Sqrt(2), pl.VertexCoords(3).x, 9)
+            Assert.Equal(2.0, pl.VertexCoords(4).x, 9)
+        End Sub
+
     End Class
 End Namespace
