@@ -262,25 +262,29 @@ Namespace CubeOfficeAppCore
             End Using
         End Sub
 
+        ''' <summary>Text as the full redraw places it: top-left corner 1.2 text heights above the anchor, turned by its angle.</summary>
         Private Shared Sub DisegnaTesto(ByVal g As ExtendedGraphics, ByVal ED As Disegno, ByVal brush As Brush, ByVal backColor As Color, ByVal r As CalcR2S2D)
-            Dim size As Single, ang As Double
+            Dim size As Single, ang As Double, opaco As Boolean
             If TypeOf CObj(ED) Is TextEntity Then
                 Dim t As TextEntity = CType(CObj(ED), TextEntity)
                 size = t.getFontSizePossiblyScaled(var_global.CharFact, r.FattScreen)
                 ang = t.getRotation()
+                opaco = Not t.getIsTransparent()
             Else
                 size = CSng(ED.VertexCoords(2).x * var_global.CharFact * r.FattScreen)
                 ang = ED.VertexCoords(2).y
             End If
             If size <= 0.8 OrElse size >= 3000 OrElse String.IsNullOrEmpty(ED.Stri) Then Return
             Using f As New Font(CStr(If(String.IsNullOrEmpty(ED.StriNomi), "Arial", ED.StriNomi)), size)
-                Dim p As PointF = Scr(r, ED.VertexCoords(1))
-                Dim dim_ As SizeF = g.MeasureString(ED.Stri, f)
-                g.TranslateTransform(p.X, p.Y - dim_.Height)
+                Dim su As Double = size / r.FattScreen * 1.2
+                g.TranslateTransform(r.RealToScreenX(ED.VertexCoords(1).x + su * Sin(ang)), r.RealToScreenY(ED.VertexCoords(1).y + su * Cos(ang)))
                 g.RotateTransform(CSng(ang * 180 / PI))
-                Using sfondo As New SolidBrush(backColor)
-                    g.FillRectangle(sfondo, 0, 0, dim_.Width, dim_.Height)
-                End Using
+                If opaco Then
+                    Dim dim_ As SizeF = g.MeasureString(ED.Stri, f)
+                    Using sfondo As New SolidBrush(backColor)
+                        g.FillRectangle(sfondo, 0, 0, dim_.Width, dim_.Height)
+                    End Using
+                End If
                 g.DrawString(ED.Stri, f, brush, 0, 0)
                 g.ResetTransform()
             End Using
