@@ -18,6 +18,22 @@ Namespace CubeOfficeAppCore
 
         Friend Const PassiCerchio As Integer = 64
 
+        ''' <summary>Draws a screen polyline; segments reaching past the range GDI+ takes are clipped to it.</summary>
+        Friend Sub DisegnaSpezzata(ByVal g As ExtendedGraphics, ByVal pen As Pen, ByVal pts As PointF())
+            Dim lim As Single = ThpCAD.ScreenLimit
+            If pts.All(Function(p) Math.Abs(p.X) < lim AndAlso Math.Abs(p.Y) < lim) Then
+                g.DrawLines(pen, pts)
+                Return
+            End If
+            Dim cl As New CubeNativeUtils.Clipper2D
+            cl.SetClipBounds(-lim, -lim, lim, lim)
+            For i As Integer = 1 To pts.Length - 1
+                Dim x1 As Single = pts(i - 1).X, y1 As Single = pts(i - 1).Y, x2 As Single = pts(i).X, y2 As Single = pts(i).Y
+                If Single.IsNaN(x1 + y1 + x2 + y2) Then Continue For
+                If cl.ClipLine(x1, y1, x2, y2) Then g.DrawLine(pen, x1, y1, x2, y2)
+            Next
+        End Sub
+
         Friend Function Colore(ByVal indice As Integer) As Color
             Return AppShared.GlobalColorTable.GlobalColorTable.ColorTable(indice)
         End Function

@@ -30,9 +30,10 @@ Namespace CubeOfficeAppCore
             s2 = Sin(angVert * PI / 200) : c2 = Cos(angVert * PI / 200)
         End Sub
 
-        ''' <summary>Screen point of a point given relative to the view origin.</summary>
+        ''' <summary>Screen point of a point given relative to the view origin (NaN behind the eye).</summary>
         Public Function ProiettaRel(ByVal x As Double, ByVal y As Double, ByVal z As Double) As PointF
             Dim den As Double = y * c1 * s2 - x * s1 * s2 - z * c2 + dpv * 2
+            If den <= 0 Then Return New PointF(Single.NaN, Single.NaN)
             Dim x2 As Double = dpv * (y * s1 + x * c1) / den
             Dim y2 As Double = dpv * (y * c1 * c2 - x * s1 * c2 + z * s2) / den
             Return New PointF(CSng((x2 - minX) * fatt), CSng(finY - (y2 - minY) * fatt))
@@ -54,7 +55,7 @@ Namespace CubeOfficeAppCore
                         g.FillRectangle(b, p.X - 1, p.Y - 1, 3, 3)
                     End Using
                 ElseIf pl.Length > 1 Then
-                    g.DrawLines(pen, pl.Select(Function(p) Proietta(p)).ToArray())
+                    DisegnaSpezzata(g, pen, pl.Select(Function(p) Proietta(p)).ToArray())
                 End If
             Next
         End Sub
@@ -81,10 +82,10 @@ Namespace CubeOfficeAppCore
             Dim x1 As Double = Ceiling((gMaxX + ox) / passo) * passo - ox, y1 As Double = Ceiling((gMaxY + oy) / passo) * passo - oy
             Using p As New Pen(If(passata = 0, Color.LightGray, Color.Gray))
                 For x As Double = x0 To x1 + passo / 2 Step passo
-                    g.DrawLine(p, ProiettaRel(x, y0, gMinZ), ProiettaRel(x, y1, gMinZ))
+                    DisegnaSpezzata(g, p, {ProiettaRel(x, y0, gMinZ), ProiettaRel(x, y1, gMinZ)})
                 Next
                 For y As Double = y0 To y1 + passo / 2 Step passo
-                    g.DrawLine(p, ProiettaRel(x0, y, gMinZ), ProiettaRel(x1, y, gMinZ))
+                    DisegnaSpezzata(g, p, {ProiettaRel(x0, y, gMinZ), ProiettaRel(x1, y, gMinZ)})
                 Next
             End Using
         End Sub

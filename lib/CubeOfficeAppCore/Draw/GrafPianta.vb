@@ -37,7 +37,7 @@ Namespace CubeOfficeAppCore
                     For i As Integer = 0 To pl.Length - 1
                         pts(i) = Scr(r, pl(i))
                     Next
-                    g.DrawLines(pen, pts)
+                    DisegnaSpezzata(g, pen, pts)
                 End If
             Next
         End Sub
