@@ -17,10 +17,12 @@ Namespace CubeOfficeAppCore
     Friend Module DisegnoComune
 
         Friend Const PassiCerchio As Integer = 64
+        ''' <summary>Screen coordinates beyond this are clipped before GDI+ draws them.</summary>
+        Friend Const LimiteSchermo As Single = 16000
 
         ''' <summary>Draws a screen polyline; segments reaching past the range GDI+ takes are clipped to it.</summary>
         Friend Sub DisegnaSpezzata(ByVal g As ExtendedGraphics, ByVal pen As Pen, ByVal pts As PointF())
-            Dim lim As Single = ThpCAD.ScreenLimit
+            Dim lim As Single = LimiteSchermo
             If pts.All(Function(p) Math.Abs(p.X) < lim AndAlso Math.Abs(p.Y) < lim) Then
                 g.DrawLines(pen, pts)
                 Return

@@ -166,15 +166,6 @@ Namespace CubeOfficeAppCore
             Return -1
         End Function
 
-        ''' <summary>Clips a screen segment to the range GDI+ draws safely; False when nothing is left.</summary>
-        Public Function DrawClipLine(ByRef x1 As Single, ByRef y1 As Single, ByRef x2 As Single, ByRef y2 As Single) As Boolean
-            Dim cl As New CubeNativeUtils.Clipper2D
-            cl.SetClipBounds(-ScreenLimit, -ScreenLimit, ScreenLimit, ScreenLimit)
-            Return cl.ClipLine(x1, y1, x2, y2)
-        End Function
-
-        Public Const ScreenLimit As Single = 16000
-
         ''' <summary>Points of an ellipse (semi-axes along rotated Y and X) into 1-based arrays.</summary>
         Public Sub CalcolaPuntiEllisse(ByVal semiAsseY As Double, ByVal semiAsseX As Double, ByVal rotazione As Double,
                                        ByVal cx As Double, ByVal cy As Double, ByRef vx() As Double, ByRef vy() As Double)
