@@ -166,7 +166,7 @@ Namespace CubeOfficeAppCore
             Return -1
         End Function
 
-        ''' <summary>Points of an ellipse (semi-axes along rotated Y and X) into 1-based arrays.</summary>
+        ''' <summary>Points of an ellipse (semi-axes along rotated Y and X) into 1-based arrays, the last repeating the first as closed polylines do.</summary>
         Public Sub CalcolaPuntiEllisse(ByVal semiAsseY As Double, ByVal semiAsseX As Double, ByVal rotazione As Double,
                                        ByVal cx As Double, ByVal cy As Double, ByRef vx() As Double, ByRef vy() As Double)
             Const N As Integer = 72
@@ -174,9 +174,9 @@ Namespace CubeOfficeAppCore
                 ReDim vx(0) : ReDim vy(0)
                 Return
             End If
-            ReDim vx(N) : ReDim vy(N)
+            ReDim vx(N + 1) : ReDim vy(N + 1)
             Dim cr = Cos(rotazione), sr = Sin(rotazione)
-            For i As Integer = 1 To N
+            For i As Integer = 1 To N + 1
                 Dim t = 2 * PI * (i - 1) / N
                 Dim ex = semiAsseX * Cos(t), ey = semiAsseY * Sin(t)
                 vx(i) = cx + ex * cr - ey * sr
