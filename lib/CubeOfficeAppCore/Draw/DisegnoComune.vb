@@ -20,10 +20,14 @@ Namespace CubeOfficeAppCore
         ''' <summary>Screen coordinates beyond this are clipped before GDI+ draws them.</summary>
         Friend Const LimiteSchermo As Single = 16000
 
+        Friend Function EntroLimiti(ByVal pts As PointF()) As Boolean
+            Return pts.All(Function(p) Math.Abs(p.X) < LimiteSchermo AndAlso Math.Abs(p.Y) < LimiteSchermo)
+        End Function
+
         ''' <summary>Draws a screen polyline; segments reaching past the range GDI+ takes are clipped to it.</summary>
         Friend Sub DisegnaSpezzata(ByVal g As ExtendedGraphics, ByVal pen As Pen, ByVal pts As PointF())
             Dim lim As Single = LimiteSchermo
-            If pts.All(Function(p) Math.Abs(p.X) < lim AndAlso Math.Abs(p.Y) < lim) Then
+            If EntroLimiti(pts) Then
                 g.DrawLines(pen, pts)
                 Return
             End If

@@ -193,11 +193,11 @@ Namespace CubeOfficeAppCore
                 For v As Integer = 1 To c.NumV
                     pts(v - 1) = Proietta(c.vertex(v))
                 Next
-                If c.sel Then g.FillPolygon(brushSel, pts)
+                If c.sel AndAlso EntroLimiti(pts) Then g.FillPolygon(brushSel, pts)
                 Using p As New Pen(Colore(doc.GetLayers().LayerByIndex(c.layer).Colore), pen.Width)
                     DisegnaContorno(g, c, p, pts)
                 End Using
-                If c.sel Then g.DrawLines(penSel, pts)
+                If c.sel Then DisegnaSpezzata(g, penSel, pts)
                 If Not String.IsNullOrEmpty(c.Nome) Then
                     Using f As New Font("Arial", 8)
                         g.DrawString(c.Nome, f, brushEtic, pts.Average(Function(p) p.X), pts.Average(Function(p) p.Y))
@@ -210,7 +210,7 @@ Namespace CubeOfficeAppCore
             Using p As New Pen(pen.Color, pen.Width)
                 For v As Integer = 1 To c.NumV - 1
                     StileLatoContorno(p, If(c.ColTl Is Nothing OrElse v > c.ColTl.GetUpperBound(0), 0, c.ColTl(v)), pen.Color)
-                    g.DrawLine(p, pts(v - 1), pts(v))
+                    DisegnaSpezzata(g, p, {pts(v - 1), pts(v)})
                 Next
             End Using
         End Sub

@@ -179,7 +179,7 @@ Namespace CubeOfficeAppCore
             Using p As New Pen(coloreBase, pen.Width)
                 For v As Integer = 1 To c.NumV - 1
                     StileLatoContorno(p, If(c.ColTl Is Nothing OrElse v > c.ColTl.GetUpperBound(0), 0, c.ColTl(v)), coloreBase)
-                    g.DrawLine(p, Scr(r, c.vertex(v)), Scr(r, c.vertex(v + 1)))
+                    DisegnaSpezzata(g, p, {Scr(r, c.vertex(v)), Scr(r, c.vertex(v + 1))})
                 Next
             End Using
         End Sub
@@ -204,11 +204,11 @@ Namespace CubeOfficeAppCore
                 Dim c As Contorno = cs.ContornoByIndex(i)
                 If c.IsDeleted OrElse c.NumV < 2 OrElse Not doc.GetLayers().IsLayerVisible(c.layer) Then Continue For
                 Dim pts As PointF() = PoligonoContorno(c, r)
-                If c.sel Then g.FillPolygon(brushSel, pts)
+                If c.sel AndAlso EntroLimiti(pts) Then g.FillPolygon(brushSel, pts)
                 Using p As New Pen(Colore(doc.GetLayers().LayerByIndex(c.layer).Colore), pen.Width)
                     DisegnaContorno(g, c, p, r)
                 End Using
-                If c.sel Then g.DrawLines(penSel, pts)
+                If c.sel Then DisegnaSpezzata(g, penSel, pts)
                 If Not String.IsNullOrEmpty(c.Nome) Then
                     Dim cx As Single = pts.Average(Function(p) p.X), cy As Single = pts.Average(Function(p) p.Y)
                     Using f As New Font("Arial", 8)
