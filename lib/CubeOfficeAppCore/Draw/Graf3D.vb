@@ -178,7 +178,7 @@ Namespace CubeOfficeAppCore
                 Next
                 If Not dentro Then Continue For
                 brush.Color = m.Colore
-                g.FillPolygon(brush, pts)
+                If EntroLimiti(pts) Then g.FillPolygon(brush, pts)
             Next
         End Sub
 
@@ -382,8 +382,8 @@ Namespace CubeOfficeAppCore
                     Case 7, 9
                         If pl.Count > 0 AndAlso pl(0).Length > 2 Then
                             Dim pts As PointF() = pl(0).Select(Function(p) Proietta(p)).ToArray()
-                            If ED.Tipo = 7 OrElse triFill Then g.FillPolygon(brush, pts)
-                            g.DrawPolygon(pen, pts)
+                            If (ED.Tipo = 7 OrElse triFill) AndAlso EntroLimiti(pts) Then g.FillPolygon(brush, pts)
+                            DisegnaSpezzata(g, pen, pts)
                         End If
                     Case 10
                         Dim p As PointF = Proietta(ED.VertexCoords(1))

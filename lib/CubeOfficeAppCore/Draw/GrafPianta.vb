@@ -249,11 +249,14 @@ Namespace CubeOfficeAppCore
                 Select Case ED.Tipo
                     Case 7
                         Dim pl = Polilinee(ED)
-                        If pl.Count > 0 AndAlso pl(0).Length > 2 Then g.FillPolygon(brush, pl(0).Select(Function(p) Scr(r, p)).ToArray())
+                        If pl.Count > 0 AndAlso pl(0).Length > 2 Then
+                            Dim pts As PointF() = pl(0).Select(Function(p) Scr(r, p)).ToArray()
+                            If EntroLimiti(pts) Then g.FillPolygon(brush, pts)
+                        End If
                     Case 9
                         Dim pts As PointF() = Polilinee(ED)(0).Select(Function(p) Scr(r, p)).ToArray()
-                        If triFill Then g.FillPolygon(brush, pts)
-                        g.DrawPolygon(pen, pts)
+                        If triFill AndAlso EntroLimiti(pts) Then g.FillPolygon(brush, pts)
+                        DisegnaSpezzata(g, pen, pts)
                     Case 10
                         DisegnaTesto(g, ED, brush, backColor, r)
                     Case Else
