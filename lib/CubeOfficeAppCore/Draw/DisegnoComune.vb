@@ -17,6 +17,28 @@ Namespace CubeOfficeAppCore
     Friend Module DisegnoComune
 
         Friend Const PassiCerchio As Integer = 64
+        ''' <summary>Screen coordinates beyond this are clipped before GDI+ draws them.</summary>
+        Friend Const LimiteSchermo As Single = 16000
+
+        Friend Function EntroLimiti(ByVal pts As PointF()) As Boolean
+            Return pts.All(Function(p) Math.Abs(p.X) < LimiteSchermo AndAlso Math.Abs(p.Y) < LimiteSchermo)
+        End Function
+
+        ''' <summary>Draws a screen polyline; segments reaching past the range GDI+ takes are clipped to it.</summary>
+        Friend Sub DisegnaSpezzata(ByVal g As ExtendedGraphics, ByVal pen As Pen, ByVal pts As PointF())
+            Dim lim As Single = LimiteSchermo
+            If EntroLimiti(pts) Then
+                g.DrawLines(pen, pts)
+                Return
+            End If
+            Dim cl As New CubeNativeUtils.Clipper2D
+            cl.SetClipBounds(-lim, -lim, lim, lim)
+            For i As Integer = 1 To pts.Length - 1
+                Dim x1 As Single = pts(i - 1).X, y1 As Single = pts(i - 1).Y, x2 As Single = pts(i).X, y2 As Single = pts(i).Y
+                If Single.IsNaN(x1 + y1 + x2 + y2) Then Continue For
+                If cl.ClipLine(x1, y1, x2, y2) Then g.DrawLine(pen, x1, y1, x2, y2)
+            Next
+        End Sub
 
         Friend Function Colore(ByVal indice As Integer) As Color
             Return AppShared.GlobalColorTable.GlobalColorTable.ColorTable(indice)
@@ -163,9 +185,7 @@ Namespace CubeOfficeAppCore
         ''' <summary>The label of a survey point, its placeholders filled in.</summary>
         Friend Function TestoEtichetta(ByVal pt As CubePuntoTopo, ByVal nomeLayer As String) As String
             Dim fmt = Function(v As Double, dec As Integer) AppSharedCS.NumFormat.MyOutFormat(v, dec, 0)
-            Dim s As String = If(pt.Etichetta, "")
-            If s = "" Then s = "[nome]"
-            Return s.Replace("[nome]", pt.Nome).Replace("[descrizione]", pt.Descrizione).Replace("[codice]", pt.Code).
+            Return If(pt.Etichetta, "").Replace("[nome]", pt.Nome).Replace("[descrizione]", pt.Descrizione).Replace("[codice]", pt.Code).
                 Replace("[coordx]", fmt(pt.Pos.x, var_global.dec_coordScreen)).Replace("[coordy]", fmt(pt.Pos.y, var_global.dec_coordScreen)).
                 Replace("[quota]", fmt(pt.Pos.z, var_global.dec_quotaScreen)).Replace("[layer]", nomeLayer).
                 Replace("[sqmx]", fmt(pt.sqmE, var_global.dec_scarti)).Replace("[sqmy]", fmt(pt.sqmN, var_global.dec_scarti)).

@@ -30,9 +30,10 @@ Namespace CubeOfficeAppCore
             s2 = Sin(angVert * PI / 200) : c2 = Cos(angVert * PI / 200)
         End Sub
 
-        ''' <summary>Screen point of a point given relative to the view origin.</summary>
+        ''' <summary>Screen point of a point given relative to the view origin (NaN behind the eye).</summary>
         Public Function ProiettaRel(ByVal x As Double, ByVal y As Double, ByVal z As Double) As PointF
             Dim den As Double = y * c1 * s2 - x * s1 * s2 - z * c2 + dpv * 2
+            If den <= 0 Then Return New PointF(Single.NaN, Single.NaN)
             Dim x2 As Double = dpv * (y * s1 + x * c1) / den
             Dim y2 As Double = dpv * (y * c1 * c2 - x * s1 * c2 + z * s2) / den
             Return New PointF(CSng((x2 - minX) * fatt), CSng(finY - (y2 - minY) * fatt))
@@ -54,7 +55,7 @@ Namespace CubeOfficeAppCore
                         g.FillRectangle(b, p.X - 1, p.Y - 1, 3, 3)
                     End Using
                 ElseIf pl.Length > 1 Then
-                    g.DrawLines(pen, pl.Select(Function(p) Proietta(p)).ToArray())
+                    DisegnaSpezzata(g, pen, pl.Select(Function(p) Proietta(p)).ToArray())
                 End If
             Next
         End Sub
@@ -81,10 +82,10 @@ Namespace CubeOfficeAppCore
             Dim x1 As Double = Ceiling((gMaxX + ox) / passo) * passo - ox, y1 As Double = Ceiling((gMaxY + oy) / passo) * passo - oy
             Using p As New Pen(If(passata = 0, Color.LightGray, Color.Gray))
                 For x As Double = x0 To x1 + passo / 2 Step passo
-                    g.DrawLine(p, ProiettaRel(x, y0, gMinZ), ProiettaRel(x, y1, gMinZ))
+                    DisegnaSpezzata(g, p, {ProiettaRel(x, y0, gMinZ), ProiettaRel(x, y1, gMinZ)})
                 Next
                 For y As Double = y0 To y1 + passo / 2 Step passo
-                    g.DrawLine(p, ProiettaRel(x0, y, gMinZ), ProiettaRel(x1, y, gMinZ))
+                    DisegnaSpezzata(g, p, {ProiettaRel(x0, y, gMinZ), ProiettaRel(x1, y, gMinZ)})
                 Next
             End Using
         End Sub
@@ -177,11 +178,11 @@ Namespace CubeOfficeAppCore
                 Next
                 If Not dentro Then Continue For
                 brush.Color = m.Colore
-                g.FillPolygon(brush, pts)
+                If EntroLimiti(pts) Then g.FillPolygon(brush, pts)
             Next
         End Sub
 
-        ''' <summary>Contours on visible layers: sides in their ColTl styles, selected ones filled and outlined with penSel.</summary>
+        ''' <summary>Contours on visible layers: sides in their ColTl styles on their layer's colour, selected ones filled and outlined with penSel.</summary>
         Public Sub DisegnaContorni(ByVal g As ExtendedGraphics, ByVal brushEtic As Brush, ByVal brushSel As Brush, ByVal pen As Pen, ByVal penSel As Pen)
             Dim doc As CubeDocument = Documento()
             Dim cs As CubeContorni = doc.GetContorni()
@@ -192,9 +193,11 @@ Namespace CubeOfficeAppCore
                 For v As Integer = 1 To c.NumV
                     pts(v - 1) = Proietta(c.vertex(v))
                 Next
-                If c.sel Then g.FillPolygon(brushSel, pts)
-                DisegnaContorno(g, c, pen, pts)
-                If c.sel Then g.DrawLines(penSel, pts)
+                If c.sel AndAlso EntroLimiti(pts) Then g.FillPolygon(brushSel, pts)
+                Using p As New Pen(Colore(doc.GetLayers().LayerByIndex(c.layer).Colore), pen.Width)
+                    DisegnaContorno(g, c, p, pts)
+                End Using
+                If c.sel Then DisegnaSpezzata(g, penSel, pts)
                 If Not String.IsNullOrEmpty(c.Nome) Then
                     Using f As New Font("Arial", 8)
                         g.DrawString(c.Nome, f, brushEtic, pts.Average(Function(p) p.X), pts.Average(Function(p) p.Y))
@@ -207,7 +210,7 @@ Namespace CubeOfficeAppCore
             Using p As New Pen(pen.Color, pen.Width)
                 For v As Integer = 1 To c.NumV - 1
                     StileLatoContorno(p, If(c.ColTl Is Nothing OrElse v > c.ColTl.GetUpperBound(0), 0, c.ColTl(v)), pen.Color)
-                    g.DrawLine(p, pts(v - 1), pts(v))
+                    DisegnaSpezzata(g, p, {pts(v - 1), pts(v)})
                 Next
             End Using
         End Sub
@@ -379,8 +382,8 @@ Namespace CubeOfficeAppCore
                     Case 7, 9
                         If pl.Count > 0 AndAlso pl(0).Length > 2 Then
                             Dim pts As PointF() = pl(0).Select(Function(p) Proietta(p)).ToArray()
-                            If ED.Tipo = 7 OrElse triFill Then g.FillPolygon(brush, pts)
-                            g.DrawPolygon(pen, pts)
+                            If (ED.Tipo = 7 OrElse triFill) AndAlso EntroLimiti(pts) Then g.FillPolygon(brush, pts)
+                            DisegnaSpezzata(g, pen, pts)
                         End If
                     Case 10
                         Dim p As PointF = Proietta(ED.VertexCoords(1))
@@ -453,23 +456,29 @@ Namespace CubeOfficeAppCore
             DisegnaArcoMondo(g, Punto(cx, cy, p1z), r, 0, 2 * PI)
         End Sub
 
-        ''' <summary>Arc preview: mode 0 centre P1 from P2 to the direction of P (counter-clockwise), else through P1, P2 and P.</summary>
+        ''' <summary>
+        ''' Arc preview on the circle through P1, P2 and P, clockwise as arcs are stored: mode 0 from P1 to P (the three-point
+        ''' arc of Cmd_arc3p), else from P1 to P2 on the side of P.
+        ''' </summary>
         Public Sub DisegnaArco3D(ByVal g As ExtendedGraphics, ByVal px As Double, ByVal py As Double, ByVal pz As Double,
                                  ByVal p1x As Double, ByVal p1y As Double, ByVal p1z As Double,
                                  ByVal p2x As Double, ByVal p2y As Double, ByVal p2z As Double, ByVal modo As Short)
-            Dim cx, cy, r, aIni, aFin, aMed As Double
+            Dim cx, cy, r As Double
+            If Not New ThpCAD().CerchioPer3Pti(p1x, p1y, p2x, p2y, px, py, cx, cy, r) Then Return
+            Dim dirOrario = Function(x As Double, y As Double) -Atan2(y - cy, x - cx)
+            Dim giro = Function(a As Double) a - 2 * PI * Floor(a / (2 * PI))
+            Dim aIni As Double = dirOrario(p1x, p1y)
+            Dim sweep As Double
             If modo = 0 Then
-                cx = p1x : cy = p1y : r = Sqrt((p2x - p1x) ^ 2 + (p2y - p1y) ^ 2)
-                aIni = Atan2(p2y - cy, p2x - cx) : aFin = Atan2(py - cy, px - cx)
-                If aFin < aIni Then aFin += 2 * PI
+                sweep = giro(dirOrario(px, py) - aIni)
             Else
-                If Not New ThpCAD().CerchioPer3Pti(p1x, p1y, p2x, p2y, px, py, cx, cy, r) Then Return
-                aIni = Atan2(p1y - cy, p1x - cx) : aMed = Atan2(p2y - cy, p2x - cx) : aFin = Atan2(py - cy, px - cx)
-                While aMed < aIni : aMed += 2 * PI : End While
-                While aFin < aIni : aFin += 2 * PI : End While
-                If aMed > aFin Then aFin -= 2 * PI
+                sweep = giro(dirOrario(p2x, p2y) - aIni)
+                If giro(dirOrario(px, py) - aIni) > sweep Then
+                    aIni = dirOrario(p2x, p2y)
+                    sweep = 2 * PI - sweep
+                End If
             End If
-            DisegnaArcoMondo(g, Punto(cx, cy, p1z), r, -aIni, -(aFin - aIni))
+            DisegnaArcoMondo(g, Punto(cx, cy, p1z), r, aIni, sweep)
         End Sub
 
         Private Sub DisegnaArcoMondo(ByVal g As ExtendedGraphics, ByVal c As co3d, ByVal r As Double, ByVal a0 As Double, ByVal sweep As Double)

@@ -37,7 +37,7 @@ Namespace CubeOfficeAppCore
                     For i As Integer = 0 To pl.Length - 1
                         pts(i) = Scr(r, pl(i))
                     Next
-                    g.DrawLines(pen, pts)
+                    DisegnaSpezzata(g, pen, pts)
                 End If
             Next
         End Sub
@@ -179,7 +179,7 @@ Namespace CubeOfficeAppCore
             Using p As New Pen(coloreBase, pen.Width)
                 For v As Integer = 1 To c.NumV - 1
                     StileLatoContorno(p, If(c.ColTl Is Nothing OrElse v > c.ColTl.GetUpperBound(0), 0, c.ColTl(v)), coloreBase)
-                    g.DrawLine(p, Scr(r, c.vertex(v)), Scr(r, c.vertex(v + 1)))
+                    DisegnaSpezzata(g, p, {Scr(r, c.vertex(v)), Scr(r, c.vertex(v + 1))})
                 Next
             End Using
         End Sub
@@ -193,8 +193,8 @@ Namespace CubeOfficeAppCore
         End Function
 
         ''' <summary>
-        ''' Draws the contours on visible layers: sides in their ColTl styles with pen, selected ones filled with brushSel
-        ''' and outlined with penSel; the name at the centre with brushEtic.
+        ''' Draws the contours on visible layers: sides in their ColTl styles on their layer's colour (pen gives the width),
+        ''' selected ones filled with brushSel and outlined with penSel; the name at the centre with brushEtic.
         ''' </summary>
         Public Shared Sub DisegnaContorni(ByVal g As ExtendedGraphics, ByVal brushEtic As Brush, ByVal brushSel As Brush, ByVal pen As Pen, ByVal penSel As Pen)
             Dim doc As CubeDocument = Documento()
@@ -204,9 +204,11 @@ Namespace CubeOfficeAppCore
                 Dim c As Contorno = cs.ContornoByIndex(i)
                 If c.IsDeleted OrElse c.NumV < 2 OrElse Not doc.GetLayers().IsLayerVisible(c.layer) Then Continue For
                 Dim pts As PointF() = PoligonoContorno(c, r)
-                If c.sel Then g.FillPolygon(brushSel, pts)
-                DisegnaContorno(g, c, pen, r)
-                If c.sel Then g.DrawLines(penSel, pts)
+                If c.sel AndAlso EntroLimiti(pts) Then g.FillPolygon(brushSel, pts)
+                Using p As New Pen(Colore(doc.GetLayers().LayerByIndex(c.layer).Colore), pen.Width)
+                    DisegnaContorno(g, c, p, r)
+                End Using
+                If c.sel Then DisegnaSpezzata(g, penSel, pts)
                 If Not String.IsNullOrEmpty(c.Nome) Then
                     Dim cx As Single = pts.Average(Function(p) p.X), cy As Single = pts.Average(Function(p) p.Y)
                     Using f As New Font("Arial", 8)
@@ -247,11 +249,14 @@ Namespace CubeOfficeAppCore
                 Select Case ED.Tipo
                     Case 7
                         Dim pl = Polilinee(ED)
-                        If pl.Count > 0 AndAlso pl(0).Length > 2 Then g.FillPolygon(brush, pl(0).Select(Function(p) Scr(r, p)).ToArray())
+                        If pl.Count > 0 AndAlso pl(0).Length > 2 Then
+                            Dim pts As PointF() = pl(0).Select(Function(p) Scr(r, p)).ToArray()
+                            If EntroLimiti(pts) Then g.FillPolygon(brush, pts)
+                        End If
                     Case 9
                         Dim pts As PointF() = Polilinee(ED)(0).Select(Function(p) Scr(r, p)).ToArray()
-                        If triFill Then g.FillPolygon(brush, pts)
-                        g.DrawPolygon(pen, pts)
+                        If triFill AndAlso EntroLimiti(pts) Then g.FillPolygon(brush, pts)
+                        DisegnaSpezzata(g, pen, pts)
                     Case 10
                         DisegnaTesto(g, ED, brush, backColor, r)
                     Case Else
@@ -260,25 +265,29 @@ Namespace CubeOfficeAppCore
             End Using
         End Sub
 
+        ''' <summary>Text as the full redraw places it: top-left corner 1.2 text heights above the anchor, turned by its angle.</summary>
         Private Shared Sub DisegnaTesto(ByVal g As ExtendedGraphics, ByVal ED As Disegno, ByVal brush As Brush, ByVal backColor As Color, ByVal r As CalcR2S2D)
-            Dim size As Single, ang As Double
+            Dim size As Single, ang As Double, opaco As Boolean
             If TypeOf CObj(ED) Is TextEntity Then
                 Dim t As TextEntity = CType(CObj(ED), TextEntity)
                 size = t.getFontSizePossiblyScaled(var_global.CharFact, r.FattScreen)
                 ang = t.getRotation()
+                opaco = Not t.getIsTransparent()
             Else
                 size = CSng(ED.VertexCoords(2).x * var_global.CharFact * r.FattScreen)
                 ang = ED.VertexCoords(2).y
             End If
             If size <= 0.8 OrElse size >= 3000 OrElse String.IsNullOrEmpty(ED.Stri) Then Return
             Using f As New Font(CStr(If(String.IsNullOrEmpty(ED.StriNomi), "Arial", ED.StriNomi)), size)
-                Dim p As PointF = Scr(r, ED.VertexCoords(1))
-                Dim dim_ As SizeF = g.MeasureString(ED.Stri, f)
-                g.TranslateTransform(p.X, p.Y - dim_.Height)
+                Dim su As Double = size / r.FattScreen * 1.2
+                g.TranslateTransform(r.RealToScreenX(ED.VertexCoords(1).x + su * Sin(ang)), r.RealToScreenY(ED.VertexCoords(1).y + su * Cos(ang)))
                 g.RotateTransform(CSng(ang * 180 / PI))
-                Using sfondo As New SolidBrush(backColor)
-                    g.FillRectangle(sfondo, 0, 0, dim_.Width, dim_.Height)
-                End Using
+                If opaco Then
+                    Dim dim_ As SizeF = g.MeasureString(ED.Stri, f)
+                    Using sfondo As New SolidBrush(backColor)
+                        g.FillRectangle(sfondo, 0, 0, dim_.Width, dim_.Height)
+                    End Using
+                End If
                 g.DrawString(ED.Stri, f, brush, 0, 0)
                 g.ResetTransform()
             End Using
@@ -292,11 +301,11 @@ Namespace CubeOfficeAppCore
             Dim az As Double
             ThpCAD.Azimut(b.x - a.x, b.y - a.y, az)
             ThpCAD.AzimutToDirez(az)
-            If az > PI / 2 AndAlso az <= 3 * PI / 2 Then az -= PI
+            If az > PI / 2 AndAlso az < 3 * PI / 2 Then az -= PI
             Dim r = R2S
             Using f As New Font("Arial", Math.Max(dimFont, 6))
                 g.TranslateTransform(r.RealToScreenX((a.x + b.x) / 2), r.RealToScreenY((a.y + b.y) / 2))
-                g.RotateTransform(CSng(-az * 180 / PI))
+                g.RotateTransform(CSng(az * 180 / PI))
                 g.DrawString(AppSharedCS.NumFormat.MyOutFormat(Sqrt((b.x - a.x) ^ 2 + (b.y - a.y) ^ 2), var_global.dec_mis, 0), f, Brushes.Red, 0, -f.Height)
                 g.ResetTransform()
             End Using
@@ -467,9 +476,11 @@ Namespace CubeOfficeAppCore
 
         ''' <summary>
         ''' Builds the reference grid (var_global.Parametratura, ParamMin/Max, ParamPasso, ParamDmCroce, ParamLayer) as drawing
-        ''' entities: crosses at the nodes (modes 1, 2, 5; border only in 3), coordinates as texts when ParamScriveSuParametri
-        ''' (every node in 1, the border in 2 to 5), the frame in 4 and 5. The first entity is named "parametratura" and
-        ''' NumeroElementiParametratura counts the block, so rito.CancellaParametratura removes it. Then redraws.
+        ''' entities in blocks of four, each block's first entity named "parametratura" so that rito.CancellaParametratura
+        ''' removes NumeroElementiParametratura (4) entities from it: a node is its cross and its two coordinates (empty
+        ''' texts where the mode writes none; written only with ParamScriveSuParametri), the frame is its four sides.
+        ''' Modes (as DisParametratura documents them): 1 every node labelled, 2 labels on the border only, 3 crosses and
+        ''' labels on the border only, 4 as 3 with the frame, 5 as 2 with the frame. Then redraws.
         ''' </summary>
         Public Shared Sub DisegnaParametratura_1()
             If var_global.ParamMinX >= var_global.ParamMaxX OrElse var_global.ParamMinY >= var_global.ParamMaxY OrElse
@@ -477,53 +488,52 @@ Namespace CubeOfficeAppCore
             Dim ents As CubeEntDisPianta = Documento().GetEntDisPianta()
             Dim modo As Integer = var_global.Parametratura
             Dim mezza As Double = var_global.ParamDmCroce / 2
-            Dim n As Integer = 0
-            Dim linea = Sub(x1 As Double, y1 As Double, x2 As Double, y2 As Double)
-                            Dim e As Disegno = ents.AddNewEntityOfType_AutoUID(EntityTypeEnum.LINE)
+            Dim nel As Integer = 0
+            Dim nuova = Function(tipo As EntityTypeEnum) As Disegno
+                            Dim e As Disegno = ents.AddNewEntityOfType_AutoUID(tipo)
                             e.SetVertexCount(2, False)
+                            e.Layer = var_global.ParamLayer : e.Colore = -1
+                            If nel Mod 4 = 0 Then e.StriNomi = "parametratura"
+                            nel += 1
+                            Return e
+                        End Function
+            Dim linea = Sub(x1 As Double, y1 As Double, x2 As Double, y2 As Double)
+                            Dim e As Disegno = nuova(EntityTypeEnum.LINE)
                             e.SetVertexX(1, x1) : e.SetVertexY(1, y1) : e.SetVertexZ(1, 0)
                             e.SetVertexX(2, x2) : e.SetVertexY(2, y2) : e.SetVertexZ(2, 0)
-                            e.Layer = var_global.ParamLayer : e.Colore = -1 : e.TipoLin = -1 : e.Spessore = -1
-                            If n = 0 Then e.StriNomi = "parametratura"
-                            n += 1
                         End Sub
             Dim testo = Sub(x As Double, y As Double, s As String, ang As Double)
-                            Dim e As Disegno = ents.AddNewEntityOfType_AutoUID(EntityTypeEnum.TEXT)
-                            e.SetVertexCount(2, True)
+                            Dim e As Disegno = nuova(EntityTypeEnum.TEXT)
                             e.SetVertexX(1, x) : e.SetVertexY(1, y) : e.SetVertexZ(1, 0)
                             e.SetVertexX(2, var_global.ParamDmFont / 1000) : e.SetVertexY(2, ang) : e.SetVertexZ(2, 0)
-                            e.Layer = var_global.ParamLayer : e.Colore = -1 : e.TipoLin = 0 : e.Spessore = 0
-                            e.StriNomi = var_global.ParamNomeFont
+                            e.TipoLin = 0 : e.Spessore = 0
+                            If e.StriNomi = "" Then e.StriNomi = var_global.ParamNomeFont
                             e.Stri = s
-                            If n = 0 Then e.StriNomi = "parametratura"
-                            n += 1
                         End Sub
             Dim x0 As Double = Ceiling(var_global.ParamMinX / var_global.ParamPassoX) * var_global.ParamPassoX
             Dim y0 As Double = Ceiling(var_global.ParamMinY / var_global.ParamPassoY) * var_global.ParamPassoY
             Dim nx As Integer = CInt(Floor((var_global.ParamMaxX - x0) / var_global.ParamPassoX + 0.000001))
             Dim ny As Integer = CInt(Floor((var_global.ParamMaxY - y0) / var_global.ParamPassoY + 0.000001))
+            Dim dec As Integer = var_global.dec_coord
+            For ix As Integer = 0 To nx
+                For iy As Integer = 0 To ny
+                    Dim x As Double = x0 + ix * var_global.ParamPassoX, y As Double = y0 + iy * var_global.ParamPassoY
+                    Dim bordo As Boolean = ix = 0 OrElse iy = 0 OrElse ix = nx OrElse iy = ny
+                    If (modo = 3 OrElse modo = 4) AndAlso Not bordo Then Continue For
+                    Dim scrive As Boolean = var_global.ParamScriveSuParametri AndAlso (modo = 1 OrElse bordo)
+                    linea(x - mezza, y, x + mezza, y)
+                    linea(x, y - mezza, x, y + mezza)
+                    testo(x + mezza, y + mezza, If(scrive, AppSharedCS.NumFormat.MyOutFormat(y, dec, 0), ""), 0)
+                    testo(x - mezza, y + mezza, If(scrive, AppSharedCS.NumFormat.MyOutFormat(x, dec, 0), ""), -PI / 2)
+                Next
+            Next
             If modo = 4 OrElse modo = 5 Then
                 linea(var_global.ParamMinX, var_global.ParamMinY, var_global.ParamMaxX, var_global.ParamMinY)
                 linea(var_global.ParamMaxX, var_global.ParamMinY, var_global.ParamMaxX, var_global.ParamMaxY)
                 linea(var_global.ParamMaxX, var_global.ParamMaxY, var_global.ParamMinX, var_global.ParamMaxY)
                 linea(var_global.ParamMinX, var_global.ParamMaxY, var_global.ParamMinX, var_global.ParamMinY)
             End If
-            For ix As Integer = 0 To nx
-                For iy As Integer = 0 To ny
-                    Dim x As Double = x0 + ix * var_global.ParamPassoX, y As Double = y0 + iy * var_global.ParamPassoY
-                    Dim bordo As Boolean = ix = 0 OrElse iy = 0 OrElse ix = nx OrElse iy = ny
-                    If modo = 1 OrElse modo = 2 OrElse modo = 5 OrElse (modo = 3 AndAlso bordo) Then
-                        linea(x - mezza, y, x + mezza, y)
-                        linea(x, y - mezza, x, y + mezza)
-                    End If
-                    If var_global.ParamScriveSuParametri AndAlso (modo = 1 OrElse bordo) Then
-                        Dim dec As Integer = var_global.dec_coord
-                        testo(x + mezza, y + mezza, AppSharedCS.NumFormat.MyOutFormat(y, dec, 0), 0)
-                        testo(x - mezza, y + mezza, AppSharedCS.NumFormat.MyOutFormat(x, dec, 0), -PI / 2)
-                    End If
-                Next
-            Next
-            var_global.NumeroElementiParametratura = n
+            var_global.NumeroElementiParametratura = 4
             AppReferences.RitoIntf.DoRigeneraGrafica(False)
         End Sub
 

@@ -17,9 +17,12 @@ Namespace CubeOfficeAppCore
             If az < 0 Then az += 2 * PI
         End Sub
 
-        ''' <summary>Azimuth (clockwise from +Y) to direction (counter-clockwise from +X), in [0, 2PI).</summary>
+        ''' <summary>
+        ''' Azimuth (clockwise from +Y) to direction: clockwise from +X, in [0, 2PI), the angle the renderers give arcs
+        ''' (x = r cos a, y = -r sin a) and RotateTransform gives texts.
+        ''' </summary>
         Public Shared Sub AzimutToDirez(ByRef az As Double)
-            az = PI / 2 - az
+            az = az - PI / 2
             While az < 0
                 az += 2 * PI
             End While
@@ -163,16 +166,7 @@ Namespace CubeOfficeAppCore
             Return -1
         End Function
 
-        ''' <summary>Clips a screen segment to the range GDI+ draws safely; False when nothing is left.</summary>
-        Public Function DrawClipLine(ByRef x1 As Single, ByRef y1 As Single, ByRef x2 As Single, ByRef y2 As Single) As Boolean
-            Dim cl As New CubeNativeUtils.Clipper2D
-            cl.SetClipBounds(-ScreenLimit, -ScreenLimit, ScreenLimit, ScreenLimit)
-            Return cl.ClipLine(x1, y1, x2, y2)
-        End Function
-
-        Public Const ScreenLimit As Single = 16000
-
-        ''' <summary>Points of an ellipse (semi-axes along rotated Y and X) into 1-based arrays.</summary>
+        ''' <summary>Points of an ellipse (semi-axes along rotated Y and X) into 1-based arrays, the last repeating the first as closed polylines do.</summary>
         Public Sub CalcolaPuntiEllisse(ByVal semiAsseY As Double, ByVal semiAsseX As Double, ByVal rotazione As Double,
                                        ByVal cx As Double, ByVal cy As Double, ByRef vx() As Double, ByRef vy() As Double)
             Const N As Integer = 72
@@ -180,9 +174,9 @@ Namespace CubeOfficeAppCore
                 ReDim vx(0) : ReDim vy(0)
                 Return
             End If
-            ReDim vx(N) : ReDim vy(N)
+            ReDim vx(N + 1) : ReDim vy(N + 1)
             Dim cr = Cos(rotazione), sr = Sin(rotazione)
-            For i As Integer = 1 To N
+            For i As Integer = 1 To N + 1
                 Dim t = 2 * PI * (i - 1) / N
                 Dim ex = semiAsseX * Cos(t), ey = semiAsseY * Sin(t)
                 vx(i) = cx + ex * cr - ey * sr
