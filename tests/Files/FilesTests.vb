@@ -1,0 +1,140 @@
+Imports Xunit
+Imports CubeDoc
+Imports CubeDoc.Types
+Imports CubeOfficeAppCore
+
+Namespace FilesTests
+
+    Public Class FilesTests
+
+        Private Shared Function NewActiveDoc() As CubeDocument
+            var_global.createAndActivateDocument(New CubeDocument.CreateCubeDocumentOptions With {.createLayer0 = True})
+            Return var_global.getActiveDocument()
+        End Function
+
+        Private Shared Function TempFile(ext As String) As String
+            Return IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & "." & ext)
+        End Function
+
+        Private Shared Function Line(doc As CubeDocument, x1 As Double, y1 As Double, x2 As Double, y2 As Double) As Disegno
+            Dim d = doc.GetEntDisPianta().AddNewEntityOfType_AutoUID(EntityTypeEnum.LINE)
+            d.SetVertexCount(2, False)
+            d.set_VertexCoords(1, New co3d(x1, y1, 0))
+            d.set_VertexCoords(2, New co3d(x2, y2, 5))
+            Return d
+        End Function
+
+        <Fact>
+        Public Sub SavedJobOpensAsTheSameDocument()
+            Dim doc = NewActiveDoc()
+            doc.GetLayers().AddNewLayer("Strade").Colore = 3
+            doc.SetActiveLayerIndex(2)
+            Dim l = Line(doc, 1.5, 2.25, 10, 20)
+            l.Stri = "a;b|c" & Chr(1)
+            Dim h = CType(doc.GetEntDisPianta().AddNewEntityOfType_AutoUID(EntityTypeEnum.Campitura), HatchEntity)
+            h.hatchData.lines.Add(New HatchLine With {.x1 = 1, .y2 = 2})
+            Dim p = doc.GetPuntiTopo().AddNewPoint("P1")
+            p.Pos = New co3d(100.125, 200.5, 3.75)
+            p.Etichetta = "riga1" & vbCrLf & "riga2"
+            p.AddCoordSource(False, PointCoordSourceType.Manual, 7, p.Pos)
+            Dim s = doc.GetFieldbook().AddNewSurvey("Rilievo")
+            Dim st = s.AddNewGPSStation("BASE")
+            st.StartDateUTC = New Date(2024, 5, 6)
+            st.Baselines.Add(New CubeGPSBaseline With {.name = "R1", .gridCoordsAtGround = New co3d(1, 2, 3)})
+            doc.GetEntRaster().AddNewEntRaster().FileRaster = "c:\foto.jpg"
+            doc.GetDEMs().Items.Add(New CubeDEM With {.Nome = "dem", .NColonne = 3})
+            Dim c = doc.GetContorni().AddNewContorno_AutoUID()
+            c.Nome = "101" : c.NumV = 1 : c.vertex = {New co3d, New co3d(5, 6, 0)}
+
+            Dim f = TempFile("thp")
+            Dim inP As New CubeProjectSaver.SalvaFileLavoroInParams With {.FileLavoro = f, .ScalaPianta = 500, .DMFont = "Courier", .BufferBitmapPianta = New Bitmap(400, 300)}
+            inP.PosFincSez(7) = 4
+            Assert.True(CubeProjectSaver.SalvaLavoro(inP))
+            Dim righe = IO.File.ReadAllLines(f)
+            Assert.Equal("[preview]", righe(0))
+            Assert.Equal(2, righe(1).Split(Chr(1)).Length)
+
+            Dim doc2 = NewActiveDoc()
+            Dim outP As New CubeProjectLoader.ApriFileLavoroOutParams
+            Assert.True(CubeProjectLoader.ApriFileLavoro(New CubeProjectLoader.ApriFileLavoroInParams With {.FileLavoro = f}, New CubeProjectLoader.ApriFileLavoroInOutParams, outP))
+            Assert.Equal(500.0F, outP.ScalaPianta)
+            Assert.Equal("Courier", outP.DMFont)
+            Assert.Equal(4S, outP.PosFincSez(7))
+            Assert.True(CubeProjectLoader.TracciaBasi)
+            Assert.Equal(New String() {"0", "Strade"}, doc2.GetLayers().Items.Select(Function(x) x.Nome).ToArray())
+            Assert.Equal(2S, doc2.GetActiveLayerIndex())
+            Dim l2 = doc2.GetEntDisPianta().EntDisPiantaByIndex(1)
+            Assert.Equal(l.VertexCoords, l2.VertexCoords)
+            Assert.Equal(l.Stri, l2.Stri)
+            Assert.Equal(2S, l2.Layer)
+            Assert.Equal(1, CType(doc2.GetEntDisPianta().EntDisPiantaByIndex(2), HatchEntity).hatchData.used)
+            Dim p2 = doc2.GetPuntiTopo().PointByName("P1")
+            Assert.Equal(p.Pos, p2.Pos)
+            Assert.Equal(p.Etichetta, p2.Etichetta)
+            Assert.Equal(7L, p2.GetCoordSourceUID(0))
+            Dim st2 = doc2.GetFieldbook().SurveyByIndex(1).GPSStationByIndex(1)
+            Assert.Equal(New Date(2024, 5, 6), st2.StartDateUTC.Value)
+            Assert.Same(st2, st2.Baselines(0).GetGPSStation())
+            Assert.Equal("c:\foto.jpg", doc2.GetEntRaster().EntRasterByIndex(1).FileRaster)
+            Assert.Equal(3, doc2.GetDEMs().DEMByIndex(0).NColonne)
+            Assert.Equal(6.0, doc2.GetContorni().ContornoByIndex(1).vertex(1).y)
+        End Sub
+
+        <Fact>
+        Public Sub TemplateKeepsSettingsAndLayersButNoData()
+            Dim doc = NewActiveDoc()
+            doc.GetLayers().AddNewLayer("Confini")
+            Line(doc, 0, 0, 1, 1)
+            Dim f = TempFile("tht")
+            Dim pos(8) As Short
+            pos(2) = 9
+            CubePrjTemplateSaver.SalvaModelloLavoro(f, 200, True, 1, 2, 3, 4, 5, 6, 7, 8, "Arial", "L=", "m", 1, 2, 3.5, 1, pos, 10, 0)
+            Dim doc2 = NewActiveDoc()
+            Dim scala As Single, sp As Boolean, o1 As Single, o2 As Single, ts As Short, pr As Short, so As Short, sb As Single, ht As Single, pq As Short
+            Dim fo = "", pre = "", suf = "", tq As Short, sq As Single, el As Double, mq As Short, pos2(8) As Short
+            CubePrjTemplateLoader.ApriModelloLavoro(f, scala, sp, o1, o2, ts, pr, so, sb, ht, pq, fo, pre, suf, tq, sq, el, mq, pos2)
+            Assert.Equal(200.0F, scala)
+            Assert.Equal("L=", pre)
+            Assert.Equal(9S, pos2(2))
+            Assert.True(doc2.GetLayers().LayerExists("Confini"))
+            Assert.Equal(0, doc2.GetEntDisPianta().GetCount())
+        End Sub
+
+        <Fact>
+        Public Sub BlockIsPastedMovedAndSkipsExistingPoints()
+            Dim doc = NewActiveDoc()
+            doc.GetLayers().AddNewLayer("Blocco")
+            doc.SetActiveLayerIndex(2)
+            Line(doc, 10, 10, 20, 10).Sel = True
+            Line(doc, 0, 0, 1, 1)
+            Dim p = doc.GetPuntiTopo().AddNewPoint("A")
+            p.Pos = New co3d(10, 10, 0)
+            p.Sel = True
+            Dim f = TempFile("tmp")
+            InOutData.SalvaBloccoTHP(f, 10, 10, 0)
+            InOutData.AggiungiAnteprimaTHP(f, "PNG" & Chr(1) & "xx")
+
+            Dim doc2 = NewActiveDoc()
+            doc2.GetPuntiTopo().AddNewPoint("A")
+            Dim esistenti As Boolean
+            InOutData.ImportaBloccoTHP(f, 10, 10, 0, 110, 210, 0, esistenti, 5)
+            Assert.True(esistenti)
+            Assert.Equal(1, doc2.GetEntDisPianta().GetCount())
+            Dim d = doc2.GetEntDisPianta().EntDisPiantaByIndex(1)
+            Assert.Equal(New co3d(120, 210, 5), d.VertexCoords(2))
+            Assert.Equal(5, d.NumBlocco)
+            Assert.Equal("Blocco", doc2.GetLayers().LayerByIndex(d.Layer).Nome)
+        End Sub
+
+        <Fact>
+        Public Sub LayerByNameCreatesOnlyWhenAsked()
+            NewActiveDoc()
+            Assert.Equal(-1S, InOutData.LayerByName("Nuovo", False, False))
+            Assert.Equal(2S, InOutData.LayerByName("Nuovo", True, True))
+            Assert.False(var_global.getActiveDocument().GetLayers().LayerByIndex(2).Visibile)
+            Assert.Equal(2S, InOutData.LayerByName("nuovo", True, False))
+        End Sub
+
+    End Class
+
+End Namespace
