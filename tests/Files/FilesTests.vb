@@ -16,6 +16,10 @@ Namespace FilesTests
             Return IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & "." & ext)
         End Function
 
+        Private Shared Function Lines(ParamArray righe() As String) As String
+            Return String.Join(vbCrLf, righe) & vbCrLf
+        End Function
+
         Private Shared Function Line(doc As CubeDocument, x1 As Double, y1 As Double, x2 As Double, y2 As Double) As Disegno
             Dim d = doc.GetEntDisPianta().AddNewEntityOfType_AutoUID(EntityTypeEnum.LINE)
             d.SetVertexCount(2, False)
@@ -133,6 +137,54 @@ Namespace FilesTests
             Assert.Equal(2S, InOutData.LayerByName("Nuovo", True, True))
             Assert.False(var_global.getActiveDocument().GetLayers().LayerByIndex(2).Visibile)
             Assert.Equal(2S, InOutData.LayerByName("nuovo", True, False))
+        End Sub
+
+        <Fact>
+        Public Sub DxfImportReadsLayersEntitiesAndBlocks()
+            Dim doc = NewActiveDoc()
+            Dim f = TempFile("dxf")
+            IO.File.WriteAllText(f, Lines("0", "SECTION", "2", "TABLES", "0", "TABLE", "2", "LAYER", "0", "LAYER", "2", "Muri", "70", "4", "62", "-3", "0", "ENDTAB", "0", "ENDSEC",
+                "0", "SECTION", "2", "BLOCKS", "0", "BLOCK", "2", "B1", "10", "0", "20", "0", "0", "LINE", "8", "0", "10", "0", "20", "0", "11", "1", "21", "0", "0", "ENDBLK", "0", "ENDSEC",
+                "0", "SECTION", "2", "ENTITIES",
+                "0", "LINE", "8", "Muri", "62", "1", "10", "0", "20", "0", "30", "0", "11", "10.5", "21", "0", "31", "2",
+                "0", "LWPOLYLINE", "8", "Muri", "70", "1", "10", "0", "20", "0", "10", "5", "20", "0", "10", "5", "20", "5",
+                "0", "ARC", "8", "0", "10", "1", "20", "1", "40", "2", "50", "0", "51", "90",
+                "0", "TEXT", "8", "Testi", "10", "3", "20", "4", "40", "2.5", "50", "90", "1", "Ciao",
+                "0", "INSERT", "8", "Ins", "2", "B1", "10", "100", "20", "200", "41", "2", "42", "2", "50", "90",
+                "0", "ENDSEC", "0", "EOF"))
+            Assert.Equal(CubeOfficeAppCore.DXFImporter.ResultOfLoadDXF.OK, New CubeOfficeAppCore.DXFImporter().LoadDXF(f, 1000, ""))
+            Dim layers = doc.GetLayers()
+            Dim muri = layers.LayerByName("Muri")
+            Assert.Equal(3, muri.Colore)
+            Assert.False(muri.Visibile)
+            Assert.True(muri.Bloccato)
+            Dim ents = doc.GetEntDisPianta()
+            Assert.Equal(5, ents.GetCount())
+            Dim l = ents.EntDisPiantaByIndex(1)
+            Assert.Equal(New co3d(10.5, 0, 2), l.VertexCoords(2))
+            Assert.Equal(1, l.Colore)
+            Assert.Equal("Muri", layers.LayerByIndex(l.Layer).Nome)
+            Dim pl = ents.EntDisPiantaByIndex(2)
+            Assert.Equal(3, pl.Num)
+            Assert.Equal(1S, pl.Flags)
+            Dim arco = ents.EntDisPiantaByIndex(3)
+            Assert.Equal(0.0, arco.VertexCoords(2).y, 9)
+            Assert.Equal(Math.PI / 2, arco.VertexCoords(2).z, 9)
+            Dim testo = ents.EntDisPiantaByIndex(4)
+            Assert.Equal("Ciao", testo.Stri)
+            Assert.Equal(-Math.PI / 2, testo.VertexCoords(2).y, 9)
+            Dim ins = ents.EntDisPiantaByIndex(5)
+            Assert.Equal(100.0, ins.VertexCoords(2).x, 9)
+            Assert.Equal(202.0, ins.VertexCoords(2).y, 9)
+            Assert.Equal("Ins", layers.LayerByIndex(ins.Layer).Nome)
+        End Sub
+
+        <Fact>
+        Public Sub DxfImportOfAFileThatIsNotDxfReportsError()
+            NewActiveDoc()
+            Dim f = TempFile("dxf")
+            IO.File.WriteAllText(f, "non un dxf" & vbCrLf & "x")
+            Assert.Equal(CubeOfficeAppCore.DXFImporter.ResultOfLoadDXF.ERROR, New CubeOfficeAppCore.DXFImporter().LoadDXF(f, 1000, ""))
         End Sub
 
     End Class
