@@ -187,6 +187,42 @@ Namespace FilesTests
             Assert.Equal(CubeOfficeAppCore.DXFImporter.ResultOfLoadDXF.ERROR, New CubeOfficeAppCore.DXFImporter().LoadDXF(f, 1000, ""))
         End Sub
 
+        <Fact>
+        Public Sub AscGridImportSavesAndReloadsAsTde()
+            Dim doc = NewActiveDoc()
+            Dim f = TempFile("asc")
+            IO.File.WriteAllText(f, Lines("ncols 3", "nrows 2", "xllcorner 1000", "yllcorner 2000", "cellsize 10", "NODATA_value -9999", "1 2 3", "4 -9999 6"))
+            Dim idx As Integer
+            Dim dem = InOutData.ImportaDEMascPuglia(f, "Terreno", idx)
+            Assert.Equal(0, idx)
+            Assert.Equal(New co3d(1005, 2005, 0), dem.Origine)
+            Assert.Equal(4.0F, dem.Quote(0, 0))
+            Assert.Equal(3.0F, dem.Quote(2, 1))
+            Assert.True(Single.IsNaN(dem.Quote(1, 0)))
+            Assert.Equal(6.0, dem.quotaMAX)
+            Dim tde = TempFile("tde")
+            CubeOfficeAppCore.DEMSaver.SalvaDEMbin(dem, tde)
+            InOutData.ImportaTDE(tde, "Copia")
+            Dim dem2 = doc.GetDEMs().DEMByIndex(1)
+            Assert.Equal("Copia", dem2.Nome)
+            Assert.True(dem2.Caricato)
+            Assert.Equal(dem.Quote, dem2.Quote)
+            Assert.Equal(dem.InterpolaQuota(1012, 2008), dem2.InterpolaQuota(1012, 2008))
+        End Sub
+
+        <Fact>
+        Public Sub XyzGridImportFindsTheCellSize()
+            NewActiveDoc()
+            Dim f = TempFile("xyz")
+            IO.File.WriteAllText(f, Lines("0 0 1", "5 0 2", "10 0 3", "0 5 4", "10 5 6"))
+            Dim dem = InOutData.ImportaDEMXYZ(f, "xyz", 0)
+            Assert.Equal(3, dem.NColonne)
+            Assert.Equal(2, dem.NRighe)
+            Assert.Equal(5.0, dem.magliaX)
+            Assert.Equal(6.0F, dem.Quote(2, 1))
+            Assert.True(Single.IsNaN(dem.Quote(1, 1)))
+        End Sub
+
     End Class
 
 End Namespace

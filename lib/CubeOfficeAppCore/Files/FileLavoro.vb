@@ -216,6 +216,9 @@ Namespace CubeOfficeAppCore
 
         ''' <summary>Restores the owner links the records do not carry.</summary>
         Friend Sub Ricollega(doc As CubeBaseDocument)
+            For Each d In doc.DEMs.Items
+                If d.Quote Is Nothing Then d.Caricato = False
+            Next
             For Each p In doc.PuntiTopo.Items
                 p.Owner = doc.PuntiTopo
             Next
