@@ -223,6 +223,80 @@ Namespace FilesTests
             Assert.True(Single.IsNaN(dem.Quote(1, 1)))
         End Sub
 
+        <Fact>
+        Public Sub AsciiPointsImportWithHeaderAndTakenName()
+            Dim doc = NewActiveDoc()
+            doc.GetPuntiTopo().AddNewPoint("1")
+            Dim f = TempFile("txt")
+            IO.File.WriteAllText(f, Lines("Nome;E;N;Q;Descr", "1;10,5;20;3;spigolo", "2;x;5;1", "3;30;40"))
+            Assert.Equal(2, InOutData.ImportaASCII_SuGrafica(f, ";", True))
+            Dim punti = doc.GetPuntiTopo()
+            Assert.Equal(3, punti.GetCount())
+            Dim p = punti.PointByIndex(2)
+            Assert.NotEqual("1", p.Nome)
+            Assert.Equal(New co3d(10.5, 20, 3), p.Pos)
+            Assert.Equal("spigolo", p.Descrizione)
+            Assert.True(punti.PointExistsByName("3"))
+        End Sub
+
+        <Fact>
+        Public Sub CxfImportReadsParcelWithIslandTextAndFiducial()
+            Dim doc = NewActiveDoc()
+            Dim f = TempFile("cxf")
+            IO.File.WriteAllText(f, Lines("MAPPA", "A123_000100", "2000",
+                "BORDO", "101", "2", "0", "5", "5", "5", "5", "1", "7", "3", "0", "0", "10", "0", "10", "10", "0", "10", "2", "2", "3", "2", "3", "3",
+                "TESTO", "Via Roma", "1.5", "100", "50", "60",
+                "FIDUCIALE", "12", "13", "1000", "2000", "1001", "2001", "EOF"))
+            InOutData.ImportaFileCXF(f)
+            Dim cont = doc.GetContorni()
+            Assert.Equal(2, cont.GetCount())
+            Dim c = cont.ContornoByIndex(1)
+            Assert.Equal("101", c.Nome)
+            Assert.Equal(4, c.NumV)
+            Assert.Equal(New co3d(10, 10, 0), c.vertex(3))
+            Assert.Equal(cont.ContornoByIndex(2).Nome, c.AreeInterne)
+            Assert.Equal(3, cont.ContornoByIndex(2).NumV)
+            Dim via = doc.GetEntDisPianta().Items.First(Function(d) d.Stri = "Via Roma")
+            Assert.Equal(-Math.PI / 2, via.VertexCoords(2).y, 9)
+            Dim pf = doc.GetPuntiTopo().PointByName("PF12")
+            Assert.Equal(New co3d(1000, 2000, 0), pf.Pos)
+        End Sub
+
+        <Fact>
+        Public Sub ShapefilePolygonBecomesClosedPolyline()
+            Dim doc = NewActiveDoc()
+            Dim f = TempFile("shp")
+            Dim be = Function(v As Integer) BitConverter.GetBytes(v).Reverse().ToArray()
+            Using w As New IO.BinaryWriter(IO.File.Create(f))
+                Dim rec = 4 + 32 + 8 + 4 + 4 * 16
+                w.Write(be(9994)) : w.Write(New Byte(19) {}) : w.Write(be((100 + 8 + rec) \ 2)) : w.Write(1000) : w.Write(5) : w.Write(New Byte(63) {})
+                w.Write(be(1)) : w.Write(be(rec \ 2)) : w.Write(5) : w.Write(New Byte(31) {}) : w.Write(1) : w.Write(4) : w.Write(0)
+                For Each v In {0.0, 0, 10, 0, 10, 5, 0, 0}
+                    w.Write(v)
+                Next
+            End Using
+            Assert.Equal(1, InOutData.ImportaFileShape(f))
+            Dim d = doc.GetEntDisPianta().EntDisPiantaByIndex(1)
+            Assert.Equal(3, d.Num)
+            Assert.Equal(1S, d.Flags)
+            Assert.Equal(New co3d(10, 5, 0), d.VertexCoords(3))
+            Assert.Equal(IO.Path.GetFileNameWithoutExtension(f), doc.GetLayers().LayerByIndex(d.Layer).Nome)
+        End Sub
+
+        <Fact>
+        Public Sub RasterIsPlacedByItsWorldFile()
+            NewActiveDoc()
+            Dim f = TempFile("png")
+            Using b As New Bitmap(20, 10)
+                b.Save(f, Imaging.ImageFormat.Png)
+            End Using
+            IO.File.WriteAllText(IO.Path.ChangeExtension(f, ".pgw"), Lines("0.5", "0", "0", "-0.5", "1000", "2000"))
+            Dim r = InOutData.ImportaFileRasterGIS(f)
+            Assert.Equal(0.5, r.FattScalaX)
+            Assert.Equal(New co3d(1000, 1995, 0), r.Origine)
+            Assert.Equal(20, r.Bmp.Width)
+        End Sub
+
     End Class
 
 End Namespace

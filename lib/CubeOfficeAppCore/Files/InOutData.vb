@@ -4,7 +4,7 @@ Imports CubeDoc.Types
 Namespace CubeOfficeAppCore
 
     ''' <summary>Imports and exports of the job: layers by name, blocks, GPS points, Pregeo and GIS files.</summary>
-    Public Module InOutData
+    Partial Public Module InOutData
 
         ''' <summary>Index of the layer named nome; when missing, creates it (hidden if invisibile) or returns -1.</summary>
         Public Function LayerByName(nome As String, crea As Boolean, invisibile As Boolean, Optional doc As CubeBaseDocument = Nothing) As Short
