@@ -297,6 +297,39 @@ Namespace FilesTests
             Assert.Equal(20, r.Bmp.Width)
         End Sub
 
+        <Fact>
+        Public Sub PregeoBookletGivesSurveyPointsAndOutline()
+            Dim doc = NewActiveDoc()
+            Dim f = TempFile("dat")
+            IO.File.WriteAllText(f, Lines("0|01012024|Rossi|A123|", "1|S1|1.55|", "2|P1|120.5000|99.8000|35.12|1.8|spigolo|", "2|P2|150|100|20|1.8||",
+                "5|A|0|0|10|", "5|B|10|0|10|", "5|C|10|10|10|", "7|101|A|B|C|", "7|102|A|X|C|"))
+            Dim r = PregeoDATImporter.ImportaFileDat(f)
+            Assert.Equal(1, r.Item1)
+            Assert.Equal(4, r.Item2)
+            Dim st = doc.GetFieldbook().SurveyByIndex(1).TPSStationByIndex(1)
+            Assert.Equal(1.55, st.HsStazione)
+            Assert.Equal(2, st.GetTPSMeasureCount())
+            Assert.Equal(35.12, st.Measures(0).DTdiritta)
+            Dim c = doc.GetContorni().ContornoByIndex(1)
+            Assert.Equal("101", c.Nome)
+            Assert.Equal(New co3d(10, 10, 10), c.vertex(3))
+            Assert.Equal(1, doc.GetContorni().GetCount())
+        End Sub
+
+        <Fact>
+        Public Sub MapExtractGoesOnEmpLayersWithPrefixedFiducials()
+            Dim doc = NewActiveDoc()
+            Dim f = TempFile("emp")
+            IO.File.WriteAllText(f, Lines("MAPPA", "A123_000100", "2000", "BORDO", "7+", "1", "0", "0", "0", "0", "0", "0", "3", "0", "0", "1", "0", "1", "1",
+                "FIDUCIALE", "5", "13", "1", "2", "1", "2", "EOF"))
+            Dim idLib As Short = 3
+            InOutData.ImportaFileEMP(f, "B", idLib, False)
+            Assert.Equal(3S, idLib)
+            Dim c = doc.GetContorni().ContornoByIndex(1)
+            Assert.Equal("EMP_Fabbricati", doc.GetLayers().LayerByIndex(c.layer).Nome)
+            Assert.True(doc.GetPuntiTopo().PointExistsByName("BPF5"))
+        End Sub
+
     End Class
 
 End Namespace

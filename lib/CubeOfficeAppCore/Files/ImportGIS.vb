@@ -61,6 +61,12 @@ Namespace CubeOfficeAppCore
         ''' point entity; LINEA (code, vertices, x y...) a polyline. The header (MAPPA, sheet name, scale) is skipped.
         ''' </summary>
         Public Sub ImportaFileCXF(file As String)
+            Dim layer = LayerByName(IO.Path.GetFileNameWithoutExtension(file), True, False)
+            LeggiMappaCXF(file, layer, layer, layer, "", True)
+        End Sub
+
+        ''' <summary>The CXF reader: parcels, buildings (codes ending in "+") and texts on their layers; fiducial points named prefisso + "PF" + code, only with conFiduciali.</summary>
+        Private Sub LeggiMappaCXF(file As String, layerParticelle As Short, layerFabbricati As Short, layerTesti As Short, prefisso As String, conFiduciali As Boolean)
             Dim doc = var_global.getActiveDocument()
             Dim r = IO.File.ReadAllLines(file, Text.Encoding.Default).Select(Function(l) l.Trim()).ToList()
             Dim i = 0
@@ -70,7 +76,6 @@ Namespace CubeOfficeAppCore
                           i += 1
                           Return v
                       End Function
-            Dim layerMappa = LayerByName(IO.Path.GetFileNameWithoutExtension(file), True, False)
             Dim layerPF = LayerByName("Punti Fiduciali", True, False)
             While i < r.Count
                 Dim k = r(i)
@@ -90,7 +95,7 @@ Namespace CubeOfficeAppCore
                         Dim esterno As Contorno = Nothing
                         For j = 0 To anelli.Count - 1
                             Dim c = doc.Contorni.AddNewContorno_AutoUID()
-                            c.layer = layerMappa : c.Tipo = 1 : c.NumV = anelli(j)
+                            c.layer = If(codice.EndsWith("+"), layerFabbricati, layerParticelle) : c.Tipo = 1 : c.NumV = anelli(j)
                             c.Nome = If(j = 0, codice, codice & "_" & j)
                             ReDim c.vertex(c.NumV) : ReDim c.ColTl(c.NumV)
                             For v = 1 To c.NumV
@@ -100,17 +105,18 @@ Namespace CubeOfficeAppCore
                             If j = 0 Then esterno = c Else nomi.Add(c.Nome)
                         Next
                         esterno.AreeInterne = String.Join("|", nomi)
-                        If codice <> "" Then AggiungiTesto(doc, layerMappa, codice, h, ang, tx, ty)
+                        If codice <> "" Then AggiungiTesto(doc, layerTesti, codice, h, ang, tx, ty)
                     Case "TESTO"
                         Dim t = r(i) : i += 1
                         Dim h = num(), ang = num(), x = num()
-                        AggiungiTesto(doc, layerMappa, t, h, ang, x, num())
+                        AggiungiTesto(doc, layerTesti, t, h, ang, x, num())
                     Case "FIDUCIALE"
                         Dim codice = r(i) : i += 1
                         num()
                         Dim x = num(), y = num()
                         num() : num()
-                        Dim p = doc.PuntiTopo.AddNewPointWithUniqueName("PF" & codice, True)
+                        If Not conFiduciali Then Continue While
+                        Dim p = doc.PuntiTopo.AddNewPointWithUniqueName(prefisso & "PF" & codice, True)
                         p.AddFixedCoords(False, New co3d(x, y, 0))
                         p.Layer = layerPF
                     Case "SIMBOLO"
@@ -118,14 +124,14 @@ Namespace CubeOfficeAppCore
                         num()
                         Dim x = num()
                         Dim d = doc.EntDisPianta.AddNewEntityOfType_AutoUID(EntityTypeEnum.Punto)
-                        d.Layer = layerMappa
+                        d.Layer = layerParticelle
                         d.SetVertexCount(1, False)
                         d.VertexCoords(1) = New co3d(x, num(), 0)
                     Case "LINEA"
                         i += 1
                         Dim nv = CInt(num())
                         Dim d = doc.EntDisPianta.AddNewEntityOfType_AutoUID(EntityTypeEnum.Polilinea)
-                        d.Layer = layerMappa
+                        d.Layer = layerParticelle
                         d.SetVertexCount(nv, False)
                         For v = 1 To nv
                             Dim x = num()
