@@ -330,6 +330,70 @@ Namespace FilesTests
             Assert.True(doc.GetPuntiTopo().PointExistsByName("BPF5"))
         End Sub
 
+        <Theory>
+        <InlineData("rw5out")>
+        <InlineData("geogisout")>
+        <InlineData("cubeaout")>
+        Public Sub GpsExportIsReadBackByItsImporter(formato As String)
+            Dim doc = NewActiveDoc()
+            Dim recs As New List(Of RecordGPS) From {
+                New RecordGPS With {.Base = True, .Nome = "B1", .Lat = 45.5, .Lon = -9.25, .Alt = 100, .Antenna = 1.5, .Griglia = New co3d(1000, 2000, 50), .HasGrid = True},
+                New RecordGPS With {.Nome = "R1", .Info = "palo", .Lat = 45.51234567, .Lon = -9.2, .Alt = 101, .Griglia = New co3d(1100, 2100, 51), .HasGrid = True}}
+            FileGPSTest.Aggiungi(recs)
+            Dim f = TempFile("gps")
+            Dim e As New ExportGPS With {.what = formato}
+            e.doExport(f)
+            NewActiveDoc()
+            Dim s As CubeSurvey
+            Select Case formato
+                Case "rw5out" : s = RW5Importer.ImportaRW5(f)
+                Case "geogisout" : s = GeoGISImporter.ImportaGeogis(f)
+                Case Else : s = CubeAImporter_v4_2.ImportaCubeA(f)
+            End Select
+            Dim st = s.GPSStationByIndex(1)
+            Assert.Equal("B1", st.name)
+            Dim b = st.Baselines(0)
+            Assert.Equal("palo", b.info)
+            Dim g As co3g
+            b.GetGeogDegAtGround(g)
+            Assert.Equal(45.51234567, g.Lat, 7)
+            Assert.Equal(-9.2, g.Lon, 7)
+            Assert.Equal(New co3d(1100, 2100, 51), var_global.getActiveDocument().GetPuntiTopo().PointByName("R1").Pos)
+        End Sub
+
+        <Fact>
+        Public Sub KmlHoldsTheGpsPointsAndKmzIsWritten()
+            NewActiveDoc()
+            FileGPSTest.Aggiungi(New List(Of RecordGPS) From {New RecordGPS With {.Base = True, .Nome = "B1", .Lat = 45, .Lon = 9, .Alt = 10}})
+            Dim f = TempFile("kml")
+            Assert.True(KMLExport.CreaFileKML(f, True, False, False, False, "FF", "2", 1, False, False))
+            Dim kml = XDocument.Load(f)
+            Dim ns As XNamespace = "http://www.opengis.net/kml/2.2"
+            Dim c = kml.Descendants(ns + "coordinates").Single().Value.Split(","c).Select(Function(x) Double.Parse(x, Globalization.CultureInfo.InvariantCulture)).ToArray()
+            Assert.Equal(9.0, c(0), 7)
+            Assert.Equal(45.0, c(1), 7)
+            Assert.True(IO.File.Exists(IO.Path.ChangeExtension(f, ".kmz")))
+        End Sub
+
     End Class
+
+    Friend Module FileGPSTest
+        Sub Aggiungi(recs As List(Of RecordGPS))
+            Dim fb = var_global.getActiveDocument().GetFieldbook()
+            Dim st As CubeGPSStation = Nothing
+            For Each r In recs
+                Dim g As CubeBaseGPSStation
+                If r.Base Then
+                    st = fb.AddNewSurvey("S").AddNewGPSStation(r.Nome)
+                    g = st
+                Else
+                    g = st.AddNewGPSBaseline(r.Nome)
+                End If
+                g.info = r.Info
+                g.SetGeogDegAtGround(r.Lat, r.Lon, r.Alt, r.Antenna)
+                g.gridCoordsAtGround = r.Griglia
+            Next
+        End Sub
+    End Module
 
 End Namespace
