@@ -375,6 +375,37 @@ Namespace FilesTests
             Assert.True(IO.File.Exists(IO.Path.ChangeExtension(f, ".kmz")))
         End Sub
 
+        <Fact>
+        Public Sub DxfExportIsReadBackByTheImporter()
+            Dim doc = NewActiveDoc()
+            doc.GetLayers().AddNewLayer("Muri").Colore = 5
+            doc.SetActiveLayerIndex(2)
+            Line(doc, 1, 2, 3, 4)
+            Dim a = doc.GetEntDisPianta().AddNewEntityOfType_AutoUID(EntityTypeEnum.Arco)
+            a.SetVertexCount(2, False)
+            a.VertexCoords(1) = New co3d(10, 10, 0)
+            a.VertexCoords(2) = New co3d(5, 1, 2)
+            Dim pl = doc.GetEntDisPianta().AddNewEntityOfType_AutoUID(EntityTypeEnum.Polilinea)
+            pl.SetVertexCount(3, False)
+            pl.VertexCoords(3) = New co3d(7, 8, 9)
+            pl.Flags = 1
+            doc.GetPuntiTopo().AddNewPoint("P9").Pos = New co3d(5, 6, 7)
+            Dim f = TempFile("dxf")
+            CubeOfficeAppCore.frm_dxf.ScriviDXF(f, True)
+            Dim doc2 = NewActiveDoc()
+            Assert.Equal(CubeOfficeAppCore.DXFImporter.ResultOfLoadDXF.OK, New CubeOfficeAppCore.DXFImporter().LoadDXF(f, 1000, ""))
+            Dim ents = doc2.GetEntDisPianta()
+            Assert.Equal(5, ents.GetCount())
+            Assert.Equal(New co3d(3, 4, 5), ents.EntDisPiantaByIndex(1).VertexCoords(2))
+            Assert.Equal(5, doc2.GetLayers().LayerByName("Muri").Colore)
+            Dim a2 = ents.EntDisPiantaByIndex(2).VertexCoords(2)
+            Assert.Equal(1.0, a2.y, 9)
+            Assert.Equal(2.0, a2.z, 9)
+            Assert.Equal(1S, ents.EntDisPiantaByIndex(3).Flags)
+            Assert.Equal(New co3d(7, 8, 9), ents.EntDisPiantaByIndex(3).VertexCoords(3))
+            Assert.Equal("P9", ents.EntDisPiantaByIndex(5).Stri)
+        End Sub
+
     End Class
 
     Friend Module FileGPSTest
