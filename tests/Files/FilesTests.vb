@@ -39,7 +39,7 @@ Namespace FilesTests
             h.hatchData.lines.Add(New HatchLine With {.x1 = 1, .y2 = 2})
             Dim p = doc.GetPuntiTopo().AddNewPoint("P1")
             p.Pos = New co3d(100.125, 200.5, 3.75)
-            p.Etichetta = "riga1" & vbCrLf & "riga2"
+            p.Etichetta = "[riga1]"
             p.AddCoordSource(False, PointCoordSourceType.Manual, 7, p.Pos)
             Dim s = doc.GetFieldbook().AddNewSurvey("Rilievo")
             Dim st = s.AddNewGPSStation("BASE")
@@ -111,6 +111,8 @@ Namespace FilesTests
             doc.SetActiveLayerIndex(2)
             Line(doc, 10, 10, 20, 10).Sel = True
             Line(doc, 0, 0, 1, 1)
+            doc.GetPuntiTopo().AddNewPoint("B").Sel = True
+            doc.GetPuntiTopo().PointByName("B").Etichetta = "[x]" & vbCrLf & "y"
             Dim p = doc.GetPuntiTopo().AddNewPoint("A")
             p.Pos = New co3d(10, 10, 0)
             p.Sel = True
@@ -128,6 +130,7 @@ Namespace FilesTests
             Assert.Equal(New co3d(120, 210, 5), d.VertexCoords(2))
             Assert.Equal(5, d.NumBlocco)
             Assert.Equal("Blocco", doc2.GetLayers().LayerByIndex(d.Layer).Nome)
+            Assert.Equal("[x]" & vbCrLf & "y", doc2.GetPuntiTopo().PointByName("B").Etichetta)
         End Sub
 
         <Fact>
@@ -404,6 +407,23 @@ Namespace FilesTests
             Assert.Equal(1S, ents.EntDisPiantaByIndex(3).Flags)
             Assert.Equal(New co3d(7, 8, 9), ents.EntDisPiantaByIndex(3).VertexCoords(3))
             Assert.Equal("P9", ents.EntDisPiantaByIndex(5).Stri)
+        End Sub
+
+        <Fact>
+        Public Sub DeletingASurveyDeletesOnlyThePointsItAloneGave()
+            Dim doc = NewActiveDoc()
+            Dim fb = doc.GetFieldbook()
+            Dim s1 = fb.AddNewSurvey("A"), s2 = fb.AddNewSurvey("B")
+            Dim st1 = s1.AddNewTPStation("S1"), st2 = s2.AddNewTPStation("S2")
+            Dim solo = doc.GetPuntiTopo().AddNewPoint("solo"), due = doc.GetPuntiTopo().AddNewPoint("due")
+            solo.AddCoordSource(True, PointCoordSourceType.TotalStation, st1.GetUIDValue(), New co3d(1, 1, 1))
+            due.AddCoordSource(True, PointCoordSourceType.TotalStation, st1.GetUIDValue(), New co3d(2, 2, 2))
+            due.AddCoordSource(True, PointCoordSourceType.TotalStation, st2.GetUIDValue(), New co3d(2, 2, 2))
+            InOutData.CancellaLavoro(1, True, False)
+            Assert.Equal(1, fb.GetSurveyCount())
+            Assert.Equal("B", fb.SurveyByIndex(1).Titolo)
+            Assert.True(solo.IsDeleted())
+            Assert.False(due.IsDeleted())
         End Sub
 
     End Class

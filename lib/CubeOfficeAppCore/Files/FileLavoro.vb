@@ -149,8 +149,12 @@ Namespace CubeOfficeAppCore
         Friend Function LeggiSezioni(file As String) As Dictionary(Of String, List(Of String))
             Dim r As New Dictionary(Of String, List(Of String))
             Dim corrente As List(Of String) = Nothing
+            Dim prec = ""
             For Each l In IO.File.ReadAllLines(file, Text.Encoding.UTF8)
-                If l.StartsWith("[") AndAlso l.EndsWith("]") AndAlso Not l.Contains(Chr(1)) Then
+                ' The line after a point row is its label, whatever it looks like.
+                Dim etichetta = prec.StartsWith("pt" & Chr(1))
+                prec = l
+                If l.StartsWith("[") AndAlso l.EndsWith("]") AndAlso Not l.Contains(Chr(1)) AndAlso Not etichetta Then
                     corrente = New List(Of String)
                     r(l) = corrente
                 ElseIf corrente IsNot Nothing Then

@@ -7,7 +7,7 @@ Namespace CubeOfficeAppCore
     Partial Public Module InOutData
 
         ''' <summary>Index of the layer named nome; when missing, creates it (hidden if invisibile) or returns -1.</summary>
-        Public Function LayerByName(nome As String, crea As Boolean, invisibile As Boolean, Optional doc As CubeBaseDocument = Nothing) As Short
+        Public Function LayerByName(nome As String, crea As Boolean, Optional invisibile As Boolean = False, Optional doc As CubeBaseDocument = Nothing) As Short
             Dim layers = If(doc, var_global.getActiveDocument()).Layers
             Dim i = layers.LayerIndexByName(nome)
             If i > 0 Then Return CShort(i)
