@@ -60,6 +60,7 @@ Namespace CubeOfficeAppCore
                 Dim righe As List(Of String) = Nothing
                 If sez.TryGetValue("[variabili]", righe) Then FileLavoroTHP.LeggiVariabili(righe, outP, Nothing)
                 doc.Loading = True
+                If Not sez.ContainsKey("[variabili]") Then Throw New IO.InvalidDataException(inP.FileLavoro)
                 If Not FileLavoroTHP.LeggiDocumento(sez, doc) Then
                     ' A block file: only the fixed sections.
                     Dim nessuno As Boolean

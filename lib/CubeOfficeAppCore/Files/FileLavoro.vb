@@ -124,8 +124,9 @@ Namespace CubeOfficeAppCore
             w.WriteLine(Riga("eob", ""))
         End Sub
 
+        ''' <summary>The document's collections; the point clouds are left out: their data live in the cloud library, not in the document.</summary>
         Private Function CampiDocumento() As IEnumerable(Of FieldInfo)
-            Return GetType(CubeBaseDocument).GetFields(BindingFlags.Public Or BindingFlags.Instance).Where(Function(f) Not f.FieldType.IsValueType)
+            Return GetType(CubeBaseDocument).GetFields(BindingFlags.Public Or BindingFlags.Instance).Where(Function(f) Not f.FieldType.IsValueType AndAlso f.Name <> "PointClouds")
         End Function
 
         ''' <summary>Writes the job: preview, settings, the fixed sections, then every collection in full.</summary>

@@ -155,7 +155,7 @@ Namespace CubeOfficeAppCore
         Friend Sub ScriviOggetto(w As IO.TextWriter, tag As String, o As Object, Optional dichiarato As Type = Nothing)
             Dim t = o.GetType()
             Dim sb As New Text.StringBuilder(tag)
-            If dichiarato IsNot Nothing AndAlso dichiarato IsNot t Then sb.Append(Sep).Append("@type=").Append(t.AssemblyQualifiedName)
+            If dichiarato IsNot Nothing AndAlso dichiarato IsNot t Then sb.Append(Sep).Append("@type=").Append(t.FullName).Append(", ").Append(t.Assembly.GetName().Name)
             Dim figli As New List(Of FieldInfo)
             For Each f In Campi(t)
                 If IsValore(f.FieldType) Then
