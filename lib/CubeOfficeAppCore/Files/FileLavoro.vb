@@ -246,8 +246,8 @@ Namespace CubeOfficeAppCore
 
         ''' <summary>
         ''' Adds the [layer], [entcad] and [puntitopo] items of a job or block file to doc, moved by
-        ''' (dx, dy, dz): new layers only by new names; entities take numBlocco when it is not 0 and are
-        ''' left selected; points whose name exists are skipped (puntiEsistenti becomes True).
+        ''' (dx, dy, dz): new layers only by new names; entities take block number numBlocco (0: none) and
+        ''' are left selected; points whose name exists are skipped (puntiEsistenti becomes True).
         ''' </summary>
         Friend Sub AggiungiBlocco(sezioni As Dictionary(Of String, List(Of String)), doc As CubeBaseDocument, dx As Double, dy As Double, dz As Double,
                                   numBlocco As Integer, ByRef puntiEsistenti As Boolean)
@@ -270,7 +270,7 @@ Namespace CubeOfficeAppCore
                     If c(0) <> "ec" OrElse c.Length < 13 Then Continue While
                     Dim d = doc.EntDisPianta.AddNewEntityOfType_AutoUID(CType(CShort(LeggiNum(c(1))), EntityTypeEnum))
                     d.Colore = CInt(LeggiNum(c(2))) : d.Flags = CShort(LeggiNum(c(3)))
-                    d.NumBlocco = If(numBlocco <> 0, numBlocco, CInt(LeggiNum(c(4))))
+                    d.NumBlocco = numBlocco
                     d.Spessore = CInt(LeggiNum(c(7))) : d.Stri = c(8) : d.StriNomi = c(9) : d.TipoLin = CInt(LeggiNum(c(10)))
                     Dim n = CInt(LeggiNum(c(11)))
                     d.SetVertexCount(n, False)

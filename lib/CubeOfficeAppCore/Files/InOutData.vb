@@ -35,7 +35,7 @@ Namespace CubeOfficeAppCore
 
         ''' <summary>
         ''' Adds a block file moved from (x1, y1, z1) to (x2, y2, z2); entities get block number numBlocco
-        ''' (0 keeps the file's). puntiEsistenti: some points were skipped because their names exist.
+        ''' (0: no block). puntiEsistenti: some points were skipped because their names exist.
         ''' </summary>
         Public Sub ImportaBloccoTHP(file As String, x1 As Double, y1 As Double, z1 As Double, x2 As Double, y2 As Double, z2 As Double,
                                     ByRef puntiEsistenti As Boolean, numBlocco As Integer)
