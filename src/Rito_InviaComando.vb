@@ -61,7 +61,7 @@ Module Rito_InviaComando
                 CompletaComando(L_CmdIS, r2s2d, StriCmd)
                 Exit Sub
             ElseIf L_CmdIS.VarCmdP = MsgLoaderImp.GetMsg(492) And L_CmdIS.VarCmdS = 4 AndAlso ActWnd = 1 Then
-                DisegnaTestoDinamico(StriCmd, EntDisPianta)
+                Cmd_dyntext.DisegnaTestoDinamico(StriCmd, EntDisPianta)
                 Exit Sub
             ElseIf L_CmdIS.VarCmdP = "" And rito.TipoGrips > 0 Then
                 rito.GripsDaTastiera(StriCmd)
@@ -70,7 +70,7 @@ Module Rito_InviaComando
                 StringUtils.estrai(",", StriCmd)
                 Dim x As Double = Val(StringUtils.StrEstr(0))
                 Dim y As Double = Val(StringUtils.StrEstr(1))
-                Run(L_CmdIS, x, y)
+                Cmd_autobound.Run(L_CmdIS, x, y)
                 rito.LblIstruz.Text = ""
                 L_CmdIS.VarCmdP = ""
                 Exit Sub
