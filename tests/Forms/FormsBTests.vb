@@ -1,0 +1,48 @@
+Imports CubeDoc.Types
+Imports CubeOfficeAppCore
+Imports Xunit
+Imports RotoParams = CubeOfficeAppCore.Frm_RotoTraslazione.RotoParamsType
+
+Namespace FormsB
+
+    Public Class RotoTraslazioneTests
+
+        Private Shared Sub Vicino(atteso As co3d, p As co3d)
+            Assert.Equal(atteso.x, p.x, 6)
+            Assert.Equal(atteso.y, p.y, 6)
+            Assert.Equal(atteso.z, p.z, 6)
+        End Sub
+
+        ' Old points turned by 90 degrees about the origin, moved by (100, 200) and raised by 5.
+        Private Shared ReadOnly Vecchi As co3d() = {New co3d(0, 0, 10), New co3d(10, 0, 11), New co3d(0, 20, 12)}
+        Private Shared ReadOnly Nuovi As co3d() = {New co3d(100, 200, 15), New co3d(100, 210, 16), New co3d(80, 200, 17)}
+
+        <Fact>
+        Public Sub RototraslazionePianaRitrovaRotazioneETraslazione()
+            Dim p = RotoParams.Calcola(1, Vecchi, Nuovi).Value
+            Vicino(New co3d(95, 205, 3), p.rototraslaPunto(5, 5, 3, False))
+            Vicino(New co3d(95, 205, 8), p.rototraslaPunto(5, 5, 3, True))
+        End Sub
+
+        <Fact>
+        Public Sub AffineRichiedeTrePuntiERiproduceLaScala()
+            Assert.False(RotoParams.Calcola(3, {Vecchi(0), Vecchi(1)}, {Nuovi(0), Nuovi(1)}).HasValue)
+            Dim doppi = Nuovi.Select(Function(c) New co3d(2 * c.x, 3 * c.y, c.z)).ToArray()
+            Dim p = RotoParams.Calcola(3, Vecchi, doppi).Value
+            Vicino(New co3d(190, 615, 0), p.rototraslaPunto(5, 5, 0, False))
+        End Sub
+
+        <Fact>
+        Public Sub ProiettivaConPuntiAllineatiNonSiCalcola()
+            Dim allineati = {New co3d(0, 0, 0), New co3d(1, 1, 0), New co3d(2, 2, 0), New co3d(3, 3, 0)}
+            Assert.False(RotoParams.Calcola(4, allineati, allineati).HasValue)
+            Dim quadrato = {New co3d(0, 0, 0), New co3d(1, 0, 0), New co3d(1, 1, 0), New co3d(0, 1, 0)}
+            Dim trapezio = {New co3d(0, 0, 0), New co3d(2, 0, 0), New co3d(1.5, 1, 0), New co3d(0.5, 1, 0)}
+            Dim p = RotoParams.Calcola(4, quadrato, trapezio).Value
+            Vicino(New co3d(1.5, 1, 0), p.rototraslaPunto(1, 1, 0, False))
+            Assert.NotEqual(0.0, p.ValR(7))
+        End Sub
+
+    End Class
+
+End Namespace
