@@ -29,18 +29,26 @@ Namespace CubeOfficeAppCore
 
             ' Least squares fit of the old points on the new ones. Nothing when there are too few
             ' pairs (1 for types 1-2, 3 for affine, 4 for projective) or they are degenerate.
-            Public Shared Function Calcola(ByVal tipo As Short, ByVal vecchi As IList(Of co3d), ByVal nuovi As IList(Of co3d)) As RotoParamsType?
+            Public Shared Function Calcola(ByVal tipo As Short, ByVal vecchi As IList(Of co3d), ByVal nuovi As IList(Of co3d), Optional ByVal pesi As IList(Of Double) = Nothing) As RotoParamsType?
                 Dim n As Integer = vecchi.Count
                 Dim minimo As Integer = If(tipo = 3, 3, If(tipo = 4, 4, 1))
                 If n < minimo Then Return Nothing
                 Dim p As New RotoParamsType With {.TipoRoto = tipo, .ValR = New Double(7) {}}
+                Dim w(n - 1) As Double
+                Dim sw As Double
                 For i = 0 To n - 1
-                    p.Dz += (nuovi(i).z - vecchi(i).z) / n
+                    w(i) = If(pesi Is Nothing, 1.0, pesi(i))
+                    sw += w(i)
+                Next
+                If sw <= 0 Then Return Nothing
+                For i = 0 To n - 1
+                    p.Dz += w(i) * (nuovi(i).z - vecchi(i).z) / sw
                 Next
                 Select Case tipo
                     Case 3, 4
                         Dim righe As New List(Of Double())
                         Dim termini As New List(Of Double)
+                        Dim wr As New List(Of Double)
                         For i = 0 To n - 1
                             Dim x = vecchi(i).x, y = vecchi(i).y, X1 = nuovi(i).x, Y1 = nuovi(i).y
                             If tipo = 3 Then
@@ -52,21 +60,23 @@ Namespace CubeOfficeAppCore
                             End If
                             termini.Add(X1)
                             termini.Add(Y1)
+                            wr.Add(w(i))
+                            wr.Add(w(i))
                         Next
-                        Dim s = MinimiQuadrati(righe, termini)
+                        Dim s = MinimiQuadrati(righe, termini, wr)
                         If s Is Nothing Then Return Nothing
                         Array.Copy(s, p.ValR, s.Length)
                     Case Else
                         Dim xm, ym, Xm1, Ym1 As Double
                         For i = 0 To n - 1
-                            xm += vecchi(i).x / n : ym += vecchi(i).y / n
-                            Xm1 += nuovi(i).x / n : Ym1 += nuovi(i).y / n
+                            xm += w(i) * vecchi(i).x / sw : ym += w(i) * vecchi(i).y / sw
+                            Xm1 += w(i) * nuovi(i).x / sw : Ym1 += w(i) * nuovi(i).y / sw
                         Next
                         Dim a, b As Double
                         For i = 0 To n - 1
                             Dim dx = vecchi(i).x - xm, dy = vecchi(i).y - ym, dX1 = nuovi(i).x - Xm1, dY1 = nuovi(i).y - Ym1
-                            a += dx * dX1 + dy * dY1
-                            b += dx * dY1 - dy * dX1
+                            a += w(i) * (dx * dX1 + dy * dY1)
+                            b += w(i) * (dx * dY1 - dy * dX1)
                         Next
                         Dim t As Double = Math.Atan2(b, a)
                         p.ValR(0) = Math.Cos(t) : p.ValR(1) = -Math.Sin(t)
@@ -78,15 +88,15 @@ Namespace CubeOfficeAppCore
             End Function
 
             ' Normal equations solved by Gauss elimination; Nothing if singular.
-            Private Shared Function MinimiQuadrati(ByVal righe As List(Of Double()), ByVal termini As List(Of Double)) As Double()
+            Private Shared Function MinimiQuadrati(ByVal righe As List(Of Double()), ByVal termini As List(Of Double), ByVal w As List(Of Double)) As Double()
                 Dim m As Integer = righe(0).Length
                 Dim N(m - 1, m) As Double
                 For k = 0 To righe.Count - 1
                     For i = 0 To m - 1
                         For j = 0 To m - 1
-                            N(i, j) += righe(k)(i) * righe(k)(j)
+                            N(i, j) += w(k) * righe(k)(i) * righe(k)(j)
                         Next
-                        N(i, m) += righe(k)(i) * termini(k)
+                        N(i, m) += w(k) * righe(k)(i) * termini(k)
                     Next
                 Next
                 For c = 0 To m - 1
