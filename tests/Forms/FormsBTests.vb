@@ -45,4 +45,16 @@ Namespace FormsB
 
     End Class
 
+    Public Class EsportaCoordinateTests
+
+        <Fact>
+        Public Sub GsiScriveNomeECoordinateInMillimetriConSegno()
+            Assert.Equal("*110007+0000000000000A10 81..10+0000000001234568 82..10-0000000000005000 83..10+0000000000100000 ",
+                         Frm_EsportaCoordinateLibretto.RigaFile("expgsi16", 7, "A10", 1234.5678, -5.0, 100.0, ""))
+            Assert.Equal("110001+00000A10 81..10+34567890 82..10+00000000 83..10+00000000 ",
+                         Frm_EsportaCoordinateLibretto.RigaFile("expgsi8", 1, "A10", 1234567.89, 0, 0, ""))
+        End Sub
+
+    End Class
+
 End Namespace
