@@ -51,7 +51,7 @@ Namespace CubeOfficeAppCore
             Return True
         End Function
 
-        Friend Shared Function RigaFile(formato As String, n As Integer, nome As String, x As Double, y As Double, z As Double, codice As String) As String
+        Public Shared Function RigaFile(formato As String, n As Integer, nome As String, x As Double, y As Double, z As Double, codice As String) As String
             Dim inv = CultureInfo.InvariantCulture
             Select Case formato
                 Case "expgsi16", "expgsi8"
