@@ -57,4 +57,47 @@ Namespace FormsB
 
     End Class
 
+    Public Class LibrettoTests
+
+        Private Shared Function Misura(nome As String, hz As Double, sd As Double) As frm_leggeFileLibretto.MisuraL
+            Return New frm_leggeFileLibretto.MisuraL With {.Nome = nome, .Hz = hz, .V = 100, .SD = sd, .Hp = 1.5}
+        End Function
+
+        ' A stands on a job point and is oriented on B; C, measured from A, is the next station,
+        ' oriented back on A.
+        <Fact>
+        Public Sub StazioniConcatenateOrientateSuiPuntiNoti()
+            Dim a As New frm_leggeFileLibretto.StazioneL With {.Nome = "A", .Hs = 1.5}
+            a.Misure.AddRange({Misura("B", 50, 0), Misura("C", 150, 10)})
+            Dim c As New frm_leggeFileLibretto.StazioneL With {.Nome = "C", .Hs = 1.6}
+            c.Misure.AddRange({Misura("A", 0, 10), Misura("D", 100, 5)})
+            Dim noti As New Dictionary(Of String, co3d) From {{"A", New co3d(100, 100, 10)}, {"B", New co3d(100, 200, 0)}}
+            frm_leggeFileLibretto.Calcola(New List(Of frm_leggeFileLibretto.StazioneL) From {c, a}, noti)
+            Assert.Equal(2S, a.Misure(0).TipoPunto)
+            Assert.False(a.Misure(0).Calcolata)
+            Vicino(New co3d(110, 100, 10), c.Pos)
+            Vicino(New co3d(110, 105, 10.1), c.Misure(1).Pos)
+        End Sub
+
+        <Fact>
+        Public Sub GsiSeparaStazioniEMisure()
+            Dim l = frm_leggeFileLibretto.LeggiGSI({"*110001+00000000000000S1 84..10+0000000000100000 85..10+0000000000200000 86..10+0000000000010000 88..10+0000000000001500",
+                                                    "*110002+0000000000000P10 21.322+0000000010000000 22.322+0000000010000000 31..00+0000000000012345 87..10+0000000000001300"})
+            Assert.Single(l)
+            Assert.True(l(0).Nota)
+            Vicino(New co3d(100, 200, 10), l(0).Pos)
+            Assert.Equal("P10", l(0).Misure(0).Nome)
+            Assert.Equal(100.0, l(0).Misure(0).Hz, 6)
+            Assert.Equal(12.345, l(0).Misure(0).SD, 6)
+            Assert.Equal(1.3, l(0).Misure(0).Hp, 6)
+        End Sub
+
+        Private Shared Sub Vicino(atteso As co3d, p As co3d)
+            Assert.Equal(atteso.x, p.x, 6)
+            Assert.Equal(atteso.y, p.y, 6)
+            Assert.Equal(atteso.z, p.z, 6)
+        End Sub
+
+    End Class
+
 End Namespace
