@@ -87,41 +87,23 @@ Namespace CubeOfficeAppCore
                 Return p
             End Function
 
-            ' Normal equations solved by Gauss elimination; Nothing if singular.
+            ' Normal equations, solved by LibrettoMisure.VarGlobal; Nothing if singular.
             Private Shared Function MinimiQuadrati(ByVal righe As List(Of Double()), ByVal termini As List(Of Double), ByVal w As List(Of Double)) As Double()
                 Dim m As Integer = righe(0).Length
-                Dim N(m - 1, m) As Double
+                Dim N(m - 1, m - 1) As Double, T(m - 1) As Double
                 For k = 0 To righe.Count - 1
                     For i = 0 To m - 1
                         For j = 0 To m - 1
                             N(i, j) += w(k) * righe(k)(i) * righe(k)(j)
                         Next
-                        N(i, m) += w(k) * righe(k)(i) * termini(k)
+                        T(i) += w(k) * righe(k)(i) * termini(k)
                     Next
                 Next
-                For c = 0 To m - 1
-                    Dim piv As Integer = c
-                    For r = c + 1 To m - 1
-                        If Math.Abs(N(r, c)) > Math.Abs(N(piv, c)) Then piv = r
-                    Next
-                    If Math.Abs(N(piv, c)) < 1.0E-12 Then Return Nothing
-                    For j = 0 To m
-                        Dim t = N(c, j) : N(c, j) = N(piv, j) : N(piv, j) = t
-                    Next
-                    For r = 0 To m - 1
-                        If r <> c Then
-                            Dim f = N(r, c) / N(c, c)
-                            For j = c To m
-                                N(r, j) -= f * N(c, j)
-                            Next
-                        End If
-                    Next
-                Next
-                Dim s(m - 1) As Double
-                For i = 0 To m - 1
-                    s(i) = N(i, m) / N(i, i)
-                Next
-                Return s
+                LibrettoMisure.VarGlobal.Uda = N
+                LibrettoMisure.VarGlobal.Udl = T
+                LibrettoMisure.VarGlobal.CalcoloMatrice(m)
+                If T.Any(Function(v) Double.IsNaN(v) OrElse Double.IsInfinity(v)) Then Return Nothing
+                Return T
             End Function
         End Structure
 
