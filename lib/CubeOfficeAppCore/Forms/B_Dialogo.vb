@@ -5,7 +5,7 @@ Namespace CubeOfficeAppCore
     Public Class B_Dialogo
         Inherits Form
 
-        Protected Corpo As New TableLayoutPanel With {.ColumnCount = 2, .AutoSize = True, .AutoSizeMode = AutoSizeMode.GrowAndShrink, .Padding = New Padding(6)}
+        Protected Corpo As New FlowLayoutPanel With {.FlowDirection = FlowDirection.TopDown, .WrapContents = False, .AutoSize = True, .AutoSizeMode = AutoSizeMode.GrowAndShrink, .Padding = New Padding(6)}
         Protected Barra As New FlowLayoutPanel With {.FlowDirection = FlowDirection.RightToLeft, .AutoSize = True, .AutoSizeMode = AutoSizeMode.GrowAndShrink, .Dock = DockStyle.Fill}
         Protected BtnOK As New Button With {.Text = "OK"}
         Protected BtnAnnulla As New Button With {.Text = MsgLoaderImp.GetMsg(127), .DialogResult = DialogResult.Cancel}
@@ -18,7 +18,7 @@ Namespace CubeOfficeAppCore
             ShowInTaskbar = False
             AutoSize = True
             AutoSizeMode = AutoSizeMode.GrowAndShrink
-            Dim esterno As New TableLayoutPanel With {.ColumnCount = 1, .AutoSize = True, .AutoSizeMode = AutoSizeMode.GrowAndShrink}
+            Dim esterno As New FlowLayoutPanel With {.FlowDirection = FlowDirection.TopDown, .WrapContents = False, .AutoSize = True, .AutoSizeMode = AutoSizeMode.GrowAndShrink}
             esterno.Controls.Add(Corpo)
             esterno.Controls.Add(Barra)
             Controls.Add(esterno)
@@ -40,14 +40,15 @@ Namespace CubeOfficeAppCore
         End Sub
 
         Protected Function Riga(Of T As Control)(testo As String, c As T) As T
-            Corpo.Controls.Add(New Label With {.Text = testo, .AutoSize = True, .Anchor = AnchorStyles.Left})
-            Corpo.Controls.Add(c)
+            Dim r As New FlowLayoutPanel With {.AutoSize = True, .WrapContents = False, .Margin = Padding.Empty}
+            r.Controls.Add(New Label With {.Text = testo, .Width = 180, .Anchor = AnchorStyles.Left})
+            r.Controls.Add(c)
+            Corpo.Controls.Add(r)
             Return c
         End Function
 
         Protected Function RigaIntera(Of T As Control)(c As T) As T
             Corpo.Controls.Add(c)
-            Corpo.SetColumnSpan(c, 2)
             Return c
         End Function
 

@@ -98,8 +98,9 @@ Namespace CubeOfficeAppCore
             For Each c As Control In {ckb_primopunto, ckb_ultimopunto, ckb_puntisututteintersezioni, ckb_verticicatena, rdbModello, rdb_intersecatutto}
                 RigaIntera(c)
             Next
-            Corpo.Controls.Add(lbl_radice)
-            Corpo.Controls.Add(txt_nomeRadice)
+            Dim r As New FlowLayoutPanel With {.AutoSize = True}
+            r.Controls.AddRange({lbl_radice, txt_nomeRadice})
+            RigaIntera(r)
         End Sub
 
         Protected Overrides Function Conferma() As Boolean
