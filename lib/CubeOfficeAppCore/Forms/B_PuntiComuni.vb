@@ -26,7 +26,7 @@ Namespace CubeOfficeAppCore
             Dim pts = doc.GetPuntiTopo()
             For i = 1 To pts.GetCount()
                 Dim p = pts.PointByIndex(i)
-                If Not p.IsDeleted() AndAlso p.HasAnyCoordSources() Then mEsistenti(p.Nome) = p.Pos
+                If Not p.IsDeleted() Then mEsistenti(p.Nome) = p.Pos
             Next
         End Sub
 
