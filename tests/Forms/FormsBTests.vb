@@ -100,4 +100,20 @@ Namespace FormsB
 
     End Class
 
+    Public Class PuntiComuniTests
+
+        <Fact>
+        Public Sub RestanoSoloIPuntiGiaPresentiNelLavoro()
+            var_global.createAndActivateDocument(New CubeDoc.CubeDocument.CreateCubeDocumentOptions With {.createLayer0 = True})
+            var_global.getActiveDocument().GetPuntiTopo().AddNewPoint("P1").AddFixedCoords(True, New co3d(1, 2, 3))
+            CommonPtsMgr.Clear()
+            CommonPtsMgr.RegisterAsImportedPoint(CubeDoc.PointCoordSourceType.TotalStationShot, 7, "p1", New co3d(1.5, 2, 3))
+            CommonPtsMgr.RegisterAsImportedPoint(CubeDoc.PointCoordSourceType.TotalStationShot, 8, "N9", New co3d(0, 0, 0))
+            Assert.Equal(1, CommonPtsMgr.RemoveNonCommonPoints())
+            Assert.Equal(1.0, CommonPtsMgr.Importati(0).Esistenti.x, 6)
+            Assert.True(CommonPtsMgr.AreThereExistingTopoPoints)
+        End Sub
+
+    End Class
+
 End Namespace
