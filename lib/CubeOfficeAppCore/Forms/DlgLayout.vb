@@ -48,6 +48,30 @@ Namespace CubeOfficeAppCore
             Return c
         End Function
 
+        ' Radio buttons of one choice share a panel, so each group is checked on its own.
+        Public Function Gruppo(ByVal t As TableLayoutPanel, ByVal testo As String, ByVal ParamArray c() As Control) As FlowLayoutPanel
+            Dim p As New FlowLayoutPanel With {.AutoSize = True, .WrapContents = False}
+            For Each x In c
+                x.AutoSize = True
+            Next
+            p.Controls.AddRange(c)
+            t.Controls.Add(New Label With {.Text = testo, .AutoSize = True, .Anchor = AnchorStyles.Left})
+            t.Controls.Add(p)
+            Return p
+        End Function
+
+        ' The names of the drawing's layers, the active one chosen.
+        Public Function ListaLayer() As ComboBox
+            Dim c = Lista(False)
+            Dim layers = var_global.getActiveDocument().GetLayers()
+            For i = 1 To layers.GetCount()
+                Dim l = layers.LayerByIndex(i)
+                If Not l.IsDeleted() Then c.Items.Add(l.Nome)
+            Next
+            c.Text = layers.GetActiveLayer().Nome
+            Return c
+        End Function
+
         Public Function Lista(ByVal modificabile As Boolean, ByVal ParamArray voci() As Object) As ComboBox
             Dim c As New ComboBox With {.DropDownStyle = If(modificabile, ComboBoxStyle.DropDown, ComboBoxStyle.DropDownList)}
             c.Items.AddRange(voci)
