@@ -1,5 +1,6 @@
 Imports System.IO
 Imports System.Text
+Imports CubeDoc.Types
 
 Namespace CubeOfficeAppCore
 
@@ -61,7 +62,7 @@ Namespace CubeOfficeAppCore
                             If ent.IsSpecialVertex(k) Then Continue For
                             xy.Add(ent.VertexCoords(k).x) : xy.Add(ent.VertexCoords(k).y)
                         Next
-                        If ent.IsClosed() AndAlso xy.Count >= 6 Then xy.Add(xy(0)) : xy.Add(xy(1))
+                        If ent.Tipo = EntityTypeEnum.Polilinea AndAlso ent.Flags = Disegno.TypePoly.POLYGON AndAlso xy.Count >= 6 Then xy.Add(xy(0)) : xy.Add(xy(1))
                         If xy.Count < 4 Then Continue For
                         geo.Add(xy.ToArray())
                         val.Add({If(ent.Layer >= 1 AndAlso ent.Layer <= layers.GetCount(), layers.LayerByIndex(ent.Layer).Nome, "")})

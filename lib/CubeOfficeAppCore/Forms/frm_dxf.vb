@@ -106,7 +106,7 @@ Namespace CubeOfficeAppCore
                         Next
                     Case Else
                         If ent.GetVertexCount() < 2 Then Continue For
-                        Testata(w, "POLYLINE", lay, ent.Colore) : Gruppo(w, 66, 1) : Gruppo(w, 70, If(ent.IsClosed(), 9, 8))
+                        Testata(w, "POLYLINE", lay, ent.Colore) : Gruppo(w, 66, 1) : Gruppo(w, 70, If(ent.Tipo = EntityTypeEnum.Polilinea AndAlso ent.Flags = Disegno.TypePoly.POLYGON, 9, 8))
                         For k = 1 To ent.GetVertexCount()
                             If ent.IsSpecialVertex(k) Then Continue For
                             Gruppo(w, 0, "VERTEX") : Gruppo(w, 8, lay) : Punto(w, v(k)) : Gruppo(w, 70, 32)

@@ -1,0 +1,78 @@
+Imports System.IO
+Imports CubeOfficeAppCore
+Imports Xunit
+
+Namespace Forms
+
+    Public Class FormsATests
+
+        <Fact>
+        Public Sub PrintScaleAndPaperSizeFollowTheScaleRatio()
+            Assert.Equal(500.0, frm_stampa.LeggiScala("1:500"))
+            Assert.Equal(0.0, frm_stampa.LeggiScala("1:abc"))
+            ' 10 m by 5 m at 1:500 is 20 mm by 10 mm on paper, in hundredths of an inch.
+            Dim carta = frm_stampa.DimensioneCarta(10, 5, 500)
+            Assert.Equal(78.74, carta.Width, 2)
+            Assert.Equal(39.37, carta.Height, 2)
+        End Sub
+
+        <Fact>
+        Public Sub ReferenceGridNeedsOrderedLimitsAndPositiveSteps()
+            Assert.True(frm_RefGrid.ParametriValidi(0, 100, 0, 50, 10, 10))
+            Assert.False(frm_RefGrid.ParametriValidi(0, 100, 0, 50, 0, 10))
+            Assert.False(frm_RefGrid.ParametriValidi(100, 0, 0, 50, 10, 10))
+        End Sub
+
+        <Fact>
+        Public Sub SelectionPatternsUseWildcardsAndIgnoreCase()
+            Assert.True(frm_selezione.Corrisponde("PF12", "pf*"))
+            Assert.True(frm_selezione.Corrisponde("anything", ""))
+            Assert.False(frm_selezione.Corrisponde("P12", "PF?2"))
+        End Sub
+
+        <Fact>
+        Public Sub TypedCoordinatesAreConvertedFromTheUserUnitToMetres()
+            Dim vecchia = AppShared.ModUniMeasure.UniMisDist
+            Try
+                AppShared.ModUniMeasure.UniMisDist = AppShared.ModUniMeasure.centimeter
+                Dim m As Double
+                Assert.True(frm_tabCoord.CoordinataInMetri("250,5", m))
+                Assert.Equal(2.505, m, 6)
+                Assert.False(frm_tabCoord.CoordinataInMetri("x", m))
+            Finally
+                AppShared.ModUniMeasure.UniMisDist = vecchia
+            End Try
+        End Sub
+
+        <Fact>
+        Public Sub StandardAsciiFormatHeadingListsItsColumns()
+            Dim c = frm_OpCalc.Colonne
+            Dim f As New frm_OpCalc.ExpFormats(frm_OpCalc.ExpFormats.typeOfFormat.standard, "", c(0), c(1), c(2), c(3))
+            Assert.Equal("Nome,Est,Nord,Quota", f.ToString())
+            Assert.Equal(frm_OpCalc.ASCII_ItemsName.coordToNNS, f.Format(2).description)
+        End Sub
+
+        <Fact>
+        Public Sub TextBaselinePointingEastHasNoRotation()
+            Assert.Equal(0.0, frm_txt.Rotazione(100), 9)
+        End Sub
+
+        <Fact>
+        Public Sub ShapefileOfPointsHasItsHeaderIndexAndTable()
+            Dim base = Path.Combine(Path.GetTempPath(), "formsa_shp_test")
+            Dim geo As New List(Of Double()) From {New Double() {1, 2}, New Double() {3, 5}}
+            Dim val As New List(Of String()) From {New String() {"A"}, New String() {"B12"}}
+            frmExpShape2.ScriviShape(base, 1, geo, {"NOME"}, val)
+            Dim shp = File.ReadAllBytes(base & ".shp")
+            Assert.Equal(100 + 2 * (8 + 20), shp.Length)
+            Assert.Equal(&H27, shp(2)) : Assert.Equal(&HA, shp(3))
+            Assert.Equal(3.0, BitConverter.ToDouble(shp, 52))
+            Assert.Equal(100 + 2 * 8, File.ReadAllBytes(base & ".shx").Length)
+            Dim dbf = File.ReadAllBytes(base & ".dbf")
+            Assert.Equal(2, BitConverter.ToInt32(dbf, 4))
+            Assert.Equal(1 + 3, BitConverter.ToInt16(dbf, 10))
+        End Sub
+
+    End Class
+
+End Namespace
