@@ -6,6 +6,59 @@ Namespace Forms
 
     Public Class FormsATests
 
+        ' A document with layer 0, survey point "PF1" at (10, 20, 3), a line and an open polyline far away.
+        Private Shared Function Documento() As CubeDoc.CubeDocument
+            var_global.createAndActivateDocument(New CubeDoc.CubeDocument.CreateCubeDocumentOptions With {.createLayer0 = True})
+            Dim doc = var_global.getActiveDocument()
+            doc.GetPuntiTopo().AddNewPointWithUniqueName("PF1", False).AddFixedCoords(False, New CubeDoc.Types.co3d(10, 20, 3))
+            Dim l = doc.GetEntDisPianta().AddNewEntityOfType_AutoUID(CubeDoc.Types.EntityTypeEnum.Linea)
+            l.SetVertexCount(2, False)
+            l.SetVertexCoords(1, 0, 0, 0) : l.SetVertexCoords(2, 100, 100, 0)
+            Dim p = doc.GetEntDisPianta().AddNewEntityOfType_AutoUID(CubeDoc.Types.EntityTypeEnum.Polilinea)
+            p.SetVertexCount(2, False)
+            p.SetVertexCoords(1, 500, 500, 0) : p.SetVertexCoords(2, 600, 600, 0)
+            Return doc
+        End Function
+
+        ' Shows the dialog and closes it as OK would.
+        Private Shared Sub Conferma(ByVal f As Form)
+            f.Show()
+            f.DialogResult = DialogResult.OK
+            f.Close()
+        End Sub
+
+        <Fact>
+        Public Sub CuttingWindowDeletesTheEntitiesWhollyOutsideIt()
+            Dim ep = Documento().GetEntDisPianta()
+            Conferma(New FinestraTaglio(200, -10, 200, -10))
+            Assert.False(ep.EntDisPiantaByIndex(1).IsDeleted())
+            Assert.True(ep.EntDisPiantaByIndex(2).IsDeleted())
+        End Sub
+
+        <Fact>
+        Public Sub SelectionByFilterSelectsTheMatchingPoints()
+            Dim p = Documento().GetPuntiTopo().PointByIndex(1)
+            Dim f As New frm_selezione(AppWindowIDs.ActiveWindowEnum.wndCAD2D)
+            f.TabControl.SelectedTab = f.TabPuntiTopo
+            Conferma(f)
+            Assert.True(p.Sel)
+        End Sub
+
+        <Fact>
+        Public Sub DxfExportWritesTheLayersEntitiesAndPoints()
+            Documento()
+            Dim nome = Path.Combine(Path.GetTempPath(), "formsa_test.dxf")
+            Dim f As New frm_dxf(AppWindowIDs.ActiveWindowEnum.wndCAD2D)
+            CType(GetType(frm_dxf).GetField("TxtFile", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f), TextBox).Text = nome
+            Conferma(f)
+            Dim righe = File.ReadAllLines(nome).Select(Function(r) r.Trim()).ToList()
+            Assert.Contains("LAYER", righe)
+            Assert.Contains("LINE", righe)
+            Assert.Contains("POLYLINE", righe)
+            Assert.Equal("PF1", righe(righe.LastIndexOf("TEXT") + 12))
+            Assert.Equal("EOF", righe.Last())
+        End Sub
+
         <Fact>
         Public Sub PrintScaleAndPaperSizeFollowTheScaleRatio()
             Assert.Equal(500.0, frm_stampa.LeggiScala("1:500"))

@@ -34,7 +34,7 @@ Namespace CubeOfficeAppCore
                 ListStampanti.Items.Add(nome)
             Next
             ListStampanti.Text = Documento.PrinterSettings.PrinterName
-            ListOrient.SelectedIndex = If(Documento.DefaultPageSettings.Landscape, 1, 0)
+            ListOrient.SelectedIndex = If(Documento.PrinterSettings.IsValid AndAlso Documento.DefaultPageSettings.Landscape, 1, 0)
             Riga(p1, "Stampante", ListStampanti)
             Riga(p1, "Orientamento", ListOrient)
 
@@ -106,10 +106,10 @@ Namespace CubeOfficeAppCore
                 Return
             End If
             If Not PreparaImmagine() Then Return
-            If ListStampanti.Text <> "" Then Documento.PrinterSettings.PrinterName = ListStampanti.Text
-            Documento.DefaultPageSettings.Landscape = (ListOrient.SelectedIndex = 1)
-            Documento.DocumentName = Application.ProductName
             Try
+                If ListStampanti.Text <> "" Then Documento.PrinterSettings.PrinterName = ListStampanti.Text
+                Documento.DefaultPageSettings.Landscape = (ListOrient.SelectedIndex = 1)
+                Documento.DocumentName = Application.ProductName
                 If anteprima Then
                     Using d As New PrintPreviewDialog With {.Document = Documento}
                         d.ShowDialog(Me)
