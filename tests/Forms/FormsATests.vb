@@ -106,6 +106,11 @@ Namespace Forms
         End Sub
 
         <Fact>
+        Public Sub PregeoRowsEndEachFieldWithABar()
+            Assert.Equal("2|P 1|123.4568|1.500|", frmExpPregeo.RigaPregeo(2, "P|1", Tuple.Create(123.45678, 4), Tuple.Create(1.5, 3)))
+        End Sub
+
+        <Fact>
         Public Sub TextBaselinePointingEastHasNoRotation()
             Assert.Equal(0.0, frm_txt.Rotazione(100), 9)
         End Sub
