@@ -112,7 +112,7 @@ Namespace CubeOfficeAppCore
             New ASCII_Items(ASCII_ItemsName.nomeBaseStation, "Stazione base"), New ASCII_Items(ASCII_ItemsName.CenterPhaseECEF, "Centro di fase ECEF"),
             New ASCII_Items(ASCII_ItemsName.SigmaH, "Sigma H"), New ASCII_Items(ASCII_ItemsName.SigmaV, "Sigma V")}
 
-        Public LblDescrizione As New Label With {.AutoSize = True, .MaximumSize = New Size(420, 0)}
+        Public LblDescrizione As New Label With {.Name = "LblDescrizione", .AutoSize = True, .MaximumSize = New Size(420, 0)}
 
         Public ListDis As New ListView With {.View = View.List, .MultiSelect = False, .HideSelection = False, .Size = New Size(260, 160)}
 

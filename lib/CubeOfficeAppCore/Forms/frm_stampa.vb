@@ -94,7 +94,9 @@ Namespace CubeOfficeAppCore
             If Visible AndAlso keepAliveFrmStampa Is Me Then keepAliveFrmStampa = Nothing
         End Sub
 
+        ' A caller may dispose the form after every showing: the one kept for the pick survives it.
         Protected Overrides Sub Dispose(disposing As Boolean)
+            If disposing AndAlso keepAliveFrmStampa Is Me Then Return
             RemoveHandler Documento.PrintPage, AddressOf Documento_PrintPage
             MyBase.Dispose(disposing)
         End Sub
