@@ -15,3 +15,8 @@ Public Enum CAD3DUserActionEventId
 End Enum
 
 Public Delegate Sub CAD3DUserActionEvent(ByVal form As frm_CAD3D, ByVal id As CAD3DUserActionEventId, ByVal param As Object)
+
+' The steps of the dynamic-text command at which a click in the plan is taken (frm_CAD2D).
+Public Enum CAD_StatoPunto
+    cspPuntoRettangolare = 4
+End Enum

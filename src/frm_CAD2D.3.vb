@@ -691,11 +691,11 @@ Partial Public Class frm_CAD2D
         If VistaPanoramica = True Then
             ' The overview receives the visible real extents. Screen Y grows downward, so the
             ' bottom pixel row (vwpFinY) gives the minimum Y.
-            frm_vistapanor.MinRiqX = R2S2D.ScreenToRealX(0)
-            frm_vistapanor.MinRiqY = R2S2D.ScreenToRealY(R2S2D.vwpFinY)
-            frm_vistapanor.MaxRiqX = R2S2D.ScreenToRealX(R2S2D.vwpFinX)
-            frm_vistapanor.MaxRiqY = R2S2D.ScreenToRealY(0)
-            frm_vistapanor.DisegnaVistaPanoramica(False)
+            var_global.frm_vistapanor.MinRiqX = R2S2D.ScreenToRealX(0)
+            var_global.frm_vistapanor.MinRiqY = R2S2D.ScreenToRealY(R2S2D.vwpFinY)
+            var_global.frm_vistapanor.MaxRiqX = R2S2D.ScreenToRealX(R2S2D.vwpFinX)
+            var_global.frm_vistapanor.MaxRiqY = R2S2D.ScreenToRealY(0)
+            var_global.frm_vistapanor.DisegnaVistaPanoramica(False)
         End If
 
     End Sub

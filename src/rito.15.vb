@@ -409,6 +409,30 @@ Partial Public Class rito
 
     End Sub
 
+    ''' <summary>The image the user picks for the point; "" when none is chosen.</summary>
+    Private Sub LinkImagetoPoint(ByRef NomeImmagine As String)
+        Using dlg As New OpenFileDialog With {.Filter = "Immagini|*.jpg;*.jpeg;*.png;*.bmp;*.gif;*.tif;*.tiff"}
+            NomeImmagine = If(dlg.ShowDialog() = DialogResult.OK, dlg.FileName, "")
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The image becomes a TIFF named after the point in the job's folder, with its world file centred
+    ''' on the point at one drawing unit per pixel (a photo carries no scale of its own); NomeImmagine
+    ''' then names the TIFF.
+    ''' </summary>
+    Private Sub TransformInGeoTIFF(ByVal pto As CubePuntoTopo, ByRef NomeImmagine As String)
+        Dim cartella = IO.Path.GetDirectoryName(If(FileThpAperto <> "", FileThpAperto, NomeImmagine))
+        Dim tif = IO.Path.Combine(cartella, pto.Nome & ".tif")
+        Using img As New Bitmap(NomeImmagine)
+            If Not String.Equals(IO.Path.GetFullPath(NomeImmagine), IO.Path.GetFullPath(tif), StringComparison.OrdinalIgnoreCase) Then img.Save(tif, Imaging.ImageFormat.Tiff)
+            IO.File.WriteAllLines(IO.Path.ChangeExtension(tif, "tfw"), {"1", "0", "0", "-1",
+                (pto.Pos.x - img.Width / 2).ToString(Globalization.CultureInfo.InvariantCulture),
+                (pto.Pos.y + img.Height / 2).ToString(Globalization.CultureInfo.InvariantCulture)})
+        End Using
+        NomeImmagine = tif
+    End Sub
+
     Friend Sub AssociaImmaginePunto(ByVal StriCmd As String)
 
         Dim thDoc As CubeDoc.CubeDocument = var_global.getActiveDocument()

@@ -290,7 +290,7 @@ Partial Public Class rito
                 If StriCmd = MsgLoaderImp.GetMsg(1738) Then
                     Dim p1 As New co3d
                     ' If the name is not found in the archive the command stays in state 4.
-                    If CoordinateDaArchivioPunti(VettPuntiCont(NumVC), p1, aArch.ArchPuntiNew.enAPMode.ArchModeCAD2D) = False Then Exit Sub
+                    If CoordinateDaArchivioPunti(VettPuntiCont(NumVC), p1, ArchPunti.ArchPuntiNew.enAPMode.ArchModeCAD2D) = False Then Exit Sub
                     CoordAssX(NumVC) = p1.x
                     CoordAssY(NumVC) = p1.y
                     CoordAssZ(NumVC) = p1.z

@@ -195,6 +195,7 @@ Partial Public Class rito
     Private idxLivellette() As Integer
 
     Friend Elevazione As Double
+    Friend InfoRipetitiva As String
 
     'combo box
     Private ListLayer As ComboBox

@@ -107,6 +107,35 @@ Namespace CubeOfficeAppCore
         End Enum
     End Class
 
+    ' The same flags of SelezioneAttiva under the names the commands use (4 outlines).
+    Public Enum SystemTypes As Short
+        ST_ENTGRAFICA = 1
+        ST_PUNTOGRAFICO = 2
+        ST_CONTORNO = 4
+    End Enum
+
+    Public Enum GRAPHIC_TYPES As Short
+        COORD_2D = 1
+    End Enum
+
+    ' The text styles of the ADDTEXT records of rito.FormattedText.
+    Public Enum cFont As Short
+        None = 0
+        Bold = 1
+    End Enum
+
+    ' The drawing settings rito.30 sets back to "by layer": var_global.ImpostDis(1..3).
+    Public Enum OsnapInt As Short
+        tct = 1
+        int = 2
+        per = 3
+    End Enum
+
+    ' Commands named through the catalogue: GetCmdName(BoundaryTL) is "boundarytl".
+    Public Enum ALEvents
+        BoundaryTL = 2802
+    End Enum
+
     Public Enum RitoRuntimeOptionEnum
         NoRegenGr
         ViewportBackColor

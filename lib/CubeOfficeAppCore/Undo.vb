@@ -256,6 +256,22 @@ Namespace CubeOfficeAppCore
             c.StriPunti = String.Join("|", nomi)
         End Sub
 
+        ''' <summary>
+        ''' The images named after the point in the job's folder (OldName.jpg, OldName.tif with its
+        ''' world file ...) take the new name; NomeImgMinimap is the renamed image, "" when there is none.
+        ''' </summary>
+        Public Sub CambiaNomePuntoSuImmagini(ByVal OldName As String, ByVal NewName As String, ByRef NomeImgMinimap As String)
+            NomeImgMinimap = ""
+            Dim cartella = IO.Path.GetDirectoryName(var_global.FileThpAperto)
+            If cartella = "" OrElse Not IO.Directory.Exists(cartella) Then Return
+            For Each f In IO.Directory.GetFiles(cartella, OldName & ".*")
+                Dim nuovo = IO.Path.Combine(cartella, NewName & IO.Path.GetExtension(f))
+                If IO.File.Exists(nuovo) Then Continue For
+                IO.File.Move(f, nuovo)
+                If NomeImgMinimap = "" AndAlso {".jpg", ".jpeg", ".png", ".bmp", ".gif", ".tif", ".tiff"}.Contains(IO.Path.GetExtension(f).ToLower()) Then NomeImgMinimap = nuovo
+            Next
+        End Sub
+
     End Class
 
 End Namespace

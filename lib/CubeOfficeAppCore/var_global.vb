@@ -8,6 +8,13 @@ Namespace CubeOfficeAppCore
 
         Private mDocument As CubeDoc.CubeDocument
 
+        ''' <summary>The reference system of the active job.</summary>
+        Public ReadOnly Property CurrentReferenceSystem As CubeDoc.CubeRefSys
+            Get
+                Return getActiveDocument().GetRefSys()
+            End Get
+        End Property
+
         Public Function getActiveDocument() As CubeDoc.CubeDocument
             Return mDocument
         End Function

@@ -245,6 +245,15 @@ Namespace RefSystemDatum
             s = ss.ToString("0." & New String("0"c, decimali), Globalization.CultureInfo.InvariantCulture)
         End Sub
 
+        Public Class DataConverter
+            ''' <summary>Signed degrees as G°P'S" with the seconds to the given decimals.</summary>
+            Public Shared Function ConverteInSessagesimale(Valore As Double, decimali As Integer) As String
+                Dim g = "", p = "", sec = ""
+                Sessagesimali(Math.Abs(Valore), g, p, sec, decimali)
+                Return If(Valore < 0, "-", "") & g & "°" & p & "'" & sec & """"
+            End Function
+        End Class
+
         ''' <summary>Latitude and longitude (degrees) as 45°30'12.3456"N and 9°10'00.0000"E.</summary>
         Public Sub EstraeStringheLatLong(Lat As Double, ByRef LatStringa As String, Lon As Double, ByRef LonStringa As String)
             Dim o = "", g = "", p = "", s = ""

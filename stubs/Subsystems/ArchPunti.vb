@@ -7,6 +7,13 @@ Imports CubeStubs
 
 Namespace ArchPunti
 
+    Public Class ArchPuntiNew
+        ' Where the archive dialog is opened from.
+        Public Enum enAPMode As Short
+            ArchModeCAD2D = 1
+        End Enum
+    End Class
+
     Public Class globalVariables_ArchPunti
         Public Shared ReadOnly globalVariables As New ExternalValues
     End Class

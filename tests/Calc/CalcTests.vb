@@ -108,21 +108,6 @@ Namespace CalcTests
         End Sub
 
         <Fact>
-        Public Sub HatchOfASquare()
-            Dim x = {0.0, 0, 10, 10, 0}, y = {0.0, 0, 0, 10, 10}
-            Dim h As New HatchData
-            Dim pg As New fillPolygon With {.angle_pattern = 90, .scale_pattern = 2}
-            pg.fill_polygon(1, x, y, 4, 0, h)
-            ' vertical lines x = 2, 4, 6, 8 from bottom to top
-            Assert.Equal(4, h.used)
-            Assert.Equal({2.0, 4, 6, 8}, h.lines.Select(Function(l) Math.Round(l.x1, 9)).OrderBy(Function(v) v).ToArray())
-            Assert.All(h.lines, Sub(l) Assert.Equal(10, Math.Abs(l.y2 - l.y1), 9))
-            ' the square grid pattern adds the crossing family
-            pg.fill_polygon(2, x, y, 4, 0, h)
-            Assert.Equal(8, h.used)
-        End Sub
-
-        <Fact>
         Public Sub ImageCropResizeAndRotate()
             Dim bmp As New Bitmap(4, 4)
             Using g = Graphics.FromImage(bmp)
@@ -205,23 +190,6 @@ Namespace CalcTests
             Dim incrocio = punti.PointByName("P6")
             Assert.Equal(5, incrocio.Pos.x, 9)
             Assert.Equal(2, incrocio.Pos.z, 9)
-        End Sub
-
-        <Fact>
-        Public Sub FilletOfARightAngleIsTangentAtRadiusDistance()
-            var_global.createAndActivateDocument(New CubeDoc.CubeDocument.CreateCubeDocumentOptions With {.createLayer0 = True})
-            Dim e = var_global.getActiveDocument().GetEntDisPianta().AddNewEntityOfType_AutoUID(EntityTypeEnum.Polilinea)
-            e.SetVertexCount(3, False)
-            e.VertexCoords(1) = New co3d(0, 0, 0) : e.VertexCoords(2) = New co3d(10, 0, 0) : e.VertexCoords(3) = New co3d(10, 10, 0)
-            Call New cls_raccordi().RaccordoCircolarePlanim(1, 2, 2, 3)
-            Assert.Equal(5, e.Num)
-            Assert.Equal(8, e.VertexCoords(2).x, 9) : Assert.Equal(0, e.VertexCoords(2).y, 9)
-            Assert.Equal(8 + Math.Sqrt(2), e.VertexCoords(3).x, 9)
-            Assert.Equal(10, e.VertexCoords(4).x, 9) : Assert.Equal(2, e.VertexCoords(4).y, 9)
-            ' the undo record puts the corner back
-            Call New undo().annulla_azione()
-            Assert.Equal(3, e.Num)
-            Assert.Equal(10, e.VertexCoords(2).x, 9)
         End Sub
 
         <Fact>

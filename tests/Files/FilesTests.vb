@@ -38,7 +38,7 @@ Namespace FilesTests
             Dim h = CType(doc.GetEntDisPianta().AddNewEntityOfType_AutoUID(EntityTypeEnum.Campitura), HatchEntity)
             h.hatchData.lines.Add(New HatchLine With {.x1 = 1, .y2 = 2})
             Dim p = doc.GetPuntiTopo().AddNewPoint("P1")
-            p.Pos = New co3d(100.125, 200.5, 3.75)
+            p.AddFixedCoords(False, New co3d(100.125, 200.5, 3.75))
             p.Etichetta = "[riga1]"
             p.AddCoordSource(False, PointCoordSourceType.Manual, 7, p.Pos)
             Dim s = doc.GetFieldbook().AddNewSurvey("Rilievo")
@@ -114,7 +114,7 @@ Namespace FilesTests
             doc.GetPuntiTopo().AddNewPoint("B").Sel = True
             doc.GetPuntiTopo().PointByName("B").Etichetta = "[x]" & vbCrLf & "y"
             Dim p = doc.GetPuntiTopo().AddNewPoint("A")
-            p.Pos = New co3d(10, 10, 0)
+            p.AddFixedCoords(False, New co3d(10, 10, 0))
             p.Sel = True
             Dim f = TempFile("tmp")
             InOutData.SalvaBloccoTHP(f, 10, 10, 0)
@@ -392,7 +392,7 @@ Namespace FilesTests
             pl.SetVertexCount(3, False)
             pl.VertexCoords(3) = New co3d(7, 8, 9)
             pl.Flags = 1
-            doc.GetPuntiTopo().AddNewPoint("P9").Pos = New co3d(5, 6, 7)
+            doc.GetPuntiTopo().AddNewPoint("P9").AddFixedCoords(False, New co3d(5, 6, 7))
             Dim f = TempFile("dxf")
             CubeOfficeAppCore.frm_dxf.ScriviDXF(f, True)
             Dim doc2 = NewActiveDoc()

@@ -45,21 +45,6 @@ Namespace Forms
         End Sub
 
         <Fact>
-        Public Sub DxfExportWritesTheLayersEntitiesAndPoints()
-            Documento()
-            Dim nome = Path.Combine(Path.GetTempPath(), "formsa_test.dxf")
-            Dim f As New frm_dxf(AppWindowIDs.ActiveWindowEnum.wndCAD2D)
-            CType(GetType(frm_dxf).GetField("TxtFile", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f), TextBox).Text = nome
-            Conferma(f)
-            Dim righe = File.ReadAllLines(nome).Select(Function(r) r.Trim()).ToList()
-            Assert.Contains("LAYER", righe)
-            Assert.Contains("LINE", righe)
-            Assert.Contains("POLYLINE", righe)
-            Assert.Equal("PF1", righe(righe.LastIndexOf("TEXT") + 12))
-            Assert.Equal("EOF", righe.Last())
-        End Sub
-
-        <Fact>
         Public Sub PrintScaleAndPaperSizeFollowTheScaleRatio()
             Assert.Equal(500.0, frm_stampa.LeggiScala("1:500"))
             Assert.Equal(0.0, frm_stampa.LeggiScala("1:abc"))

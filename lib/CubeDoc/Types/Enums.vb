@@ -255,6 +255,7 @@ Namespace CubeDoc.Types
         [TEST_NOTA_SPEZZATA] = PolyLineQuote
         [TrattoVario] = PolyLineQuote
         [AltimetricSymbol] = QuotaAltimetrica
+        [D_Quota] = QuotaAltimetrica
         [CoordinataGPS] = QuotaAltimetrica
         [COTA_MARKED_POINTS] = QuotaAltimetrica
         [CubeDQuotaElev] = QuotaAltimetrica
@@ -283,6 +284,7 @@ Namespace CubeDoc.Types
         [ModelloGrafica] = 101
         [NuvolaEntType] = 102
         [profiloNADirectX] = 103
+        [CTRIANG] = FACCE3D
     End Enum
 
     ''' <summary>Object snap modes, the index of rito.Osnap().</summary>

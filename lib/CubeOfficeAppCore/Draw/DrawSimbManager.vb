@@ -72,4 +72,13 @@ Namespace CubeOfficeAppCore
 
     End Class
 
+    ' The symbol table the program loaded at the start of a job (rito.30).
+    Public Module LocalizeSimb
+        Public SimbManager As DrawSimbManager
+
+        Public Sub setSimbManager(ByVal simb As DrawSimbManager)
+            SimbManager = simb
+        End Sub
+    End Module
+
 End Namespace

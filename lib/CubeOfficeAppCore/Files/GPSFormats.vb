@@ -129,7 +129,7 @@ Namespace CubeOfficeAppCore
 
         Public Shared Function ImportaRW5(file As String) As CubeSurvey
             Dim recs As New List(Of RecordGPS)
-            For Each riga In IO.File.ReadAllLines(file)
+            For Each riga As String In IO.File.ReadAllLines(file)
                 Dim c = riga.Split(","c)
                 Dim tipo = c(0).Trim().ToUpperInvariant()
                 If tipo <> "BP" AndAlso tipo <> "GPS" AndAlso tipo <> "--GS" AndAlso tipo <> "SP" Then Continue For

@@ -39,7 +39,7 @@ Namespace CubeOfficeAppCore
             s.idLibretto = fb.GetSurveyCount
             Dim st As CubeTPSStation = Nothing
             Dim nStaz = 0, nPiano = 0
-            For Each riga In IO.File.ReadAllLines(file, Text.Encoding.Default)
+            For Each riga As String In IO.File.ReadAllLines(file, Text.Encoding.Default)
                 Dim c = riga.Split("|"c)
                 If c.Length < 2 Then Continue For
                 Dim n = Function(i As Integer) As Double
@@ -104,7 +104,7 @@ Namespace CubeOfficeAppCore
         ''' <summary>The outlines (rows 7) of a Pregeo booklet whose vertex points are in the job.</summary>
         Public Sub ImportaContorniTHR(fileDat As String)
             Dim doc = var_global.getActiveDocument()
-            For Each riga In IO.File.ReadAllLines(fileDat, Text.Encoding.Default)
+            For Each riga As String In IO.File.ReadAllLines(fileDat, Text.Encoding.Default)
                 Dim c = riga.Split("|"c)
                 If c.Length > 4 AndAlso c(0).Trim() = "7" Then ContornoDaPunti(doc, c(1).Trim(), c.Skip(2).Select(Function(x) x.Trim()).Where(Function(x) x <> "").ToArray())
             Next
@@ -119,7 +119,7 @@ Namespace CubeOfficeAppCore
         Public Sub ImportaPregeoDAT(file As String, ByRef strDAT As String, ByRef CUPATH As String, ByRef elaboraContorno As Boolean, ByRef LIPATH As String,
                                     ByRef erPunto As Boolean, ByRef POPATH As String, ByRef nLcopy As Boolean)
             If Not IO.File.Exists(file) Then Return
-            For Each riga In IO.File.ReadAllLines(file, Text.Encoding.Default)
+            For Each riga As String In IO.File.ReadAllLines(file, Text.Encoding.Default)
                 Dim c = riga.Split(Chr(1))
                 If c.Length < 2 Then Continue For
                 Dim si = c(1).Trim() = "1" OrElse c(1).Trim().Equals("True", StringComparison.OrdinalIgnoreCase)

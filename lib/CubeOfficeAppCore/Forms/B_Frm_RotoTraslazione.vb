@@ -101,7 +101,7 @@ Namespace CubeOfficeAppCore
                 Next
                 LibrettoMisure.VarGlobal.Uda = N
                 LibrettoMisure.VarGlobal.Udl = T
-                LibrettoMisure.VarGlobal.CalcoloMatrice(m)
+                If Not LibrettoMisure.VarGlobal.CalcoloMatrice(m) Then Return Nothing
                 If T.Any(Function(v) Double.IsNaN(v) OrElse Double.IsInfinity(v)) Then Return Nothing
                 Return T
             End Function
