@@ -633,6 +633,66 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("True")>  _
+        Public Property SchemaLibGPS() As Boolean
+            Get
+                Return CType(Me("SchemaLibGPS"),Boolean)
+            End Get
+            Set
+                Me("SchemaLibGPS") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("True")>  _
+        Public Property SchemaLibPolare() As Boolean
+            Get
+                Return CType(Me("SchemaLibPolare"),Boolean)
+            End Get
+            Set
+                Me("SchemaLibPolare") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("3")>  _
+        Public Property SchemaLibColoreGPS() As Short
+            Get
+                Return CType(Me("SchemaLibColoreGPS"),Short)
+            End Get
+            Set
+                Me("SchemaLibColoreGPS") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("1")>  _
+        Public Property SchemaLibColoreAvanti() As Short
+            Get
+                Return CType(Me("SchemaLibColoreAvanti"),Short)
+            End Get
+            Set
+                Me("SchemaLibColoreAvanti") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("5")>  _
+        Public Property SchemaLibColoreOrientamento() As Short
+            Get
+                Return CType(Me("SchemaLibColoreOrientamento"),Short)
+            End Get
+            Set
+                Me("SchemaLibColoreOrientamento") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
          Global.System.Configuration.DefaultSettingValueAttribute("0")>  _
         Public Property RasterQuality() As Integer
             Get
@@ -801,10 +861,10 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("0.0000")>  _
-        Public Property dec_ang() As String
+         Global.System.Configuration.DefaultSettingValueAttribute("4")>  _
+        Public Property dec_ang() As Short
             Get
-                Return CType(Me("dec_ang"),String)
+                Return CType(Me("dec_ang"),Short)
             End Get
             Set
                 Me("dec_ang") = value
@@ -813,10 +873,10 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("0.0")>  _
-        Public Property dec_angSessag() As String
+         Global.System.Configuration.DefaultSettingValueAttribute("1")>  _
+        Public Property dec_angSessag() As Short
             Get
-                Return CType(Me("dec_angSessag"),String)
+                Return CType(Me("dec_angSessag"),Short)
             End Get
             Set
                 Me("dec_angSessag") = value
@@ -825,10 +885,10 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("0.000")>  _
-        Public Property dec_coord() As String
+         Global.System.Configuration.DefaultSettingValueAttribute("3")>  _
+        Public Property dec_coord() As Short
             Get
-                Return CType(Me("dec_coord"),String)
+                Return CType(Me("dec_coord"),Short)
             End Get
             Set
                 Me("dec_coord") = value
@@ -837,10 +897,10 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("0.00")>  _
-        Public Property dec_coordScreen() As String
+         Global.System.Configuration.DefaultSettingValueAttribute("2")>  _
+        Public Property dec_coordScreen() As Short
             Get
-                Return CType(Me("dec_coordScreen"),String)
+                Return CType(Me("dec_coordScreen"),Short)
             End Get
             Set
                 Me("dec_coordScreen") = value
@@ -849,10 +909,10 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("0.000")>  _
-        Public Property dec_mis() As String
+         Global.System.Configuration.DefaultSettingValueAttribute("3")>  _
+        Public Property dec_mis() As Short
             Get
-                Return CType(Me("dec_mis"),String)
+                Return CType(Me("dec_mis"),Short)
             End Get
             Set
                 Me("dec_mis") = value
@@ -861,10 +921,10 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("0.000")>  _
-        Public Property dec_quota() As String
+         Global.System.Configuration.DefaultSettingValueAttribute("3")>  _
+        Public Property dec_quota() As Short
             Get
-                Return CType(Me("dec_quota"),String)
+                Return CType(Me("dec_quota"),Short)
             End Get
             Set
                 Me("dec_quota") = value
@@ -873,10 +933,10 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("0.00")>  _
-        Public Property dec_quotaScreen() As String
+         Global.System.Configuration.DefaultSettingValueAttribute("2")>  _
+        Public Property dec_quotaScreen() As Short
             Get
-                Return CType(Me("dec_quotaScreen"),String)
+                Return CType(Me("dec_quotaScreen"),Short)
             End Get
             Set
                 Me("dec_quotaScreen") = value
@@ -885,10 +945,10 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("0.000")>  _
-        Public Property dec_scarti() As String
+         Global.System.Configuration.DefaultSettingValueAttribute("3")>  _
+        Public Property dec_scarti() As Short
             Get
-                Return CType(Me("dec_scarti"),String)
+                Return CType(Me("dec_scarti"),Short)
             End Get
             Set
                 Me("dec_scarti") = value

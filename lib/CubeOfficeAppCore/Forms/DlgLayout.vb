@@ -13,7 +13,7 @@ Namespace CubeOfficeAppCore
             f.StartPosition = FormStartPosition.CenterParent
             f.AutoSize = True
             f.AutoSizeMode = AutoSizeMode.GrowAndShrink
-            Dim t As New TableLayoutPanel With {.ColumnCount = 2, .AutoSize = True, .Dock = DockStyle.Fill, .Padding = New Padding(6)}
+            Dim t As New TableLayoutPanel With {.ColumnCount = 2, .AutoSize = True, .AutoSizeMode = AutoSizeMode.GrowAndShrink, .Padding = New Padding(6)}
             f.Controls.Add(t)
             Return t
         End Function
