@@ -28,12 +28,19 @@ Namespace CubeOfficeAppCore
 
         Public Function Schede(ByVal t As TableLayoutPanel, ByVal larghezza As Integer, ByVal altezza As Integer) As TabControl
             Dim tc As New TabControl With {.Size = New Size(larghezza, altezza)}
-            t.Controls.Add(tc)
-            t.SetColumnSpan(tc, 2)
+            Intera(t, tc)
             Return tc
         End Function
 
+        ' A control on a row of its own, in the first column: Mono's table sizes no column from a
+        ' control spanning two.
+        Public Sub Intera(ByVal t As TableLayoutPanel, ByVal c As Control)
+            t.Controls.Add(c)
+            t.Controls.Add(New Label With {.AutoSize = True})
+        End Sub
+
         Public Function Riga(ByVal t As TableLayoutPanel, ByVal testo As String, ByVal c As Control) As Control
+            t.Tag = True
             t.Controls.Add(New Label With {.Text = testo, .AutoSize = True, .Anchor = AnchorStyles.Left})
             If c.Width < 160 AndAlso Not TypeOf c Is CheckBox AndAlso Not TypeOf c Is RadioButton Then c.Width = 160
             t.Controls.Add(c)
@@ -43,8 +50,7 @@ Namespace CubeOfficeAppCore
         Public Function Opzione(ByVal t As TableLayoutPanel, ByVal c As ButtonBase, ByVal testo As String) As ButtonBase
             c.Text = testo
             c.AutoSize = True
-            t.Controls.Add(c)
-            t.SetColumnSpan(c, 2)
+            Intera(t, c)
             Return c
         End Function
 
@@ -85,13 +91,17 @@ Namespace CubeOfficeAppCore
         ' OK and Cancel set DialogResult; with segnaAnnulla the cancel is also reported in
         ' var_global.Annulla, which the callers of these dialogs read and reset.
         Public Sub OkAnnulla(ByVal f As Form, ByVal t As TableLayoutPanel, Optional ByVal segnaAnnulla As Boolean = False)
-            Dim p As New FlowLayoutPanel With {.AutoSize = True, .FlowDirection = FlowDirection.RightToLeft, .Anchor = AnchorStyles.Right}
+            Dim p As New FlowLayoutPanel With {.AutoSize = True, .WrapContents = False, .FlowDirection = FlowDirection.RightToLeft, .Anchor = AnchorStyles.Right}
             Dim bAnn As New Button With {.Text = "Annulla", .DialogResult = DialogResult.Cancel}
             Dim bOk As New Button With {.Text = "OK", .DialogResult = DialogResult.OK}
             p.Controls.Add(bAnn)
             p.Controls.Add(bOk)
-            t.Controls.Add(p)
-            t.SetColumnSpan(p, 2)
+            If Equals(t.Tag, True) Then
+                t.Controls.Add(New Label With {.AutoSize = True})
+                t.Controls.Add(p)
+            Else
+                Intera(t, p)
+            End If
             f.AcceptButton = bOk
             f.CancelButton = bAnn
             If segnaAnnulla Then

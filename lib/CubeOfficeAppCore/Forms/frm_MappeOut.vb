@@ -18,14 +18,12 @@ Namespace CubeOfficeAppCore
             For Each c In {"Punto", "Latitudine", "Longitudine"}
                 Griglia.Columns.Add(c, c)
             Next
-            t.Controls.Add(Griglia)
-            t.SetColumnSpan(Griglia, 2)
+            Intera(t, Griglia)
             Dim apri As New Button With {.Text = "Apri la mappa", .AutoSize = True}
             Dim chiudi As New Button With {.Text = "Chiudi", .AutoSize = True, .DialogResult = DialogResult.Cancel}
             Dim p As New FlowLayoutPanel With {.AutoSize = True}
             p.Controls.AddRange({apri, chiudi})
-            t.Controls.Add(p)
-            t.SetColumnSpan(p, 2)
+            Intera(t, p)
             CancelButton = chiudi
             AddHandler apri.Click, AddressOf Apri_Click
         End Sub

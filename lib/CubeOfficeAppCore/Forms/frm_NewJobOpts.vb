@@ -26,11 +26,9 @@ Namespace CubeOfficeAppCore
             Dim testo = If(IO.File.Exists(file), IO.File.ReadAllText(file), "Nessuna nota di versione disponibile.")
             Dim txt As New TextBox With {.Multiline = True, .ReadOnly = True, .ScrollBars = ScrollBars.Vertical, .Size = New Size(480, 300),
                 .Text = Application.ProductName & " " & Application.ProductVersion & vbCrLf & vbCrLf & testo}
-            t.Controls.Add(txt)
-            t.SetColumnSpan(txt, 2)
+            Intera(t, txt)
             Dim ok As New Button With {.Text = "OK", .DialogResult = DialogResult.OK, .Anchor = AnchorStyles.Right}
-            t.Controls.Add(ok)
-            t.SetColumnSpan(ok, 2)
+            Intera(t, ok)
             AcceptButton = ok
             CancelButton = ok
         End Sub

@@ -156,8 +156,7 @@ Namespace CubeOfficeAppCore
 
         Public Sub New()
             mTavola = Tabella(Me, "Opzioni")
-            mTavola.Controls.Add(LblDescrizione)
-            mTavola.SetColumnSpan(LblDescrizione, 2)
+            Intera(mTavola, LblDescrizione)
             mPagine(1) = AddressOf PaginaMisurate
             mPagine(2) = AddressOf PaginaRaster
             mPagine(6) = AddressOf PaginaRinomina
@@ -186,8 +185,7 @@ Namespace CubeOfficeAppCore
             Dim pagina As Short = CShort(Val(Tag))
             If mPagine.ContainsKey(pagina) Then
                 Dim t = mPagine(pagina)()
-                mTavola.Controls.Add(t)
-                mTavola.SetColumnSpan(t, 2)
+                Intera(mTavola, t)
             End If
             OkAnnulla(Me, mTavola)
             MyBase.OnLoad(e)
@@ -237,8 +235,7 @@ Namespace CubeOfficeAppCore
                 c.AutoSize = True
                 p.Controls.Add(c)
             Next
-            t.Controls.Add(p)
-            t.SetColumnSpan(p, 2)
+            Intera(t, p)
             Riga(t, "Testo da anteporre o posporre", TxtRinomAnte)
             Riga(t, "Primo numero della sequenza", TxtRinomSeq)
             Return t

@@ -92,8 +92,7 @@ Namespace CubeOfficeAppCore
             Dim fianco As New TableLayoutPanel With {.ColumnCount = 2, .AutoSize = True}
             fianco.Controls.Add(tc)
             fianco.Controls.Add(GridPunti)
-            t.Controls.Add(fianco)
-            t.SetColumnSpan(fianco, 2)
+            Intera(t, fianco)
 
             Dim g As New TableLayoutPanel With {.ColumnCount = 2, .AutoSize = True}
             TabPage_pnl_Gen.AutoScroll = True
@@ -110,8 +109,9 @@ Namespace CubeOfficeAppCore
             Riga(g, "Perimetro inclinato", txt_perimetro_inclinato)
             Riga(g, "Nota 1", txt_nota1)
             Riga(g, "Nota 2", txt_nota2)
-            Riga(g, "Contorni", cmb_Contorni)
             g.Controls.Add(lbl_listaContorni)
+            g.Controls.Add(cmb_Contorni)
+            g.Controls.Add(New Label With {.AutoSize = True})
             Dim bottoni As New FlowLayoutPanel With {.AutoSize = True}
             Dim bAgg As New Button With {.Text = "Aggiungi", .AutoSize = True}, bRim As New Button With {.Text = "Rimuovi", .AutoSize = True}
             bottoni.Controls.AddRange({bAgg, bRim})

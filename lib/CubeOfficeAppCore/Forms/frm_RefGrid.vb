@@ -31,8 +31,7 @@ Namespace CubeOfficeAppCore
             Dim bFin As New Button With {.Text = "Finestra", .AutoSize = True}
             Dim bCanc As New Button With {.Text = "Cancella", .AutoSize = True}
             p.Controls.AddRange({bFin, bCanc})
-            t.Controls.Add(p)
-            t.SetColumnSpan(p, 2)
+            Intera(t, p)
             OkAnnulla(Me, t)
             AddHandler bFin.Click, AddressOf Finestra_Click
             AddHandler bCanc.Click, Sub()

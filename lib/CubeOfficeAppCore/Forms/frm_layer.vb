@@ -27,8 +27,7 @@ Namespace CubeOfficeAppCore
                 Griglia.Rows.Add(l.Nome, l.Colore, l.Tipo_linea, l.Spessore, l.Visibile, l.Bloccato, l.No_print)
                 Indici.Add(i)
             Next
-            t.Controls.Add(Griglia)
-            t.SetColumnSpan(Griglia, 2)
+            Riga(t, "Layer", Griglia)
             Riga(t, "Layer corrente", ListAttivo)
             OkAnnulla(Me, t, True)
         End Sub

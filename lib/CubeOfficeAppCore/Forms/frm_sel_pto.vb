@@ -18,8 +18,7 @@ Namespace CubeOfficeAppCore
                 Lista_.Items.Add(p.Nome)
                 Indici.Add(i)
             Next
-            t.Controls.Add(Lista_)
-            t.SetColumnSpan(Lista_, 2)
+            Intera(t, Lista_)
             OkAnnulla(Me, t)
             AddHandler Lista_.DoubleClick, Sub() If Lista_.SelectedIndex >= 0 Then DialogResult = DialogResult.OK
         End Sub

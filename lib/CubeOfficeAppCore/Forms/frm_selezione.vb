@@ -16,8 +16,7 @@ Namespace CubeOfficeAppCore
 
         Public Sub New(ByVal finestra As AppWindowIDs.ActiveWindowEnum)
             Dim t = Tabella(Me, "Selezione")
-            t.Controls.Add(TabControl)
-            t.SetColumnSpan(TabControl, 2)
+            Intera(t, TabControl)
             TabControl.TabPages.AddRange({TabPuntiTopo, TabCAD})
             Dim p As New TableLayoutPanel With {.ColumnCount = 2, .AutoSize = True}
             TabPuntiTopo.Controls.Add(p)

@@ -23,8 +23,7 @@ Namespace CubeOfficeAppCore
         Public Sub New(ByVal finestra As AppWindowIDs.ActiveWindowEnum)
             mFinestra = finestra
             Dim t = Tabella(Me, "Stampa")
-            t.Controls.Add(TabControl1)
-            t.SetColumnSpan(TabControl1, 2)
+            Intera(t, TabControl1)
 
             TabControl1.TabPages.Add(New TabPage("Stile di stampa") With {.Name = "TabPage1"})
             TabControl1.TabPages.Add(New TabPage("Stampa") With {.Name = "TabPage2"})
@@ -52,8 +51,7 @@ Namespace CubeOfficeAppCore
             Dim bStampa As New Button With {.Text = "Stampa", .AutoSize = True}
             Dim bChiudi As New Button With {.Text = "Chiudi", .AutoSize = True, .DialogResult = DialogResult.Cancel}
             bottoni.Controls.AddRange({bFin, bAnte, bStampa, bChiudi})
-            t.Controls.Add(bottoni)
-            t.SetColumnSpan(bottoni, 2)
+            Intera(t, bottoni)
             CancelButton = bChiudi
             bFin.Enabled = (finestra = AppWindowIDs.ActiveWindowEnum.wndCAD2D)
 

@@ -18,8 +18,7 @@ Namespace CubeOfficeAppCore
             Dim t = Tabella(Me, "Inserisci punti da tabella")
             Griglia.Dock = DockStyle.None
             Griglia.Size = New Size(620, 300)
-            t.Controls.Add(Griglia)
-            t.SetColumnSpan(Griglia, 2)
+            Intera(t, Griglia)
             OkAnnulla(Me, t)
         End Sub
 
