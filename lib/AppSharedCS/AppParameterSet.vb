@@ -6,8 +6,9 @@ Namespace AppSharedCS
     ''' </summary>
     Public Class AppParameterSet
 
+        ' The folder the program's assemblies were loaded from (the same as the executable's).
         Public Shared Function GetDataFolder() As String
-            Return ConSeparatore(AppDomain.CurrentDomain.BaseDirectory)
+            Return ConSeparatore(IO.Path.GetDirectoryName(GetType(AppParameterSet).Assembly.Location))
         End Function
 
         Public Shared Function GetResFolder() As String
