@@ -17,6 +17,14 @@ Namespace Jobs
             Application.DoEvents()
         End Sub
 
+        ' Sends each line to the command line as if typed and confirmed.
+        Public Sub Digita(ParamArray righe() As String)
+            For Each r In righe
+                Rito_InviaComando.InviaComando(r)
+                Application.DoEvents()
+            Next
+        End Sub
+
         ' Disposed without closing: closing asks whether to save the job.
         Public Sub Dispose() Implements IDisposable.Dispose
             Main.Dispose()
@@ -36,18 +44,11 @@ Namespace Jobs
             Me.F = f
         End Sub
 
-        Private Sub Digita(ParamArray righe() As String)
-            For Each r In righe
-                Rito_InviaComando.InviaComando(r)
-                Application.DoEvents()
-            Next
-        End Sub
-
         <Fact>
         Public Sub LineaTypedWithTwoPointsAddsALine()
             Dim ents = CubeOfficeAppCore.var_global.getActiveDocument().GetEntDisPianta()
             Dim prima = ents.GetCount()
-            Digita("linea", "0,0", "10,5", "")
+            F.Digita("linea", "0,0", "10,5", "")
             Assert.Equal(prima + 1, ents.GetCount())
             Dim l = ents.EntDisPiantaByIndex(prima + 1)
             Assert.Equal(10.0, l.VertexCoords(2).x, 6)
