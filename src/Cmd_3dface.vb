@@ -53,6 +53,7 @@ Friend Class Cmd_3dface
                 ED.Colore = ImpostDis(1)
                 ED.TipoLin = ImpostDis(2)
                 ED.Spessore = ImpostDis(3)
+                ED.SetVertexCount(3)
 
                 ED.set_VertexCoords(1, P1Click)
                 ED.set_VertexCoords(2, P2Click)

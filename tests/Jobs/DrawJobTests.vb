@@ -1,0 +1,90 @@
+Imports Xunit
+Imports CubeOffice
+
+Namespace Jobs
+
+    ' The draw commands typed on the command line, each ending with its entity in the drawing.
+    <Collection("rito"), Trait("Category", "Rito")>
+    Public Class DrawJobTests
+        Private ReadOnly F As RitoFixture
+
+        Public Sub New(f As RitoFixture)
+            Me.F = f
+            ' Object snap off: it pulls a typed point onto a drawn one nearby at the window's scale.
+            F.Main.SnapOggetto = False
+        End Sub
+
+        Private Shared ReadOnly Property Ents As CubeDoc.CubeEntDisPianta
+            Get
+                Return CubeOfficeAppCore.var_global.getActiveDocument().GetEntDisPianta()
+            End Get
+        End Property
+
+        ' Types the lines, closing any message box the command shows; returns the new entities and the boxes' texts.
+        Private Function Disegna(avvisi As List(Of String), ParamArray righe() As String) As List(Of CubeDoc.Types.Disegno)
+            Dim prima = Ents.GetCount()
+            Dim t As New Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub()
+                                   For Each fm As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                       If fm.GetType().Name = "MessageBoxForm" Then
+                                           If avvisi IsNot Nothing Then avvisi.Add(fm.Text)
+                                           fm.Close()
+                                       End If
+                                   Next
+                               End Sub
+            t.Start()
+            Try
+                For Each r In righe
+                    F.Digita(r)
+                    Console.Error.WriteLine("DBG [" & r & "] S=" & F.Main.CmdIS.VarCmdS & " P=" & F.Main.CmdIS.VarCmdP & " lbl=" & F.Main.LblIstruz.Text & " n=" & Ents.GetCount())
+                Next
+            Finally
+                t.Stop()
+            End Try
+            Dim nuove As New List(Of CubeDoc.Types.Disegno)
+            For i = prima + 1 To Ents.GetCount()
+                nuove.Add(Ents.EntDisPiantaByIndex(i))
+            Next
+            Return nuove
+        End Function
+
+        <Fact>
+        Public Sub PolilineaChiusaHaTuttiIVertici()
+            Dim n = Disegna(Nothing, "polilinea", "0,0", "10,0", "10,10", "c", "")
+            Assert.Single(n)
+            Assert.True(n(0).VertexCount >= 3)
+        End Sub
+
+        <Fact>
+        Public Sub PuntoRettangoloPoligono()
+            Assert.Single(Disegna(Nothing, "punto", "3,4", ""))
+            Dim r = Disegna(Nothing, "rettangolo", "0,0", "4,2", "")
+            Assert.Single(r)
+            Dim p = Disegna(Nothing, "poligono", "0,0", "5,0", "6", "")
+            Assert.Single(p)
+            Assert.Equal(6, p(0).VertexCount)
+        End Sub
+
+        <Fact>
+        Public Sub Cerchi()
+            Dim c = Disegna(Nothing, "cerchioce", "0,0", "2", "")
+            Assert.Single(c)
+            Assert.Single(Disegna(Nothing, "cerchio2p", "0,0", "4,0", ""))
+            Assert.Single(Disegna(Nothing, "cerchio3p", "1,0", "0,1", "-1,0", ""))
+        End Sub
+
+        <Fact>
+        Public Sub Archi()
+            Assert.Single(Disegna(Nothing, "arco3p", "1,0", "0,1", "-1,0", ""))
+            Assert.Single(Disegna(Nothing, "arcoinfi", "1,0", "-1,0", "1", ""))
+            Assert.Single(Disegna(Nothing, "arcocera", "0,0", "1", "1,0", "0,1", ""))
+        End Sub
+
+        <Fact>
+        Public Sub EllisseFaccia()
+            Assert.Single(Disegna(Nothing, "ellisse", "0,0", "4,0", "2", ""))
+            Assert.Single(Disegna(Nothing, "faccia3d", "0,0", "4,0", "4,4", "0,4", ""))
+        End Sub
+    End Class
+
+End Namespace
