@@ -49,41 +49,65 @@ Namespace Jobs
         End Function
 
         <Fact>
-        Public Sub PolilineaChiusaHaTuttiIVertici()
-            Dim n = Disegna(Nothing, "polilinea", "0,0", "10,0", "10,10", "c", "")
+        Public Sub PolilineaChiusaEFineConUnSoloVerticeRifiutata()
+            Dim avvisi As New List(Of String)
+            Assert.Empty(Disegna(avvisi, "polilinea", "0,0", "f"))
+            Assert.Single(avvisi)
+            Dim n = Disegna(Nothing, "10,0", "10,10", "c")
             Assert.Single(n)
-            Assert.True(n(0).VertexCount >= 3)
+            Assert.True(DirectCast(n(0), CubeDoc.Types.PolylineEntity).IsClosed())
         End Sub
 
         <Fact>
-        Public Sub PuntoRettangoloPoligono()
-            Assert.Single(Disegna(Nothing, "punto", "3,4", ""))
-            Dim r = Disegna(Nothing, "rettangolo", "0,0", "4,2", "")
-            Assert.Single(r)
-            Dim p = Disegna(Nothing, "poligono", "0,0", "5,0", "6", "")
-            Assert.Single(p)
-            Assert.Equal(6, p(0).VertexCount)
+        Public Sub PuntoRettangoloPoligonoConLatiRifiutati()
+            Assert.Single(Disegna(Nothing, "punto", "3,4"))
+            Dim r = Disegna(Nothing, "rettangolo", "0,0", "4,2")
+            Assert.Equal(8.0, r.Single().AreaPoligono(), 6)
+            Dim avvisi As New List(Of String)
+            Assert.Empty(Disegna(avvisi, "poligono", "0,0", "5,0", "2"))
+            Assert.Single(avvisi)
+            Dim p = Disegna(Nothing, "6")
+            Assert.Equal(5.0, p.Single().VertexCoords(1).y, 6)
         End Sub
 
         <Fact>
         Public Sub Cerchi()
-            Dim c = Disegna(Nothing, "cerchioce", "0,0", "2", "")
-            Assert.Single(c)
-            Assert.Single(Disegna(Nothing, "cerchio2p", "0,0", "4,0", ""))
-            Assert.Single(Disegna(Nothing, "cerchio3p", "1,0", "0,1", "-1,0", ""))
+            Dim c = Disegna(Nothing, "cerchioce", "0,0", "2")
+            Dim d = Disegna(Nothing, "cerchio2p", "0,0", "4,0")
+            Dim e = Disegna(Nothing, "cerchio3p", "1,0", "0,1", "-1,0")
+            Assert.Equal(3, c.Count + d.Count + e.Count)
         End Sub
 
         <Fact>
-        Public Sub Archi()
-            Assert.Single(Disegna(Nothing, "arco3p", "1,0", "0,1", "-1,0", ""))
-            Assert.Single(Disegna(Nothing, "arcoinfi", "1,0", "-1,0", "1", ""))
-            Assert.Single(Disegna(Nothing, "arcocera", "0,0", "1", "1,0", "0,1", ""))
+        Public Sub ArchiConRaggioTroppoCortoRifiutato()
+            Assert.Single(Disegna(Nothing, "arco3p", "1,0", "0,1", "-1,0"))
+            Dim avvisi As New List(Of String)
+            Assert.Empty(Disegna(avvisi, "arcoinfi", "1,0", "-1,0", "1"))
+            Assert.Single(avvisi)
+            Assert.Single(Disegna(Nothing, "arcoinfi", "1,0", "-1,0", "2"))
+            Assert.Single(Disegna(Nothing, "arcocera", "0,0", "1", "1,0", "0,1"))
         End Sub
 
         <Fact>
-        Public Sub EllisseFaccia()
-            Assert.Single(Disegna(Nothing, "ellisse", "0,0", "4,0", "2", ""))
-            Assert.Single(Disegna(Nothing, "faccia3d", "0,0", "4,0", "4,4", "0,4", ""))
+        Public Sub EllisseFaccia3D()
+            Assert.Single(Disegna(Nothing, "ellisse", "0,0", "4,0", "2"))
+            Assert.Equal(3, Disegna(Nothing, "faccia3d", "0,0", "4,0", "4,4").Single().VertexCount)
+        End Sub
+
+        <Fact>
+        Public Sub TestoDinamicoConAltezzaNullaRifiutata()
+            Dim avvisi As New List(Of String)
+            Assert.Empty(Disegna(avvisi, "testodin", "0,0", "10,0", "0"))
+            Assert.Single(avvisi)
+            Dim t = Disegna(Nothing, "3", "ciao", "x")
+            Assert.Equal("ciao", t.Single().Stri)
+        End Sub
+
+        <Fact>
+        Public Sub CampitureDaVerticiEDaPolilinea()
+            Assert.Single(Disegna(Nothing, "campvertici", "200,200", "210,200", "210,210", "f"))
+            Disegna(Nothing, "polilinea", "300,300", "320,300", "320,320", "c")
+            Assert.Single(Disegna(Nothing, "campent", "320,310"))
         End Sub
     End Class
 
