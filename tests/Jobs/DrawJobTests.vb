@@ -21,6 +21,9 @@ Namespace Jobs
         End Property
 
         ' Types the lines, closing any message box the command shows; returns the new entities and the boxes' texts.
+        ' Answers the text dialog with this text.
+        Private TestoDaDare As String
+
         Private Function Disegna(avvisi As List(Of String), ParamArray righe() As String) As List(Of CubeDoc.Types.Disegno)
             Dim prima = Ents.GetCount()
             Dim t As New Timer With {.Interval = 100}
@@ -29,6 +32,9 @@ Namespace Jobs
                                        If fm.GetType().Name = "MessageBoxForm" Then
                                            If avvisi IsNot Nothing Then avvisi.Add(fm.Text)
                                            fm.Close()
+                                       ElseIf TypeOf fm Is CubeOfficeAppCore.frm_txt AndAlso fm.Visible Then
+                                           fm.GetType().GetField("TxtTesto", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(fm).Text = TestoDaDare
+                                           fm.DialogResult = DialogResult.OK
                                        End If
                                    Next
                                End Sub
@@ -106,8 +112,38 @@ Namespace Jobs
         <Fact>
         Public Sub CampitureDaVerticiEDaPolilinea()
             Assert.Single(Disegna(Nothing, "campvertici", "200,200", "210,200", "210,210", "f"))
-            Disegna(Nothing, "polilinea", "300,300", "320,300", "320,320", "c")
-            Assert.Single(Disegna(Nothing, "campent", "320,310"))
+            Disegna(Nothing, "polilinea", "12,1", "16,1", "16,5", "c")
+            Assert.Single(Disegna(Nothing, "campent", "16,3"))
+            Dim avvisi As New List(Of String)
+            Disegna(Nothing, "linea", "12,8", "16,8")
+            Assert.Empty(Disegna(avvisi, "campent", "14,8"))
+            Assert.Single(avvisi)
+        End Sub
+
+        <Fact>
+        Public Sub TestoDalDialogo()
+            TestoDaDare = "quota"
+            Dim t = Disegna(Nothing, "testo", "0,-3", "5,-3")
+            Assert.Equal("quota", t.Single().Stri)
+        End Sub
+
+        <Fact>
+        Public Sub BarbettaTraDuePolilineeStessaLineaRifiutata()
+            Disegna(Nothing, "polilinea", "20,1", "26,1", "f")
+            Disegna(Nothing, "polilinea", "20,4", "26,4", "f")
+            Dim avvisi As New List(Of String)
+            Assert.Empty(Disegna(avvisi, "barbetta", "23,1", "23,1"))
+            Assert.Single(avvisi)
+            Assert.True(Disegna(Nothing, "23,4", "1").Count > 3)
+        End Sub
+
+        <Fact>
+        Public Sub PuntiEquidistantiSuUnaPolilinea()
+            Disegna(Nothing, "polilinea", "20,8", "26,8", "f")
+            Dim punti = CubeOfficeAppCore.var_global.getActiveDocument().GetPuntiTopo()
+            Dim prima = punti.GetCount()
+            Disegna(Nothing, "puntiequistep", "23,8", "ins", "n", "2", "EQ1")
+            Assert.Equal(prima + 4, punti.GetCount())
         End Sub
     End Class
 
