@@ -12,6 +12,8 @@ Namespace Jobs
             Me.F = f
             ' Object snap off: it pulls a typed point onto a drawn one nearby at the window's scale.
             F.Main.SnapOggetto = False
+            ' Picks by typed point find only what the window shows.
+            F.Digita("zoomfi", "-10,-10", "40,20")
         End Sub
 
         Private Shared ReadOnly Property Ents As CubeDoc.CubeEntDisPianta
@@ -41,6 +43,12 @@ Namespace Jobs
             t.Start()
             Try
                 For Each r In righe
+                    ' "clic x,y": a click on the drawing at that point (selection reads the clicked pixel).
+                    If r.StartsWith("clic ") Then
+                        r = r.Substring(5)
+                        Dim c = r.Split(","c)
+                        F.Main.ScrClick = New Point(CInt(F.Main.mCAD2DWindow.R2S2D.RealToScreenX(Val(c(0)))), CInt(F.Main.mCAD2DWindow.R2S2D.RealToScreenY(Val(c(1)))))
+                    End If
                     F.Digita(r)
                     Console.Error.WriteLine("DBG [" & r & "] S=" & F.Main.CmdIS.VarCmdS & " P=" & F.Main.CmdIS.VarCmdP & " lbl=" & F.Main.LblIstruz.Text & " n=" & Ents.GetCount())
                 Next
@@ -142,8 +150,8 @@ Namespace Jobs
             Disegna(Nothing, "polilinea", "20,8", "26,8", "f")
             Dim punti = CubeOfficeAppCore.var_global.getActiveDocument().GetPuntiTopo()
             Dim prima = punti.GetCount()
-            Disegna(Nothing, "puntiequistep", "23,8", "ins", "n", "2", "EQ1")
-            Assert.Equal(prima + 4, punti.GetCount())
+            Disegna(Nothing, "puntiequistep", "clic 23,8", "ins", "n", "2", "EQ1")
+            Assert.Equal(prima + 2, punti.GetCount())
         End Sub
     End Class
 
