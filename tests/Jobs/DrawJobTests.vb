@@ -1,0 +1,158 @@
+Imports Xunit
+Imports CubeOffice
+
+Namespace Jobs
+
+    ' The draw commands typed on the command line, each ending with its entity in the drawing.
+    <Collection("rito"), Trait("Category", "Rito")>
+    Public Class DrawJobTests
+        Private ReadOnly F As RitoFixture
+
+        Public Sub New(f As RitoFixture)
+            Me.F = f
+            ' Object snap off: it pulls a typed point onto a drawn one nearby at the window's scale.
+            F.Main.SnapOggetto = False
+            ' Picks by typed point find only what the window shows.
+            F.Digita("zoomfi", "-10,-10", "40,20")
+        End Sub
+
+        Private Shared ReadOnly Property Ents As CubeDoc.CubeEntDisPianta
+            Get
+                Return CubeOfficeAppCore.var_global.getActiveDocument().GetEntDisPianta()
+            End Get
+        End Property
+
+        ' Types the lines, closing any message box the command shows; returns the new entities and the boxes' texts.
+        ' Answers the text dialog with this text.
+        Private TestoDaDare As String
+
+        Private Function Disegna(avvisi As List(Of String), ParamArray righe() As String) As List(Of CubeDoc.Types.Disegno)
+            Dim prima = Ents.GetCount()
+            Dim t As New Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub()
+                                   For Each fm As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                       If fm.GetType().Name = "MessageBoxForm" Then
+                                           If avvisi IsNot Nothing Then avvisi.Add(fm.Text)
+                                           fm.Close()
+                                       ElseIf TypeOf fm Is CubeOfficeAppCore.frm_txt AndAlso fm.Visible Then
+                                           fm.GetType().GetField("TxtTesto", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(fm).Text = TestoDaDare
+                                           fm.DialogResult = DialogResult.OK
+                                       End If
+                                   Next
+                               End Sub
+            t.Start()
+            Try
+                For Each r In righe
+                    ' "clic x,y": a click on the drawing at that point (selection reads the clicked pixel).
+                    If r.StartsWith("clic ") Then
+                        r = r.Substring(5)
+                        Dim c = r.Split(","c)
+                        F.Main.ScrClick = New Point(CInt(F.Main.mCAD2DWindow.R2S2D.RealToScreenX(Val(c(0)))), CInt(F.Main.mCAD2DWindow.R2S2D.RealToScreenY(Val(c(1)))))
+                    End If
+                    F.Digita(r)
+                    Console.Error.WriteLine("DBG [" & r & "] S=" & F.Main.CmdIS.VarCmdS & " P=" & F.Main.CmdIS.VarCmdP & " lbl=" & F.Main.LblIstruz.Text & " n=" & Ents.GetCount())
+                Next
+            Finally
+                t.Stop()
+            End Try
+            Dim nuove As New List(Of CubeDoc.Types.Disegno)
+            For i = prima + 1 To Ents.GetCount()
+                nuove.Add(Ents.EntDisPiantaByIndex(i))
+            Next
+            Return nuove
+        End Function
+
+        <Fact>
+        Public Sub PolilineaChiusaEFineConUnSoloVerticeRifiutata()
+            Dim avvisi As New List(Of String)
+            Assert.Empty(Disegna(avvisi, "polilinea", "0,0", "f"))
+            Assert.Single(avvisi)
+            Dim n = Disegna(Nothing, "10,0", "10,10", "c")
+            Assert.Single(n)
+            Assert.True(DirectCast(n(0), CubeDoc.Types.PolylineEntity).IsClosed())
+        End Sub
+
+        <Fact>
+        Public Sub PuntoRettangoloPoligonoConLatiRifiutati()
+            Assert.Single(Disegna(Nothing, "punto", "3,4"))
+            Dim r = Disegna(Nothing, "rettangolo", "0,0", "4,2")
+            Assert.Equal(8.0, r.Single().AreaPoligono(), 6)
+            Dim avvisi As New List(Of String)
+            Assert.Empty(Disegna(avvisi, "poligono", "0,0", "5,0", "2"))
+            Assert.Single(avvisi)
+            Dim p = Disegna(Nothing, "6")
+            Assert.Equal(5.0, p.Single().VertexCoords(1).y, 6)
+        End Sub
+
+        <Fact>
+        Public Sub Cerchi()
+            Dim c = Disegna(Nothing, "cerchioce", "0,0", "2")
+            Dim d = Disegna(Nothing, "cerchio2p", "0,0", "4,0")
+            Dim e = Disegna(Nothing, "cerchio3p", "1,0", "0,1", "-1,0")
+            Assert.Equal(3, c.Count + d.Count + e.Count)
+        End Sub
+
+        <Fact>
+        Public Sub ArchiConRaggioTroppoCortoRifiutato()
+            Assert.Single(Disegna(Nothing, "arco3p", "1,0", "0,1", "-1,0"))
+            Dim avvisi As New List(Of String)
+            Assert.Empty(Disegna(avvisi, "arcoinfi", "1,0", "-1,0", "1"))
+            Assert.Single(avvisi)
+            Assert.Single(Disegna(Nothing, "arcoinfi", "1,0", "-1,0", "2"))
+            Assert.Single(Disegna(Nothing, "arcocera", "0,0", "1", "1,0", "0,1"))
+        End Sub
+
+        <Fact>
+        Public Sub EllisseFaccia3D()
+            Assert.Single(Disegna(Nothing, "ellisse", "0,0", "4,0", "2"))
+            Assert.Equal(3, Disegna(Nothing, "faccia3d", "0,0", "4,0", "4,4").Single().VertexCount)
+        End Sub
+
+        <Fact>
+        Public Sub TestoDinamicoConAltezzaNullaRifiutata()
+            Dim avvisi As New List(Of String)
+            Assert.Empty(Disegna(avvisi, "testodin", "0,0", "10,0", "0"))
+            Assert.Single(avvisi)
+            Dim t = Disegna(Nothing, "3", "ciao", "x")
+            Assert.Equal("ciao", t.Single().Stri)
+        End Sub
+
+        <Fact>
+        Public Sub CampitureDaVerticiEDaPolilinea()
+            Assert.Single(Disegna(Nothing, "campvertici", "200,200", "210,200", "210,210", "f"))
+            Disegna(Nothing, "polilinea", "12,1", "16,1", "16,5", "c")
+            Assert.Single(Disegna(Nothing, "campent", "16,3"))
+            Dim avvisi As New List(Of String)
+            Disegna(Nothing, "linea", "12,8", "16,8")
+            Assert.Empty(Disegna(avvisi, "campent", "14,8"))
+            Assert.Single(avvisi)
+        End Sub
+
+        <Fact>
+        Public Sub TestoDalDialogo()
+            TestoDaDare = "quota"
+            Dim t = Disegna(Nothing, "testo", "0,-3", "5,-3")
+            Assert.Equal("quota", t.Single().Stri)
+        End Sub
+
+        <Fact>
+        Public Sub BarbettaTraDuePolilineeStessaLineaRifiutata()
+            Disegna(Nothing, "polilinea", "20,1", "26,1", "f")
+            Disegna(Nothing, "polilinea", "20,4", "26,4", "f")
+            Dim avvisi As New List(Of String)
+            Assert.Empty(Disegna(avvisi, "barbetta", "23,1", "23,1"))
+            Assert.Single(avvisi)
+            Assert.True(Disegna(Nothing, "23,4", "1").Count > 3)
+        End Sub
+
+        <Fact>
+        Public Sub PuntiEquidistantiSuUnaPolilinea()
+            Disegna(Nothing, "polilinea", "20,8", "26,8", "f")
+            Dim punti = CubeOfficeAppCore.var_global.getActiveDocument().GetPuntiTopo()
+            Dim prima = punti.GetCount()
+            Disegna(Nothing, "puntiequistep", "clic 23,8", "ins", "n", "2", "EQ1")
+            Assert.Equal(prima + 2, punti.GetCount())
+        End Sub
+    End Class
+
+End Namespace
