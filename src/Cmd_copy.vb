@@ -97,11 +97,12 @@ Friend Class Cmd_copy
                             Dim OldGraf As CubeDoc.Types.Disegno = entGrafiche.EntDisPiantaByIndex(i)
                             If OldGraf.Sel = True Then
                                 NumEntNew = NumEntNew + 1
-                                ' The copy stays at the old position while the original is
-                                ' moved by the displacement. The moved original stays
-                                ' selected.
+                                ' The copy is moved by the displacement while the original
+                                ' stays in place and selected, so a further destination copies
+                                ' it again and undo (dropping the entities after the count)
+                                ' leaves the drawing as it was.
                                 Dim NewGrafica As CubeDoc.Types.Disegno = CreaCopiaEntCAD(OldGraf, OldGraf.EntityType, True)
-                                OldGraf.TranslateVertices(DifX, DifY, DifZ)
+                                NewGrafica.TranslateVertices(DifX, DifY, DifZ)
                                 ' Only entities with a non-zero block number are renumbered.
                                 If NewGrafica.NumBlocco <> 0 Then
                                     NewGrafica.NumBlocco = NewBlockNumber(NewGrafica.NumBlocco, NumBlocco, ListaBlocchi)

@@ -19,8 +19,9 @@ Namespace Jobs
             End Get
         End Property
 
-        ' A left click on the drawing at x,y as the 2D view sends it: the pixel into ScrClick, the point typed.
+        ' A left click on the drawing at x,y as the 2D view sends it (zoomed to the limits so it is on screen).
         Private Sub Clic(x As Double, y As Double)
+            Cmd_zoomli.ZoomLimits()
             Dim r = F.Main.mCAD2DWindow.R2S2D
             F.Main.ScrClick = New Point(CInt(r.RealToScreenX(x)), CInt(r.RealToScreenY(y)))
             F.Digita(x.ToString(Globalization.CultureInfo.InvariantCulture) & "," & y.ToString(Globalization.CultureInfo.InvariantCulture))
@@ -31,18 +32,75 @@ Namespace Jobs
             Return Ents.EntDisPiantaByIndex(Ents.GetCount())
         End Function
 
+        ' Starts cmd, picks the entity at x,y and confirms the selection.
+        Private Sub Seleziona(cmd As String, x As Double, y As Double)
+            F.Digita(cmd)
+            Clic(x, y)
+            F.Digita("ins")
+        End Sub
+
+        Private Sub Annulla()
+            F.Digita("", "annulla")
+        End Sub
+
+        Private Shared Sub AssertVertice(l As CubeDoc.Types.Disegno, i As Integer, x As Double, y As Double)
+            Assert.Equal(x, l.VertexCoords(i).x, 6)
+            Assert.Equal(y, l.VertexCoords(i).y, 6)
+        End Sub
+
         <Fact>
         Public Sub SpostaMovesTheSelectedLineAndAnnullaPutsItBack()
             Dim l = Linea(0, 0, 10, 0)
-            F.Digita("sposta")
-            Clic(5, 0)
-            F.Digita("ins", "0,0", "3,4")
-            Assert.Equal(13.0, l.VertexCoords(2).x, 6)
-            Assert.Equal(4.0, l.VertexCoords(2).y, 6)
-            F.Digita("", "annulla")
-            l = Ents.EntDisPiantaByIndex(Ents.GetCount())
-            Assert.Equal(10.0, l.VertexCoords(2).x, 6)
-            Assert.Equal(0.0, l.VertexCoords(2).y, 6)
+            Seleziona("sposta", 5, 0)
+            F.Digita("0,0", "3,4")
+            AssertVertice(l, 2, 13, 4)
+            Annulla()
+            AssertVertice(Ents.EntDisPiantaByIndex(Ents.GetCount()), 2, 10, 0)
+        End Sub
+
+        <Fact>
+        Public Sub CopiaRuotaScalaSpecchioAndTheirUndo()
+            Dim l = Linea(0, 20, 10, 20)
+            Dim n = Ents.GetCount()
+            Seleziona("copia", 5, 20)
+            F.Digita("0,0", "0,5")
+            Assert.Equal(n + 1, Ents.GetCount())
+            AssertVertice(Ents.EntDisPiantaByIndex(n + 1), 2, 10, 25)
+            AssertVertice(l, 2, 10, 20)
+            Annulla()
+            Assert.Equal(n, Ents.GetCount())
+            AssertVertice(l, 2, 10, 20)
+
+            Seleziona("ruota", 5, 20)
+            F.Digita("0,20", "10,20")
+            l = Ents.EntDisPiantaByIndex(n)
+            AssertVertice(l, 2, 0, 10)
+            Annulla()
+            AssertVertice(Ents.EntDisPiantaByIndex(n), 2, 10, 20)
+
+            Seleziona("scala", 5, 20)
+            F.Digita("0,20", "2")
+            AssertVertice(Ents.EntDisPiantaByIndex(n), 2, 20, 20)
+            Annulla()
+            AssertVertice(Ents.EntDisPiantaByIndex(n), 2, 10, 20)
+
+            Seleziona("specchio", 5, 20)
+            F.Digita("0,0", "0,10")
+            AssertVertice(Ents.EntDisPiantaByIndex(Ents.GetCount()), 2, -10, 20)
+            Annulla()
+            Assert.Equal(n, Ents.GetCount())
+            AssertVertice(Ents.EntDisPiantaByIndex(n), 2, 10, 20)
+        End Sub
+
+        <Fact>
+        Public Sub CancellaRemovesTheLineAndAnnullaRestoresIt()
+            Linea(0, 40, 10, 40)
+            Dim n = Ents.GetCount()
+            Seleziona("cancella", 5, 40)
+            Assert.Equal(0, CInt(Ents.EntDisPiantaByIndex(n).EntityType))
+            Annulla()
+            Assert.Equal(CubeDoc.Types.EntityTypeEnum.Linea, Ents.EntDisPiantaByIndex(n).EntityType)
+            AssertVertice(Ents.EntDisPiantaByIndex(n), 1, 0, 40)
         End Sub
     End Class
 
