@@ -43,6 +43,20 @@ Namespace Jobs
             F.Digita("", "annulla")
         End Sub
 
+        ' Answers the next message box with the button reading testo, as a user would.
+        Private Shared Sub Rispondi(testo As String)
+            Dim t As New Timer With {.Interval = 100}
+            AddHandler t.Tick,
+                Sub()
+                    For Each fm As Form In Application.OpenForms
+                        For Each b In fm.Controls.OfType(Of Button)()
+                            If b.Text.Replace("&", "") = testo AndAlso fm.Modal Then t.Dispose() : b.PerformClick() : Return
+                        Next
+                    Next
+                End Sub
+            t.Start()
+        End Sub
+
         Private Shared Sub AssertVertice(l As CubeDoc.Types.Disegno, i As Integer, x As Double, y As Double)
             Assert.Equal(x, l.VertexCoords(i).x, 6)
             Assert.Equal(y, l.VertexCoords(i).y, 6)
@@ -101,6 +115,39 @@ Namespace Jobs
             Annulla()
             Assert.Equal(CubeDoc.Types.EntityTypeEnum.Linea, Ents.EntDisPiantaByIndex(n).EntityType)
             AssertVertice(Ents.EntDisPiantaByIndex(n), 1, 0, 40)
+        End Sub
+
+        <Fact>
+        Public Sub RaggruppaSeparaOrdineEsplodiAndTheirUndo()
+            Dim a = Linea(0, 60, 10, 60), b = Linea(0, 62, 10, 62)
+            Dim n = Ents.GetCount()
+            F.Digita("raggruppa")
+            Clic(5, 60) : Clic(5, 62)
+            Rispondi("OK")
+            F.Digita("ins", "")
+            Dim gruppo = a.NumBlocco
+            Assert.NotEqual(0, CInt(gruppo))
+            Assert.Equal(gruppo, b.NumBlocco)
+            Seleziona("separa", 5, 60)
+            Assert.Equal(0, CInt(a.NumBlocco))
+            Annulla()
+            Assert.Equal(gruppo, Ents.EntDisPiantaByIndex(n - 1).NumBlocco)
+            Annulla()
+            Assert.Equal(0, CInt(Ents.EntDisPiantaByIndex(n - 1).NumBlocco))
+
+            a = Ents.EntDisPiantaByIndex(n - 1)
+            Seleziona("ordinedispr", 5, 60)
+            Assert.Same(a, Ents.EntDisPiantaByIndex(n))
+            Annulla()
+            Assert.Same(a, Ents.EntDisPiantaByIndex(n - 1))
+
+            F.Digita("polilinea", "0,66", "10,66", "10,70", "f", "")
+            n = Ents.GetCount()
+            Seleziona("esplodi", 5, 66)
+            Assert.Equal(n + 2, Ents.GetCount())
+            AssertVertice(Ents.EntDisPiantaByIndex(n + 2), 2, 10, 70)
+            Annulla()
+            Assert.Equal(n, Ents.GetCount())
         End Sub
     End Class
 
