@@ -149,6 +149,46 @@ Namespace Jobs
             Annulla()
             Assert.Equal(n, Ents.GetCount())
         End Sub
+
+        <Fact>
+        Public Sub TagliaEstendiSpezzaRaccordaAndTheirUndo()
+            Linea(5, 80, 5, 90)
+            Dim t = Linea(0, 85, 10, 85)
+            F.Digita("taglia") : Clic(5, 88) : Clic(8, 85) : F.Digita("")
+            AssertVertice(t, 2, 5, 85)
+            Annulla()
+            AssertVertice(t, 2, 10, 85)
+
+            Linea(20, 80, 20, 90)
+            Dim e = Linea(12, 85, 15, 85)
+            F.Digita("estendi") : Clic(20, 88) : Clic(14, 85) : F.Digita("ins", "")
+            AssertVertice(e, 2, 20, 85)
+            Annulla()
+            AssertVertice(e, 2, 15, 85)
+
+            Dim s = Linea(25, 85, 35, 85)
+            Dim n = Ents.GetCount()
+            ' Object snap off, as it would pull the typed break points onto the line's ends.
+            Dim snap = F.Main.SnapOggetto
+            F.Main.SnapOggetto = False
+            F.Digita("spezza") : Clic(28, 85) : F.Digita("28,85", "31,85", "")
+            F.Main.SnapOggetto = snap
+            AssertVertice(s, 2, 28, 85)
+            AssertVertice(Ents.EntDisPiantaByIndex(n + 1), 1, 31, 85)
+            Annulla()
+            Assert.Equal(n, Ents.GetCount())
+            AssertVertice(s, 2, 35, 85)
+
+            Dim a = Linea(40, 80, 50, 80), b = Linea(50, 80, 50, 90)
+            n = Ents.GetCount()
+            F.Digita("raccorda") : Clic(45, 80) : Clic(50, 85) : F.Digita("2", "")
+            Assert.Equal(n + 1, Ents.GetCount())
+            AssertVertice(a, 2, 48, 80)
+            AssertVertice(b, 2, 50, 82)
+            Annulla()
+            Assert.Equal(n, Ents.GetCount())
+            AssertVertice(a, 2, 50, 80)
+        End Sub
     End Class
 
 End Namespace
