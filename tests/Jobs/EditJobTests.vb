@@ -189,6 +189,32 @@ Namespace Jobs
             Assert.Equal(n, Ents.GetCount())
             AssertVertice(a, 2, 50, 80)
         End Sub
+
+        <Fact>
+        Public Sub OffsetAllineaCimaAndTheirUndo()
+            Linea(0, 100, 10, 100)
+            Dim n = Ents.GetCount()
+            F.Digita("offset", "2") : Clic(5, 100) : F.Digita("5,105", "")
+            Assert.Equal(n + 1, Ents.GetCount())
+            AssertVertice(Ents.EntDisPiantaByIndex(n + 1), 2, 10, 102)
+            Annulla()
+            Assert.Equal(n, Ents.GetCount())
+
+            Dim l = Linea(0, 110, 10, 110)
+            Seleziona("allinea", 5, 110)
+            F.Digita("0,110", "0,120", "10,110", "0,130", "")
+            AssertVertice(l, 1, 0, 120)
+            AssertVertice(l, 2, 0, 130)
+            Annulla()
+            AssertVertice(l, 2, 10, 110)
+
+            Dim a = Linea(0, 140, 8, 140)
+            Linea(10, 142, 10, 150)
+            F.Digita("cima") : Clic(4, 140) : Clic(10, 146) : F.Digita("")
+            AssertVertice(a, 2, 10, 140)
+            Annulla()
+            AssertVertice(a, 2, 8, 140)
+        End Sub
     End Class
 
 End Namespace
