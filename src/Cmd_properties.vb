@@ -1,7 +1,7 @@
 Module Cmd_properties
 	''' <summary>
 	''' State 1 hands StriCmd to the selection routine. State 2 with option 601 opens the properties
-	''' dialog. Every path except the empty-selection one resets commands and selection.
+	''' dialog; every way out of it except the empty-selection one resets commands and selection.
 	''' </summary>
 	Sub PropCAD(ByVal StriCmd As String)
 		Dim PuntTopo As CubeDoc.CubePuntiTopo
@@ -56,10 +56,9 @@ Module Cmd_properties
 			rito.CmdIS.VarCmdS = 1
 			rito.CmdIS.VarCmdOpDef = AppShared.MsgLoader.GetMsg(601)
 
+			ResettaComandi()
+			rito.ResetSelezione()
 		End If
-
-		ResettaComandi()
-		rito.ResetSelezione()
 	End Sub
 
 End Module

@@ -57,6 +57,24 @@ Namespace Jobs
             t.Start()
         End Sub
 
+        ' Fills the next dialog of type T as a user would, then confirms it with OK.
+        Private Shared Sub Compila(Of T As Form)(azione As Action(Of T))
+            Dim tm As New Timer With {.Interval = 100}
+            AddHandler tm.Tick,
+                Sub()
+                    Dim fm = Application.OpenForms.OfType(Of T)().FirstOrDefault()
+                    If fm Is Nothing OrElse Not fm.Visible Then Return
+                    tm.Dispose()
+                    azione(fm)
+                    fm.DialogResult = DialogResult.OK
+                End Sub
+            tm.Start()
+        End Sub
+
+        Private Shared Function Campi(c As Control) As IEnumerable(Of TextBox)
+            Return c.Controls.OfType(Of TextBox)().Concat(c.Controls.Cast(Of Control)().SelectMany(AddressOf Campi))
+        End Function
+
         Private Shared Sub AssertVertice(l As CubeDoc.Types.Disegno, i As Integer, x As Double, y As Double)
             Assert.Equal(x, l.VertexCoords(i).x, 6)
             Assert.Equal(y, l.VertexCoords(i).y, 6)
@@ -214,6 +232,22 @@ Namespace Jobs
             AssertVertice(a, 2, 10, 140)
             Annulla()
             AssertVertice(a, 2, 8, 140)
+        End Sub
+
+        <Fact>
+        Public Sub ProprietaThenCopiapropWithUndo()
+            Dim a = Linea(0, 160, 10, 160), b = Linea(0, 164, 10, 164)
+            Dim prima = b.Colore
+            F.Digita("proprieta") : Clic(5, 160)
+            Compila(Of frm_prop)(Sub(fm) Campi(fm).First().Text = "5")
+            F.Digita("ins")
+            Assert.Equal(5, CInt(a.Colore))
+            Assert.Equal(0, F.Main.CmdIS.VarCmdS)
+
+            F.Digita("copiaprop") : Clic(5, 160) : Clic(5, 164) : F.Digita("ins", "")
+            Assert.Equal(5, CInt(b.Colore))
+            Annulla()
+            Assert.Equal(prima, b.Colore)
         End Sub
     End Class
 
