@@ -1,0 +1,254 @@
+Imports Xunit
+Imports CubeOffice
+Imports CubeOfficeAppCore
+
+Namespace Jobs
+
+    ' The edit commands typed on the command line, each followed by undo.
+    <Collection("rito"), Trait("Category", "Rito")>
+    Public Class EditJobTests
+        Private ReadOnly F As RitoFixture
+
+        Public Sub New(f As RitoFixture)
+            Me.F = f
+        End Sub
+
+        Private Shared ReadOnly Property Ents As CubeDoc.CubeEntDisPianta
+            Get
+                Return var_global.getActiveDocument().GetEntDisPianta()
+            End Get
+        End Property
+
+        ' A left click on the drawing at x,y as the 2D view sends it (zoomed to the limits so it is on screen).
+        Private Sub Clic(x As Double, y As Double)
+            Cmd_zoomli.ZoomLimits()
+            Dim r = F.Main.mCAD2DWindow.R2S2D
+            F.Main.ScrClick = New Point(CInt(r.RealToScreenX(x)), CInt(r.RealToScreenY(y)))
+            F.Digita(x.ToString(Globalization.CultureInfo.InvariantCulture) & "," & y.ToString(Globalization.CultureInfo.InvariantCulture))
+        End Sub
+
+        Private Function Linea(x1 As Double, y1 As Double, x2 As Double, y2 As Double) As CubeDoc.Types.Disegno
+            F.Digita("linea", x1 & "," & y1, x2 & "," & y2, "")
+            Return Ents.EntDisPiantaByIndex(Ents.GetCount())
+        End Function
+
+        ' Starts cmd, picks the entity at x,y and confirms the selection.
+        Private Sub Seleziona(cmd As String, x As Double, y As Double)
+            F.Digita(cmd)
+            Clic(x, y)
+            F.Digita("ins")
+        End Sub
+
+        Private Sub Annulla()
+            F.Digita("", "annulla")
+        End Sub
+
+        ' Answers the next message box with the button reading testo, as a user would.
+        Private Shared Sub Rispondi(testo As String)
+            Dim t As New Timer With {.Interval = 100}
+            AddHandler t.Tick,
+                Sub()
+                    For Each fm As Form In Application.OpenForms
+                        For Each b In fm.Controls.OfType(Of Button)()
+                            If b.Text.Replace("&", "") = testo AndAlso fm.Modal Then t.Dispose() : b.PerformClick() : Return
+                        Next
+                    Next
+                End Sub
+            t.Start()
+        End Sub
+
+        ' Fills the next dialog of type T as a user would, then confirms it with OK.
+        Private Shared Sub Compila(Of T As Form)(azione As Action(Of T))
+            Dim tm As New Timer With {.Interval = 100}
+            AddHandler tm.Tick,
+                Sub()
+                    Dim fm = Application.OpenForms.OfType(Of T)().FirstOrDefault()
+                    If fm Is Nothing OrElse Not fm.Visible Then Return
+                    tm.Dispose()
+                    azione(fm)
+                    fm.DialogResult = DialogResult.OK
+                End Sub
+            tm.Start()
+        End Sub
+
+        Private Shared Function Campi(c As Control) As IEnumerable(Of TextBox)
+            Return c.Controls.OfType(Of TextBox)().Concat(c.Controls.Cast(Of Control)().SelectMany(AddressOf Campi))
+        End Function
+
+        Private Shared Sub AssertVertice(l As CubeDoc.Types.Disegno, i As Integer, x As Double, y As Double)
+            Assert.Equal(x, l.VertexCoords(i).x, 6)
+            Assert.Equal(y, l.VertexCoords(i).y, 6)
+        End Sub
+
+        <Fact>
+        Public Sub SpostaMovesTheSelectedLineAndAnnullaPutsItBack()
+            Dim l = Linea(0, 0, 10, 0)
+            Seleziona("sposta", 5, 0)
+            F.Digita("0,0", "3,4")
+            AssertVertice(l, 2, 13, 4)
+            Annulla()
+            AssertVertice(Ents.EntDisPiantaByIndex(Ents.GetCount()), 2, 10, 0)
+        End Sub
+
+        <Fact>
+        Public Sub CopiaRuotaScalaSpecchioAndTheirUndo()
+            Dim l = Linea(0, 20, 10, 20)
+            Dim n = Ents.GetCount()
+            Seleziona("copia", 5, 20)
+            F.Digita("0,0", "0,5")
+            Assert.Equal(n + 1, Ents.GetCount())
+            AssertVertice(Ents.EntDisPiantaByIndex(n + 1), 2, 10, 25)
+            AssertVertice(l, 2, 10, 20)
+            Annulla()
+            Assert.Equal(n, Ents.GetCount())
+            AssertVertice(l, 2, 10, 20)
+
+            Seleziona("ruota", 5, 20)
+            F.Digita("0,20", "10,20")
+            l = Ents.EntDisPiantaByIndex(n)
+            AssertVertice(l, 2, 0, 10)
+            Annulla()
+            AssertVertice(Ents.EntDisPiantaByIndex(n), 2, 10, 20)
+
+            Seleziona("scala", 5, 20)
+            F.Digita("0,20", "2")
+            AssertVertice(Ents.EntDisPiantaByIndex(n), 2, 20, 20)
+            Annulla()
+            AssertVertice(Ents.EntDisPiantaByIndex(n), 2, 10, 20)
+
+            Seleziona("specchio", 5, 20)
+            F.Digita("0,0", "0,10")
+            AssertVertice(Ents.EntDisPiantaByIndex(Ents.GetCount()), 2, -10, 20)
+            Annulla()
+            Assert.Equal(n, Ents.GetCount())
+            AssertVertice(Ents.EntDisPiantaByIndex(n), 2, 10, 20)
+        End Sub
+
+        <Fact>
+        Public Sub CancellaRemovesTheLineAndAnnullaRestoresIt()
+            Linea(0, 40, 10, 40)
+            Dim n = Ents.GetCount()
+            Seleziona("cancella", 5, 40)
+            Assert.Equal(0, CInt(Ents.EntDisPiantaByIndex(n).EntityType))
+            Annulla()
+            Assert.Equal(CubeDoc.Types.EntityTypeEnum.Linea, Ents.EntDisPiantaByIndex(n).EntityType)
+            AssertVertice(Ents.EntDisPiantaByIndex(n), 1, 0, 40)
+        End Sub
+
+        <Fact>
+        Public Sub RaggruppaSeparaOrdineEsplodiAndTheirUndo()
+            Dim a = Linea(0, 60, 10, 60), b = Linea(0, 62, 10, 62)
+            Dim n = Ents.GetCount()
+            F.Digita("raggruppa")
+            Clic(5, 60) : Clic(5, 62)
+            Rispondi("OK")
+            F.Digita("ins", "")
+            Dim gruppo = a.NumBlocco
+            Assert.NotEqual(0, CInt(gruppo))
+            Assert.Equal(gruppo, b.NumBlocco)
+            Seleziona("separa", 5, 60)
+            Assert.Equal(0, CInt(a.NumBlocco))
+            Annulla()
+            Assert.Equal(gruppo, Ents.EntDisPiantaByIndex(n - 1).NumBlocco)
+            Annulla()
+            Assert.Equal(0, CInt(Ents.EntDisPiantaByIndex(n - 1).NumBlocco))
+
+            a = Ents.EntDisPiantaByIndex(n - 1)
+            Seleziona("ordinedispr", 5, 60)
+            Assert.Same(a, Ents.EntDisPiantaByIndex(n))
+            Annulla()
+            Assert.Same(a, Ents.EntDisPiantaByIndex(n - 1))
+
+            F.Digita("polilinea", "0,66", "10,66", "10,70", "f", "")
+            n = Ents.GetCount()
+            Seleziona("esplodi", 5, 66)
+            Assert.Equal(n + 2, Ents.GetCount())
+            AssertVertice(Ents.EntDisPiantaByIndex(n + 2), 2, 10, 70)
+            Annulla()
+            Assert.Equal(n, Ents.GetCount())
+        End Sub
+
+        <Fact>
+        Public Sub TagliaEstendiSpezzaRaccordaAndTheirUndo()
+            Linea(5, 80, 5, 90)
+            Dim t = Linea(0, 85, 10, 85)
+            F.Digita("taglia") : Clic(5, 88) : Clic(8, 85) : F.Digita("")
+            AssertVertice(t, 2, 5, 85)
+            Annulla()
+            AssertVertice(t, 2, 10, 85)
+
+            Linea(20, 80, 20, 90)
+            Dim e = Linea(12, 85, 15, 85)
+            F.Digita("estendi") : Clic(20, 88) : Clic(14, 85) : F.Digita("ins", "")
+            AssertVertice(e, 2, 20, 85)
+            Annulla()
+            AssertVertice(e, 2, 15, 85)
+
+            Dim s = Linea(25, 85, 35, 85)
+            Dim n = Ents.GetCount()
+            ' Object snap off, as it would pull the typed break points onto the line's ends.
+            Dim snap = F.Main.SnapOggetto
+            F.Main.SnapOggetto = False
+            F.Digita("spezza") : Clic(28, 85) : F.Digita("28,85", "31,85", "")
+            F.Main.SnapOggetto = snap
+            AssertVertice(s, 2, 28, 85)
+            AssertVertice(Ents.EntDisPiantaByIndex(n + 1), 1, 31, 85)
+            Annulla()
+            Assert.Equal(n, Ents.GetCount())
+            AssertVertice(s, 2, 35, 85)
+
+            Dim a = Linea(40, 80, 50, 80), b = Linea(50, 80, 50, 90)
+            n = Ents.GetCount()
+            F.Digita("raccorda") : Clic(45, 80) : Clic(50, 85) : F.Digita("2", "")
+            Assert.Equal(n + 1, Ents.GetCount())
+            AssertVertice(a, 2, 48, 80)
+            AssertVertice(b, 2, 50, 82)
+            Annulla()
+            Assert.Equal(n, Ents.GetCount())
+            AssertVertice(a, 2, 50, 80)
+        End Sub
+
+        <Fact>
+        Public Sub OffsetAllineaCimaAndTheirUndo()
+            Linea(0, 100, 10, 100)
+            Dim n = Ents.GetCount()
+            F.Digita("offset", "2") : Clic(5, 100) : F.Digita("5,105", "")
+            Assert.Equal(n + 1, Ents.GetCount())
+            AssertVertice(Ents.EntDisPiantaByIndex(n + 1), 2, 10, 102)
+            Annulla()
+            Assert.Equal(n, Ents.GetCount())
+
+            Dim l = Linea(0, 110, 10, 110)
+            Seleziona("allinea", 5, 110)
+            F.Digita("0,110", "0,120", "10,110", "0,130", "")
+            AssertVertice(l, 1, 0, 120)
+            AssertVertice(l, 2, 0, 130)
+            Annulla()
+            AssertVertice(l, 2, 10, 110)
+
+            Dim a = Linea(0, 140, 8, 140)
+            Linea(10, 142, 10, 150)
+            F.Digita("cima") : Clic(4, 140) : Clic(10, 146) : F.Digita("")
+            AssertVertice(a, 2, 10, 140)
+            Annulla()
+            AssertVertice(a, 2, 8, 140)
+        End Sub
+
+        <Fact>
+        Public Sub ProprietaThenCopiapropWithUndo()
+            Dim a = Linea(0, 160, 10, 160), b = Linea(0, 164, 10, 164)
+            Dim prima = b.Colore
+            F.Digita("proprieta") : Clic(5, 160)
+            Compila(Of frm_prop)(Sub(fm) Campi(fm).First().Text = "5")
+            F.Digita("ins")
+            Assert.Equal(5, CInt(a.Colore))
+            Assert.Equal(0, F.Main.CmdIS.VarCmdS)
+
+            F.Digita("copiaprop") : Clic(5, 160) : Clic(5, 164) : F.Digita("ins", "")
+            Assert.Equal(5, CInt(b.Colore))
+            Annulla()
+            Assert.Equal(prima, b.Colore)
+        End Sub
+    End Class
+
+End Namespace
