@@ -645,6 +645,7 @@ Partial Class rito
         '
         'RigaComando
         '
+        Me.RigaComando.TextBox.MinimumSize = New System.Drawing.Size(250, 0)
         Me.RigaComando.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
         Me.RigaComando.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.RigaComando.Name = "RigaComando"

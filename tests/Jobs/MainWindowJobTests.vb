@@ -1,0 +1,76 @@
+Imports Xunit
+Imports CubeOffice
+Imports CubeOfficeAppCore
+
+Namespace Jobs
+
+    ' The main window's own jobs: start, ribbon, save/open, recent jobs, autosave.
+    <Collection("rito"), Trait("Category", "Rito")>
+    Public Class MainWindowJobTests
+        Private ReadOnly F As RitoFixture
+
+        Public Sub New(f As RitoFixture)
+            Me.F = f
+        End Sub
+
+        Private Shared Sub Premi(b As Object)
+            GetType(RibbonItem).GetMethod("Premi", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(b, {False})
+            Application.DoEvents()
+        End Sub
+
+        ' Answers every modal box the job opens (e.g. "set the predefined reference system?") with r.
+        Private Shared Function Rispondi(r As DialogResult) As Timer
+            Dim t As New Timer With {.Interval = 300}
+            AddHandler t.Tick, Sub()
+                                   For Each fo In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList()
+                                       fo.DialogResult = r
+                                   Next
+                               End Sub
+            t.Start()
+            Return t
+        End Function
+
+        <Fact>
+        Public Sub StartLeavesViewsDocumentAndAWideCommandLine()
+            Assert.NotNull(F.Main.mCAD2DWindow)
+            Assert.NotNull(F.Main.mCAD3DWindow)
+            Assert.NotNull(var_global.getActiveDocument())
+            Assert.True(F.Main.TbBarraComando.Visible)
+            ' Mono lays a tool strip out at each item's preferred width, an empty text box's being 0
+            Assert.True(F.Main.RigaComando.Width >= 100, "RigaComando width " & F.Main.RigaComando.Width)
+        End Sub
+
+        <Fact>
+        Public Sub SavedJobOpensAgainWithTheSameDocumentAndJoinsTheRecentList()
+            Dim t = Rispondi(DialogResult.No)
+            Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "jrito_job." & AppReferences.AppStartup.fileExtens)
+            IO.File.Delete(file)
+            F.Digita("linea", "0,0", "10,5", "")
+            Dim n = var_global.getActiveDocument().GetEntDisPianta().GetCount()
+            F.Main.SalvaLavoro(file, False, 1)
+            Assert.True(IO.File.Exists(file))
+            F.Main.NuovoLavoroSub(True)
+            Assert.Equal(0, var_global.getActiveDocument().GetEntDisPianta().GetCount())
+            Dim ok As Boolean, tbk As String = ""
+            F.Main.LeggeLavoro(file, 1, ok, tbk)
+            Assert.True(ok)
+            Assert.Equal(n, var_global.getActiveDocument().GetEntDisPianta().GetCount())
+            Assert.Equal(file, var_global.FileThpAperto)
+            Assert.Equal(file, CubeOffice.My.MySettings.Default.LavRec1)
+            ' the ribbon's Save button saves over the open job without asking a name
+            F.Digita("linea", "0,0", "3,3", "")
+            Premi(F.Main.RibbonButtonSalva)
+            F.Main.NuovoLavoroSub(True)
+            F.Main.GetType().GetMethod("ApriFileRecente", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(F.Main, {file})
+            Assert.Equal(n + 1, var_global.getActiveDocument().GetEntDisPianta().GetCount())
+            ' autosave writes the backup beside the job
+            Dim bak = IO.Path.ChangeExtension(file, AppReferences.AppStartup.backupExtens)
+            IO.File.Delete(bak)
+            F.Main.GetType().GetMethod("SalvaLavoroAuto", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(F.Main, Nothing)
+            Assert.True(IO.File.Exists(bak))
+            t.Dispose()
+        End Sub
+
+    End Class
+
+End Namespace
