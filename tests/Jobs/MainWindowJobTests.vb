@@ -71,6 +71,21 @@ Namespace Jobs
             t.Dispose()
         End Sub
 
+        <Fact>
+        Public Sub LanguageButtonsChangeTheCaptionsAndBack()
+            Dim t = Rispondi(DialogResult.OK)
+            Dim lingue = F.Main.RibbonButtonLingua.DropDownItems.Cast(Of RibbonItem)().ToList()
+            Assert.True(lingue.Count >= 2)
+            Dim testi As New List(Of String)
+            For Each b In lingue.Concat({lingue(0)})
+                Premi(b)
+                testi.Add(F.Main.RibbonButtonGestLayer.Text & "|" & MsgLoaderImp.GetMsg(2027))
+            Next
+            t.Dispose()
+            Assert.Equal(testi(0), testi(testi.Count - 1))
+            Assert.True(testi.Distinct().Count() >= 2, String.Join(" / ", testi))
+        End Sub
+
     End Class
 
 End Namespace
