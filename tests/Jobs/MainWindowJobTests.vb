@@ -86,6 +86,18 @@ Namespace Jobs
             Assert.True(testi.Distinct().Count() >= 2, String.Join(" / ", testi))
         End Sub
 
+        <Fact>
+        Public Sub ClosingAnUnsavedJobAsksAndNoKeepsTheWindow()
+            F.Digita("linea", "0,0", "1,1", "")
+            Assert.False(var_global.Salvato)
+            Dim t = Rispondi(DialogResult.No)
+            F.Main.Close()
+            Application.DoEvents()
+            t.Dispose()
+            Assert.False(F.Main.IsDisposed)
+            Assert.True(F.Main.Visible)
+        End Sub
+
     End Class
 
 End Namespace
