@@ -1,0 +1,74 @@
+Imports Xunit
+Imports CubeOffice
+Imports CubeDoc.Types
+Imports RefSystemDatum
+
+Namespace Jobs
+
+    <Collection("rito"), Trait("Category", "Rito")>
+    Public Class DialogJobTests
+        Private ReadOnly F As RitoFixture
+
+        Public Sub New(f As RitoFixture)
+            Me.F = f
+        End Sub
+
+        ' Types comando; once the job shows its modal form T, runs azione on it and closes it.
+        Private Sub ConDialogo(Of T As Form)(comando As String, azione As Action(Of T))
+            Dim errore As Exception = Nothing, visto = False
+            Dim tm As New Timer With {.Interval = 100}
+            AddHandler tm.Tick, Sub()
+                                    Dim frm = Application.OpenForms.OfType(Of T).FirstOrDefault()
+                                    If frm Is Nothing OrElse Not frm.Visible Then Return
+                                    tm.Stop() : visto = True
+                                    Try
+                                        azione(frm)
+                                    Catch ex As Exception
+                                        errore = ex
+                                    End Try
+                                    If Not frm.IsDisposed Then frm.Close()
+                                End Sub
+            tm.Start()
+            F.Digita(comando)
+            tm.Dispose()
+            Assert.True(visto, comando & " opened no " & GetType(T).Name)
+            If errore IsNot Nothing Then Throw New Exception(errore.Message, errore)
+        End Sub
+
+        ' GPS baselines in the field book and plane points of the same names, the plane ones made from
+        ' the GPS ones through known Helmert parameters: the dialog computes those parameters back.
+        <Fact>
+        Public Sub Calcolo7ParametriComputesKnownHelmertParameters()
+            Dim d = CubeOfficeAppCore.var_global.getActiveDocument()
+            Dim rs = d.GetRefSys()
+            Dim st = d.GetFieldbook().AddNewSurvey("gps").AddNewGPSStation("base")
+            Const Tx = 120.0, Ty = -45.0, Tz = 30.0, Rx = 0.000002, Ry = -0.000003, Rz = 0.000004, Sc = 1.000005
+            Dim geo = {({44.0, 8.0, 100.0}), ({45.5, 11.0, 250.0}), ({46.5, 9.0, 900.0}), ({43.5, 10.5, 20.0}), ({45.0, 7.0, 1500.0})}
+            For i = 0 To geo.Length - 1
+                Dim g = geo(i), x, y, z As Double
+                st.AddNewGPSBaseline("P" & i).SetGeogDegAtGround(g(0), g(1), g(2))
+                Geodesia.Da_Geografiche_a_Geocentriche(g(0) * Math.PI / 180, g(1) * Math.PI / 180, g(2), x, y, z, Geodesia.AsseMaggioreWGS84, Geodesia.Ecc2WGS84)
+                Dim xl = x * Sc - z * Ry + y * Rz + Tx, yl = y * Sc + z * Rx - x * Rz + Ty, zl = z * Sc - y * Rx + x * Ry + Tz
+                Dim llh As co3g, grid As co3d
+                Geodesia.Da_Geocentriche_a_Geografiche(xl, yl, zl, llh.Lat, llh.Lon, llh.Alt, Geodesia.Ecc2WGS84, Geodesia.AsseMinoreWGS84, Geodesia.AsseMaggioreWGS84)
+                llh.Lat *= 180 / Math.PI : llh.Lon *= 180 / Math.PI
+                rs.ConvertGPSLLHToGrid(llh, grid, True)
+                Dim p = d.GetPuntiTopo().AddNewPoint("P" & i)
+                p.AddFixedCoords(True, New co3d(grid.x, grid.y, llh.Alt))
+            Next
+            ConDialogo(Of Frm_Calcolo7Parametri)(AppShared.MsgLoader.GetMsg(2542),
+                Sub(frm)
+                    Assert.Equal(5, frm.ContaLinee)
+                    frm.btn_Helmert.PerformClick()
+                    Assert.Equal(Tx, CDbl(frm.txt_Tx.Text), 2)
+                    Assert.Equal(Tz, CDbl(frm.txt_Tz.Text), 2)
+                    Assert.Equal(Rz * 180 / Math.PI * 3600, CDbl(frm.txt_Rz.Text), 3)
+                    Assert.Equal(5.0, CDbl(frm.txt_FattoreScala.Text), 3)
+                    Assert.Equal(0.0, CDbl(frm.DataGridViewPunti.Rows(2).Cells(8).Value), 3)
+                    Assert.True(frm.btn_creaSistema.Enabled)
+                End Sub)
+        End Sub
+
+    End Class
+
+End Namespace
