@@ -35,6 +35,54 @@ Namespace Jobs
             If errore IsNot Nothing Then Throw New Exception(errore.Message, errore)
         End Sub
 
+        ' Closes every message box the job shows while it runs and returns their texts.
+        Private Function Messaggi(azione As Action) As List(Of String)
+            Dim testi As New List(Of String)
+            Dim tm As New Timer With {.Interval = 100}
+            AddHandler tm.Tick, Sub()
+                                    For Each mb In Application.OpenForms.Cast(Of Form).Where(Function(x) x.GetType().Name = "MessageBoxForm").ToList()
+                                        testi.Add(CStr(mb.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(mb)))
+                                        mb.Close()
+                                    Next
+                                End Sub
+            tm.Start()
+            Try
+                azione()
+            Finally
+                tm.Dispose()
+            End Try
+            Return testi
+        End Function
+
+        ' The link variant only says it needs a dedicated key. The manager variant opens the activation
+        ' dialog; with no serial number from the licence library, OK shows that one message and the
+        ' dialog stays open.
+        <Fact>
+        Public Sub ActivationMenuItemIsRefused()
+            Dim orb = Sub() F.Main.GetType().GetMethod("RibbonOrbMenuAttivazione_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(F.Main, {Nothing, EventArgs.Empty})
+            Assert.Equal({AppShared.MsgLoader.GetMsg(1378)}, Messaggi(orb))
+            Dim testi As New List(Of String), aperto = False
+            Dim tm As New Timer With {.Interval = 100}
+            AddHandler tm.Tick, Sub()
+                                    Dim frm = Application.OpenForms.OfType(Of Cube_mgr_activation).FirstOrDefault()
+                                    If frm Is Nothing OrElse Not frm.Visible Then Return
+                                    tm.Stop()
+                                    testi = Messaggi(Sub() frm.btnOk.PerformClick())
+                                    aperto = frm.Visible
+                                    frm.Close()
+                                End Sub
+            CubeDoc.ModuleAppID.appID = CubeDoc.ModuleAppID.appIDEnum._cubemgr_
+            Try
+                tm.Start()
+                orb()
+            Finally
+                tm.Dispose()
+                CubeDoc.ModuleAppID.appID = CubeDoc.ModuleAppID.appIDEnum._cubelink_
+            End Try
+            Assert.True(aperto)
+            Assert.Equal({AppShared.MsgLoader.GetMsg(68518)}, testi)
+        End Sub
+
         ' GPS baselines in the field book and plane points of the same names, the plane ones made from
         ' the GPS ones through known Helmert parameters: the dialog computes those parameters back.
         <Fact>
