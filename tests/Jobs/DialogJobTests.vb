@@ -83,6 +83,17 @@ Namespace Jobs
             Assert.Equal({AppShared.MsgLoader.GetMsg(68518)}, testi)
         End Sub
 
+        ' About (infosu) shows the splash with its version; a click closes it.
+        <Fact>
+        Public Sub InfosuShowsTheSplashUntilClicked()
+            ConDialogo(Of frm_splash)(AppShared.MsgLoader.GetMsg(5),
+                Sub(frm)
+                    Assert.Equal(String.Format(CubeOfficeAppCore.MsgLoaderImp.GetMsg(69001), CubeOfficeAppCore.VersionCheck.getVersion()), frm.lbl_ver.Text)
+                    frm.GetType().GetMethod("frm_splash_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {frm.lbl_ver, EventArgs.Empty})
+                    Assert.True(frm.IsDisposed)
+                End Sub)
+        End Sub
+
         ' GPS baselines in the field book and plane points of the same names, the plane ones made from
         ' the GPS ones through known Helmert parameters: the dialog computes those parameters back.
         <Fact>
