@@ -15,6 +15,10 @@ Namespace Jobs
 
         ' Types comando; once the job shows its modal form T, runs azione on it and closes it.
         Private Sub ConDialogo(Of T As Form)(comando As String, azione As Action(Of T))
+            ConDialogo(Of T)(Sub() F.Digita(comando), azione)
+        End Sub
+
+        Private Sub ConDialogo(Of T As Form)(avvia As Action, azione As Action(Of T))
             Dim errore As Exception = Nothing, visto = False
             Dim tm As New Timer With {.Interval = 100}
             AddHandler tm.Tick, Sub()
@@ -26,12 +30,12 @@ Namespace Jobs
                                     Catch ex As Exception
                                         errore = ex
                                     End Try
-                                    If Not frm.IsDisposed Then frm.Close()
+                                    If Not frm.IsDisposed AndAlso frm.Visible Then frm.Close()
                                 End Sub
             tm.Start()
-            F.Digita(comando)
+            avvia()
             tm.Dispose()
-            Assert.True(visto, comando & " opened no " & GetType(T).Name)
+            Assert.True(visto, "no " & GetType(T).Name & " opened")
             If errore IsNot Nothing Then Throw New Exception(errore.Message, errore)
         End Sub
 
@@ -92,6 +96,31 @@ Namespace Jobs
                     frm.GetType().GetMethod("frm_splash_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {frm.lbl_ver, EventArgs.Empty})
                     Assert.True(frm.IsDisposed)
                 End Sub)
+        End Sub
+
+        ' From the field book (2032): the one GPS survey's total-station measures are computed again
+        ' from its station, a job point, and their points put in the job; the survey itself is kept.
+        <Fact>
+        Public Sub FromFieldbookFormsTheBookAndItsPoints()
+            Dim d = CubeOfficeAppCore.var_global.getActiveDocument()
+            Dim fb = d.GetFieldbook()
+            Dim sur = fb.AddNewSurvey("tps")
+            sur.TipoTrasfGPS = CubeDoc.CubeSurvey.TipoTrasfGPSEnum.GPS
+            d.GetPuntiTopo().AddNewPoint("FBS").AddFixedCoords(True, New CubeDoc.Types.co3d(100, 200, 50))
+            Dim m = sur.AddNewTPStation("FBS").AddNewTPSMeasure("FB1")
+            m.LOcalcolo = 100 : m.LVcalcolo = 100 : m.DTcalcolo = 10
+            Dim libretti = fb.GetSurveyCount()
+            Dim ok = Sub(frm As Form) CType(GetType(CubeOfficeAppCore.B_Dialogo).GetField("BtnOK", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm), Button).PerformClick()
+            Dim testi = Messaggi(Sub() ConDialogo(Of CubeOfficeAppCore.frm_TabellaPuntiComuni)(
+                Sub() ConDialogo(Of CubeOfficeAppCore.frm_leggeFileLibretto)(AppShared.MsgLoader.GetMsg(2032), ok), ok))
+            Assert.Empty(testi)
+            Assert.Equal(libretti, fb.GetSurveyCount())
+            Dim pts = d.GetPuntiTopo()
+            Dim p = Enumerable.Range(1, pts.GetCount()).Select(Function(i) pts.PointByIndex(i)).Single(Function(x) x.Nome = "FB1")
+            Assert.Equal(110.0, p.Pos.x, 4)
+            Assert.Equal(200.0, p.Pos.y, 4)
+            Assert.Equal(50.0, p.Pos.z, 4)
+            Assert.Equal(1, sur.GetTPSStationCount())
         End Sub
 
         ' GPS baselines in the field book and plane points of the same names, the plane ones made from
