@@ -54,6 +54,8 @@ Public Class frm_selezionaRaster
     End Sub
 
     Private Sub btnAnnulla_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAnnulla.Click
+        ' The roto-translation reads the cancel from the global flag.
+        var_global.Annulla = True
         Me.DialogResult = Windows.Forms.DialogResult.Cancel
     End Sub
 

@@ -123,6 +123,73 @@ Namespace Jobs
             Assert.Equal(1, sur.GetTPSStationCount())
         End Sub
 
+        ' Roto-translation (affine, +5 +7) of three points with a raster in the job; raster is run on
+        ' the raster dialog, which lists the job's raster.
+        Private Function RotoConRaster(raster As Action(Of frm_selezionaRaster)) As List(Of String)
+            Dim d = CubeOfficeAppCore.var_global.getActiveDocument()
+            Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "rtraster.png")
+            Using b As New Bitmap(4, 4) : b.Save(file, Imaging.ImageFormat.Png) : End Using
+            Dim ras = d.GetEntRaster()
+            ras.DeleteAllEntRasterAfterIndex(0)
+            Dim img = ras.AddNewEntRaster()
+            img.FileRaster = file : img.Bmp = New Bitmap(file)
+            For Each n In {"RT1", "RT2", "RT3"}
+                If d.GetPuntiTopo().PointByName(n) Is Nothing Then d.GetPuntiTopo().AddNewPoint(n).AddFixedCoords(True, New CubeDoc.Types.co3d(If(n = "RT2", 10, 0), If(n = "RT3", 10, 0), 0))
+            Next
+            Dim righe As New List(Of String)
+            ConDialogo(Of frm_selezionaRaster)(
+                Sub() ConDialogo(Of CubeOfficeAppCore.Frm_RotoTraslazione)(AppShared.MsgLoader.GetMsg(2544),
+                    Sub(frm)
+                        frm.cmb_listaRoto.SelectedIndex = 2
+                        For Each r As DataGridViewRow In frm.DataGridViewPunti.Rows
+                            If CStr(r.Cells(1).Value).StartsWith("RT") Then
+                                r.Cells(0).Value = True
+                                r.Cells(5).Value = (CDbl(r.Cells(2).Value) + 5).ToString()
+                                r.Cells(6).Value = (CDbl(r.Cells(3).Value) + 7).ToString()
+                            End If
+                        Next
+                        CType(GetType(CubeOfficeAppCore.B_Dialogo).GetField("BtnOK", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm), Button).PerformClick()
+                    End Sub),
+                Sub(frm)
+                    For Each r As DataGridViewRow In frm.DataGridViewRaster.Rows
+                        righe.Add(CStr(r.Cells(1).Value))
+                    Next
+                    raster(frm)
+                End Sub)
+            Return righe
+        End Function
+
+        ' The raster chosen comes back with its undo record (15: index, origin ... file as it was);
+        ' the points move.
+        <Fact>
+        Public Sub RotoTraslazioneHandsBackTheChosenRaster()
+            Dim d = CubeOfficeAppCore.var_global.getActiveDocument()
+            Dim x0 = d.GetPuntiTopo().PointByName("RT1")?.Pos.x
+            Dim undo = GetType(CubeOfficeAppCore.undo)
+            Dim azioni = Function() CInt(undo.GetField("NumeroAzioni", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing))
+            Dim prima = azioni()
+            Dim righe = RotoConRaster(Sub(frm) frm.btnAvanti.PerformClick())
+            Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "rtraster.png")
+            Assert.Equal({file}, righe)
+            Assert.EndsWith("rtraster_cubemgr.png", d.GetEntRaster().EntRasterByIndex(1).FileRaster)
+            Assert.Equal(If(x0, 0) + 5, d.GetPuntiTopo().PointByName("RT1").Pos.x, 4)
+            Dim rec = Enumerable.Range(prima + 1, azioni() - prima).Select(Function(n) CStr(undo.GetMethod("FileAzione", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, {n}))).
+                Select(Function(f) New IO.BinaryReader(New IO.MemoryStream(IO.File.ReadAllBytes(f)))).Single(Function(r) r.ReadInt16() = 15)
+            rec.ReadInt16()
+            Assert.Equal(1, rec.ReadInt32())
+            rec.ReadBytes(8 * 4 + 2 + 1 + 1 + 4)
+            Assert.Equal(file, rec.ReadString())
+        End Sub
+
+        ' Cancelled in the raster dialog, the roto-translation stops: the points stay.
+        <Fact>
+        Public Sub RotoTraslazioneCancelledOnTheRasterLeavesThePoints()
+            Dim d = CubeOfficeAppCore.var_global.getActiveDocument()
+            Dim x0 = d.GetPuntiTopo().PointByName("RT1")?.Pos.x
+            RotoConRaster(Sub(frm) frm.btnAnnulla.PerformClick())
+            Assert.Equal(If(x0, 0), d.GetPuntiTopo().PointByName("RT1").Pos.x, 4)
+        End Sub
+
         ' GPS baselines in the field book and plane points of the same names, the plane ones made from
         ' the GPS ones through known Helmert parameters: the dialog computes those parameters back.
         <Fact>
