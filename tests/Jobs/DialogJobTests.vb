@@ -190,6 +190,25 @@ Namespace Jobs
             Assert.Equal(If(x0, 0), d.GetPuntiTopo().PointByName("RT1").Pos.x, 4)
         End Sub
 
+        ' Reference grid: the limits picked (gridlimits), then its dialog with steps 50 x 25 and crosses
+        ' and coordinates on every node: 3 x 3 nodes of four entities, the first named "parametratura".
+        <Fact>
+        Public Sub GridLimitsDrawsTheReferenceGrid()
+            Dim ents = CubeOfficeAppCore.var_global.getActiveDocument().GetEntDisPianta()
+            Dim prima = ents.GetCount()
+            ConDialogo(Of CubeOfficeAppCore.frm_RefGrid)(Sub() F.Digita("gridlimits", "0,0", "100,50"),
+                Sub(frm)
+                    Dim campo = Function(n As String) GetType(CubeOfficeAppCore.frm_RefGrid).GetField(n, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm)
+                    CType(campo("ListTipo"), ComboBox).SelectedIndex = 1
+                    CType(campo("TxtPassoX"), TextBox).Text = "50"
+                    CType(campo("TxtPassoY"), TextBox).Text = "25"
+                    frm.DialogResult = DialogResult.OK
+                End Sub)
+            Assert.Equal(prima + 36, ents.GetCount())
+            Assert.Equal("parametratura", ents.EntDisPiantaByIndex(prima + 1).StriNomi)
+            Assert.Equal(100.0, CubeOfficeAppCore.var_global.ParamMaxX)
+        End Sub
+
         ' GPS baselines in the field book and plane points of the same names, the plane ones made from
         ' the GPS ones through known Helmert parameters: the dialog computes those parameters back.
         <Fact>
