@@ -209,6 +209,22 @@ Namespace Jobs
             Assert.Equal(100.0, CubeOfficeAppCore.var_global.ParamMaxX)
         End Sub
 
+        ' The language buttons switch the messages, keep the choice in the settings file and say so.
+        <Fact>
+        Public Sub LanguageButtonSwitchesAndKeepsTheLanguage()
+            Dim clic = Sub(n As String) F.Main.GetType().GetMethod("RibbonButton" & n & "_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(F.Main, {Nothing, EventArgs.Empty})
+            Dim prima = LanguageSettings.GetActiveLanguageID()
+            Try
+                Dim testi = Messaggi(Sub() clic("Inglese"))
+                Assert.Equal(AppShared.LanguageIDs.LanguageID.eng, LanguageSettings.GetActiveLanguageID())
+                Assert.Equal("Information", AppShared.MsgLoader.GetMsg(1379))
+                Assert.Equal({AppShared.MsgLoader.GetMsg(2027)}, testi)
+            Finally
+                Messaggi(Sub() clic(If(prima = AppShared.LanguageIDs.LanguageID.por, "Portuguese", If(prima = AppShared.LanguageIDs.LanguageID.eng, "Inglese", "Italiano"))))
+            End Try
+            Assert.Equal(prima, LanguageSettings.GetActiveLanguageID())
+        End Sub
+
         ' GPS baselines in the field book and plane points of the same names, the plane ones made from
         ' the GPS ones through known Helmert parameters: the dialog computes those parameters back.
         <Fact>
