@@ -259,6 +259,21 @@ Namespace Jobs
                 End Sub)
         End Sub
 
+        ' Fewer than three ticked pairs: the calculation says so and leaves the parameters shown.
+        <Fact>
+        Public Sub Calcolo7ParametriWantsThreePairs()
+            ConDialogo(Of Frm_Calcolo7Parametri)(AppShared.MsgLoader.GetMsg(2542),
+                Sub(frm)
+                    For Each r As DataGridViewRow In frm.DataGridViewPunti.Rows
+                        r.Cells(0).Value = r.Index < 2
+                    Next
+                    Dim tx = frm.txt_Tx.Text
+                    Assert.Equal({AppShared.MsgLoader.GetMsg(80008)}, Messaggi(Sub() frm.btn_Helmert.PerformClick()))
+                    Assert.Equal(tx, frm.txt_Tx.Text)
+                    Assert.False(frm.btn_creaSistema.Enabled)
+                End Sub)
+        End Sub
+
     End Class
 
 End Namespace
