@@ -1,0 +1,279 @@
+Imports Xunit
+Imports CubeOffice
+Imports CubeDoc.Types
+Imports RefSystemDatum
+
+Namespace Jobs
+
+    <Collection("rito"), Trait("Category", "Rito")>
+    Public Class DialogJobTests
+        Private ReadOnly F As RitoFixture
+
+        Public Sub New(f As RitoFixture)
+            Me.F = f
+        End Sub
+
+        ' Types comando; once the job shows its modal form T, runs azione on it and closes it.
+        Private Sub ConDialogo(Of T As Form)(comando As String, azione As Action(Of T))
+            ConDialogo(Of T)(Sub() F.Digita(comando), azione)
+        End Sub
+
+        Private Sub ConDialogo(Of T As Form)(avvia As Action, azione As Action(Of T))
+            Dim errore As Exception = Nothing, visto = False
+            Dim tm As New Timer With {.Interval = 100}
+            AddHandler tm.Tick, Sub()
+                                    Dim frm = Application.OpenForms.OfType(Of T).FirstOrDefault()
+                                    If frm Is Nothing OrElse Not frm.Visible Then Return
+                                    tm.Stop() : visto = True
+                                    Try
+                                        azione(frm)
+                                    Catch ex As Exception
+                                        errore = ex
+                                    End Try
+                                    If Not frm.IsDisposed AndAlso frm.Visible Then frm.Close()
+                                End Sub
+            tm.Start()
+            avvia()
+            tm.Dispose()
+            Assert.True(visto, "no " & GetType(T).Name & " opened")
+            If errore IsNot Nothing Then Throw New Exception(errore.Message, errore)
+        End Sub
+
+        ' Closes every message box the job shows while it runs and returns their texts.
+        Private Function Messaggi(azione As Action) As List(Of String)
+            Dim testi As New List(Of String)
+            Dim tm As New Timer With {.Interval = 100}
+            AddHandler tm.Tick, Sub()
+                                    For Each mb In Application.OpenForms.Cast(Of Form).Where(Function(x) x.GetType().Name = "MessageBoxForm").ToList()
+                                        testi.Add(CStr(mb.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(mb)))
+                                        mb.Close()
+                                    Next
+                                End Sub
+            tm.Start()
+            Try
+                azione()
+            Finally
+                tm.Dispose()
+            End Try
+            Return testi
+        End Function
+
+        ' The link variant only says it needs a dedicated key. The manager variant opens the activation
+        ' dialog; with no serial number from the licence library, OK shows that one message and the
+        ' dialog stays open.
+        <Fact>
+        Public Sub ActivationMenuItemIsRefused()
+            Dim orb = Sub() F.Main.GetType().GetMethod("RibbonOrbMenuAttivazione_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(F.Main, {Nothing, EventArgs.Empty})
+            Assert.Equal({AppShared.MsgLoader.GetMsg(1378)}, Messaggi(orb))
+            Dim testi As New List(Of String), aperto = False
+            Dim tm As New Timer With {.Interval = 100}
+            AddHandler tm.Tick, Sub()
+                                    Dim frm = Application.OpenForms.OfType(Of Cube_mgr_activation).FirstOrDefault()
+                                    If frm Is Nothing OrElse Not frm.Visible Then Return
+                                    tm.Stop()
+                                    testi = Messaggi(Sub() frm.btnOk.PerformClick())
+                                    aperto = frm.Visible
+                                    frm.Close()
+                                End Sub
+            CubeDoc.ModuleAppID.appID = CubeDoc.ModuleAppID.appIDEnum._cubemgr_
+            Try
+                tm.Start()
+                orb()
+            Finally
+                tm.Dispose()
+                CubeDoc.ModuleAppID.appID = CubeDoc.ModuleAppID.appIDEnum._cubelink_
+            End Try
+            Assert.True(aperto)
+            Assert.Equal({AppShared.MsgLoader.GetMsg(68518)}, testi)
+        End Sub
+
+        ' About (infosu) shows the splash with its version; a click closes it.
+        <Fact>
+        Public Sub InfosuShowsTheSplashUntilClicked()
+            ConDialogo(Of frm_splash)(AppShared.MsgLoader.GetMsg(5),
+                Sub(frm)
+                    Assert.Equal(String.Format(CubeOfficeAppCore.MsgLoaderImp.GetMsg(69001), CubeOfficeAppCore.VersionCheck.getVersion()), frm.lbl_ver.Text)
+                    frm.GetType().GetMethod("frm_splash_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {frm.lbl_ver, EventArgs.Empty})
+                    Assert.True(frm.IsDisposed)
+                End Sub)
+        End Sub
+
+        ' From the field book (2032): the one GPS survey's total-station measures are computed again
+        ' from its station, a job point, and their points put in the job; the survey itself is kept.
+        <Fact>
+        Public Sub FromFieldbookFormsTheBookAndItsPoints()
+            Dim d = CubeOfficeAppCore.var_global.getActiveDocument()
+            Dim fb = d.GetFieldbook()
+            Dim sur = fb.AddNewSurvey("tps")
+            sur.TipoTrasfGPS = CubeDoc.CubeSurvey.TipoTrasfGPSEnum.GPS
+            d.GetPuntiTopo().AddNewPoint("FBS").AddFixedCoords(True, New CubeDoc.Types.co3d(100, 200, 50))
+            Dim m = sur.AddNewTPStation("FBS").AddNewTPSMeasure("FB1")
+            m.LOcalcolo = 100 : m.LVcalcolo = 100 : m.DTcalcolo = 10
+            Dim libretti = fb.GetSurveyCount()
+            Dim ok = Sub(frm As Form) CType(GetType(CubeOfficeAppCore.B_Dialogo).GetField("BtnOK", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm), Button).PerformClick()
+            Dim testi = Messaggi(Sub() ConDialogo(Of CubeOfficeAppCore.frm_TabellaPuntiComuni)(
+                Sub() ConDialogo(Of CubeOfficeAppCore.frm_leggeFileLibretto)(AppShared.MsgLoader.GetMsg(2032), ok), ok))
+            Assert.Empty(testi)
+            Assert.Equal(libretti, fb.GetSurveyCount())
+            Dim pts = d.GetPuntiTopo()
+            Dim p = Enumerable.Range(1, pts.GetCount()).Select(Function(i) pts.PointByIndex(i)).Single(Function(x) x.Nome = "FB1")
+            Assert.Equal(110.0, p.Pos.x, 4)
+            Assert.Equal(200.0, p.Pos.y, 4)
+            Assert.Equal(50.0, p.Pos.z, 4)
+            Assert.Equal(1, sur.GetTPSStationCount())
+        End Sub
+
+        ' Roto-translation (affine, +5 +7) of three points with a raster in the job; raster is run on
+        ' the raster dialog, which lists the job's raster.
+        Private Function RotoConRaster(raster As Action(Of frm_selezionaRaster)) As List(Of String)
+            Dim d = CubeOfficeAppCore.var_global.getActiveDocument()
+            Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "rtraster.png")
+            Using b As New Bitmap(4, 4) : b.Save(file, Imaging.ImageFormat.Png) : End Using
+            Dim ras = d.GetEntRaster()
+            ras.DeleteAllEntRasterAfterIndex(0)
+            Dim img = ras.AddNewEntRaster()
+            img.FileRaster = file : img.Bmp = New Bitmap(file)
+            For Each n In {"RT1", "RT2", "RT3"}
+                If d.GetPuntiTopo().PointByName(n) Is Nothing Then d.GetPuntiTopo().AddNewPoint(n).AddFixedCoords(True, New CubeDoc.Types.co3d(If(n = "RT2", 10, 0), If(n = "RT3", 10, 0), 0))
+            Next
+            Dim righe As New List(Of String)
+            ConDialogo(Of frm_selezionaRaster)(
+                Sub() ConDialogo(Of CubeOfficeAppCore.Frm_RotoTraslazione)(AppShared.MsgLoader.GetMsg(2544),
+                    Sub(frm)
+                        frm.cmb_listaRoto.SelectedIndex = 2
+                        For Each r As DataGridViewRow In frm.DataGridViewPunti.Rows
+                            If CStr(r.Cells(1).Value).StartsWith("RT") Then
+                                r.Cells(0).Value = True
+                                r.Cells(5).Value = (CDbl(r.Cells(2).Value) + 5).ToString()
+                                r.Cells(6).Value = (CDbl(r.Cells(3).Value) + 7).ToString()
+                            End If
+                        Next
+                        CType(GetType(CubeOfficeAppCore.B_Dialogo).GetField("BtnOK", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm), Button).PerformClick()
+                    End Sub),
+                Sub(frm)
+                    For Each r As DataGridViewRow In frm.DataGridViewRaster.Rows
+                        righe.Add(CStr(r.Cells(1).Value))
+                    Next
+                    raster(frm)
+                End Sub)
+            Return righe
+        End Function
+
+        ' The raster chosen comes back with its undo record (15: index, origin ... file as it was);
+        ' the points move.
+        <Fact>
+        Public Sub RotoTraslazioneHandsBackTheChosenRaster()
+            Dim d = CubeOfficeAppCore.var_global.getActiveDocument()
+            Dim x0 = d.GetPuntiTopo().PointByName("RT1")?.Pos.x
+            Dim undo = GetType(CubeOfficeAppCore.undo)
+            Dim azioni = Function() CInt(undo.GetField("NumeroAzioni", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing))
+            Dim prima = azioni()
+            Dim righe = RotoConRaster(Sub(frm) frm.btnAvanti.PerformClick())
+            Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "rtraster.png")
+            Assert.Equal({file}, righe)
+            Assert.EndsWith("rtraster_cubemgr.png", d.GetEntRaster().EntRasterByIndex(1).FileRaster)
+            Assert.Equal(If(x0, 0) + 5, d.GetPuntiTopo().PointByName("RT1").Pos.x, 4)
+            Dim rec = Enumerable.Range(prima + 1, azioni() - prima).Select(Function(n) CStr(undo.GetMethod("FileAzione", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, {n}))).
+                Select(Function(f) New IO.BinaryReader(New IO.MemoryStream(IO.File.ReadAllBytes(f)))).Single(Function(r) r.ReadInt16() = 15)
+            rec.ReadInt16()
+            Assert.Equal(1, rec.ReadInt32())
+            rec.ReadBytes(8 * 4 + 2 + 1 + 1 + 4)
+            Assert.Equal(file, rec.ReadString())
+        End Sub
+
+        ' Cancelled in the raster dialog, the roto-translation stops: the points stay.
+        <Fact>
+        Public Sub RotoTraslazioneCancelledOnTheRasterLeavesThePoints()
+            Dim d = CubeOfficeAppCore.var_global.getActiveDocument()
+            Dim x0 = d.GetPuntiTopo().PointByName("RT1")?.Pos.x
+            RotoConRaster(Sub(frm) frm.btnAnnulla.PerformClick())
+            Assert.Equal(If(x0, 0), d.GetPuntiTopo().PointByName("RT1").Pos.x, 4)
+        End Sub
+
+        ' Reference grid: the limits picked (gridlimits), then its dialog with steps 50 x 25 and crosses
+        ' and coordinates on every node: 3 x 3 nodes of four entities, the first named "parametratura".
+        <Fact>
+        Public Sub GridLimitsDrawsTheReferenceGrid()
+            Dim ents = CubeOfficeAppCore.var_global.getActiveDocument().GetEntDisPianta()
+            Dim prima = ents.GetCount()
+            ConDialogo(Of CubeOfficeAppCore.frm_RefGrid)(Sub() F.Digita("gridlimits", "0,0", "100,50"),
+                Sub(frm)
+                    Dim campo = Function(n As String) GetType(CubeOfficeAppCore.frm_RefGrid).GetField(n, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm)
+                    CType(campo("ListTipo"), ComboBox).SelectedIndex = 1
+                    CType(campo("TxtPassoX"), TextBox).Text = "50"
+                    CType(campo("TxtPassoY"), TextBox).Text = "25"
+                    frm.DialogResult = DialogResult.OK
+                End Sub)
+            Assert.Equal(prima + 36, ents.GetCount())
+            Assert.Equal("parametratura", ents.EntDisPiantaByIndex(prima + 1).StriNomi)
+            Assert.Equal(100.0, CubeOfficeAppCore.var_global.ParamMaxX)
+        End Sub
+
+        ' The language buttons switch the messages, keep the choice in the settings file and say so.
+        <Fact>
+        Public Sub LanguageButtonSwitchesAndKeepsTheLanguage()
+            Dim clic = Sub(n As String) F.Main.GetType().GetMethod("RibbonButton" & n & "_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(F.Main, {Nothing, EventArgs.Empty})
+            Dim prima = LanguageSettings.GetActiveLanguageID()
+            Try
+                Dim testi = Messaggi(Sub() clic("Inglese"))
+                Assert.Equal(AppShared.LanguageIDs.LanguageID.eng, LanguageSettings.GetActiveLanguageID())
+                Assert.Equal("Information", AppShared.MsgLoader.GetMsg(1379))
+                Assert.Equal({AppShared.MsgLoader.GetMsg(2027)}, testi)
+            Finally
+                Messaggi(Sub() clic(If(prima = AppShared.LanguageIDs.LanguageID.por, "Portuguese", If(prima = AppShared.LanguageIDs.LanguageID.eng, "Inglese", "Italiano"))))
+            End Try
+            Assert.Equal(prima, LanguageSettings.GetActiveLanguageID())
+        End Sub
+
+        ' GPS baselines in the field book and plane points of the same names, the plane ones made from
+        ' the GPS ones through known Helmert parameters: the dialog computes those parameters back.
+        <Fact>
+        Public Sub Calcolo7ParametriComputesKnownHelmertParameters()
+            Dim d = CubeOfficeAppCore.var_global.getActiveDocument()
+            Dim rs = d.GetRefSys()
+            Dim st = d.GetFieldbook().AddNewSurvey("gps").AddNewGPSStation("base")
+            Const Tx = 120.0, Ty = -45.0, Tz = 30.0, Rx = 0.000002, Ry = -0.000003, Rz = 0.000004, Sc = 1.000005
+            Dim geo = {({44.0, 8.0, 100.0}), ({45.5, 11.0, 250.0}), ({46.5, 9.0, 900.0}), ({43.5, 10.5, 20.0}), ({45.0, 7.0, 1500.0})}
+            For i = 0 To geo.Length - 1
+                Dim g = geo(i), x, y, z As Double
+                st.AddNewGPSBaseline("P" & i).SetGeogDegAtGround(g(0), g(1), g(2))
+                Geodesia.Da_Geografiche_a_Geocentriche(g(0) * Math.PI / 180, g(1) * Math.PI / 180, g(2), x, y, z, Geodesia.AsseMaggioreWGS84, Geodesia.Ecc2WGS84)
+                Dim xl = x * Sc - z * Ry + y * Rz + Tx, yl = y * Sc + z * Rx - x * Rz + Ty, zl = z * Sc - y * Rx + x * Ry + Tz
+                Dim llh As co3g, grid As co3d
+                Geodesia.Da_Geocentriche_a_Geografiche(xl, yl, zl, llh.Lat, llh.Lon, llh.Alt, Geodesia.Ecc2WGS84, Geodesia.AsseMinoreWGS84, Geodesia.AsseMaggioreWGS84)
+                llh.Lat *= 180 / Math.PI : llh.Lon *= 180 / Math.PI
+                rs.ConvertGPSLLHToGrid(llh, grid, True)
+                Dim p = d.GetPuntiTopo().AddNewPoint("P" & i)
+                p.AddFixedCoords(True, New co3d(grid.x, grid.y, llh.Alt))
+            Next
+            ConDialogo(Of Frm_Calcolo7Parametri)(AppShared.MsgLoader.GetMsg(2542),
+                Sub(frm)
+                    Assert.Equal(5, frm.ContaLinee)
+                    frm.btn_Helmert.PerformClick()
+                    Assert.Equal(Tx, CDbl(frm.txt_Tx.Text), 2)
+                    Assert.Equal(Tz, CDbl(frm.txt_Tz.Text), 2)
+                    Assert.Equal(Rz * 180 / Math.PI * 3600, CDbl(frm.txt_Rz.Text), 3)
+                    Assert.Equal(5.0, CDbl(frm.txt_FattoreScala.Text), 3)
+                    Assert.Equal(0.0, CDbl(frm.DataGridViewPunti.Rows(2).Cells(8).Value), 3)
+                    Assert.True(frm.btn_creaSistema.Enabled)
+                End Sub)
+        End Sub
+
+        ' Fewer than three ticked pairs: the calculation says so and leaves the parameters shown.
+        <Fact>
+        Public Sub Calcolo7ParametriWantsThreePairs()
+            ConDialogo(Of Frm_Calcolo7Parametri)(AppShared.MsgLoader.GetMsg(2542),
+                Sub(frm)
+                    For Each r As DataGridViewRow In frm.DataGridViewPunti.Rows
+                        r.Cells(0).Value = r.Index < 2
+                    Next
+                    Dim tx = frm.txt_Tx.Text
+                    Assert.Equal({AppShared.MsgLoader.GetMsg(80008)}, Messaggi(Sub() frm.btn_Helmert.PerformClick()))
+                    Assert.Equal(tx, frm.txt_Tx.Text)
+                    Assert.False(frm.btn_creaSistema.Enabled)
+                End Sub)
+        End Sub
+
+    End Class
+
+End Namespace
