@@ -1,0 +1,195 @@
+Imports Xunit
+Imports CubeOffice
+Imports CubeDoc.Types
+
+Namespace Jobs
+
+    ' The plan and 3D views of the main window: redraw, clicks handed to the running command, snap,
+    ' window selection, zooms, 3D projection and preset views.
+    <Collection("rito"), Trait("Category", "Rito")>
+    Public Class ViewJobTests
+        Private ReadOnly F As RitoFixture
+
+        Public Sub New(f As RitoFixture)
+            Me.F = f
+            Rito_ResettaComandi.ResettaComandi()
+            F.Main.mCAD2DWindow.Activate()
+            Application.DoEvents()
+        End Sub
+
+        Private ReadOnly Property V As frm_CAD2D
+            Get
+                Return F.Main.mCAD2DWindow
+            End Get
+        End Property
+
+        Private ReadOnly Property Doc As CubeDoc.CubeDocument
+            Get
+                Return CubeOfficeAppCore.var_global.getActiveDocument()
+            End Get
+        End Property
+
+        ' Raises the panel's mouse event as the window does (OnMouseDown/OnMouseUp/OnMouseWheel).
+        Private Shared Sub Mouse(c As Control, evento As String, x As Integer, y As Integer, Optional delta As Integer = 0)
+            Dim e As New MouseEventArgs(If(delta = 0, MouseButtons.Left, MouseButtons.None), 1, x, y, delta)
+            GetType(Control).GetMethod(evento, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(c, {e})
+            Application.DoEvents()
+        End Sub
+
+        Private Function Sx(x As Double) As Integer
+            Return CInt(V.R2S2D.RealToScreenX(x))
+        End Function
+
+        Private Function Sy(y As Double) As Integer
+            Return CInt(V.R2S2D.RealToScreenY(y))
+        End Function
+
+        Private Sub Clicca(x As Double, y As Double)
+            Mouse(V.PicCADPianta, "OnMouseDown", Sx(x), Sy(y))
+            Mouse(V.PicCADPianta, "OnMouseUp", Sx(x), Sy(y))
+        End Sub
+
+        ' Something other than the background within one pixel of (sx, sy).
+        Private Shared Function Disegnato(bmp As Bitmap, sx As Integer, sy As Integer, sfondo As Color) As Boolean
+            For dx = -1 To 1
+                For dy = -1 To 1
+                    If bmp.GetPixel(sx + dx, sy + dy).ToArgb() <> sfondo.ToArgb() Then Return True
+                Next
+            Next
+            Return False
+        End Function
+
+        Private Function NuovoPunto(nome As String, x As Double, y As Double, z As Double) As CubeDoc.CubePuntoTopo
+            Dim p = Doc.GetPuntiTopo().AddNewPoint(nome)
+            F.Main.ValoriDefaultPuntiTopo(p)
+            p.Layer = Doc.GetActiveLayerIndex()
+            p.AddFixedCoords(False, x, y, z)
+            Return p
+        End Function
+
+        <Fact>
+        Public Sub PlanRedrawShowsEntitiesAndLabelledPointsWhereTheyAre()
+            F.Digita("linea", "100,100", "110,105", "")
+            F.Digita("cerchioce", "120,100", "3")
+            Rito_ResettaComandi.ResettaComandi()
+            NuovoPunto("PV1", 105, 95, 0)
+            F.Digita("zoomli")
+            Dim bmp = V.GBuffers.BufferBitmapPianta, bg = V.PicCADPianta.BackColor
+            Assert.True(Disegnato(bmp, Sx(105), Sy(102.5), bg))
+            Assert.True(Disegnato(bmp, Sx(123), Sy(100), bg))
+            Assert.True(Disegnato(bmp, Sx(105), Sy(95), bg))
+            bmp.Save("/tmp/jv/plan.png")
+            Assert.False(Disegnato(bmp, Sx(115), Sy(95), bg))
+        End Sub
+
+        <Fact>
+        Public Sub ClicksInThePlanGiveTheirPointsToTheRunningCommand()
+            Dim ents = Doc.GetEntDisPianta()
+            F.Digita("zoomli")
+            Dim n = ents.GetCount()
+            F.Digita("linea")
+            Clicca(V.R2S2D.vwpMinX + 1, V.R2S2D.vwpMinY + 1)
+            Clicca(V.R2S2D.vwpMinX + 3, V.R2S2D.vwpMinY + 2)
+            F.Digita("")
+            Assert.Equal(n + 1, ents.GetCount())
+            Dim fine = ents.EntDisPiantaByIndex(n + 1).VertexCoords(2)
+            Dim tol = 1 / V.R2S2D.FattScreen
+            Assert.InRange(fine.x, V.R2S2D.vwpMinX + 3 - tol, V.R2S2D.vwpMinX + 3 + tol)
+        End Sub
+
+        <Fact>
+        Public Sub SnapFindsTheEndpointNearTheCursor()
+            F.Digita("linea", "200,200", "210,200", "")
+            F.Digita("zoomfi", "195,195", "215,205")
+            Dim prima = CType(F.Main.Osnap.Clone(), Boolean())
+            Array.Clear(F.Main.Osnap, 0, F.Main.Osnap.Length)
+            F.Main.Osnap(OsnapEnum.oSnapPuntoPiuVicino) = True
+            Dim i As Integer, sub_i As Integer, c As co3d, tipo As Short
+            V.CoordByOsnap(i, sub_i, c, tipo, False, New Point(Sx(210) - 3, Sy(200) + 2))
+            Array.Copy(prima, F.Main.Osnap, prima.Length)
+            Console.WriteLine("snap " & i & " " & tipo & " " & V.R2S2D.vwpMinX & " " & V.R2S2D.vwpMinY & " " & V.R2S2D.vwpMaxX & " " & V.R2S2D.vwpMaxY & " " & F.Main.getActiveWindow().ToString)
+            Assert.Equal(CShort(SnapTypeEnum.PuntoPiuVicino), tipo)
+            Assert.Equal(210.0, c.x, 6)
+            Assert.Equal(200.0, c.y, 6)
+        End Sub
+
+        <Fact>
+        Public Sub WindowSelectionSelectsWhatItCovers()
+            F.Digita("linea", "300,300", "302,301", "")
+            Dim ents = Doc.GetEntDisPianta(), dentro = ents.EntDisPiantaByIndex(ents.GetCount())
+            F.Digita("linea", "310,300", "312,301", "")
+            Dim fuori = ents.EntDisPiantaByIndex(ents.GetCount())
+            F.Digita("zoomfi", "295,295", "315,305")
+            Rito_ResettaComandi.ResettaComandi()
+            Mouse(V.PicCADPianta, "OnMouseDown", Sx(299), Sy(299))
+            Console.WriteLine("down " & F.Main.SelFin & " " & CmdExternalData.P1Click.x & "," & CmdExternalData.P1Click.y)
+            Mouse(V.PicCADPianta, "OnMouseUp", Sx(305), Sy(303))
+            Console.WriteLine("sel " & F.Main.SelFin & " " & F.Main.CmdIS.VarCmdP & "/" & F.Main.CmdIS.VarCmdS & " " & V.R2S2D.vwpMinX & " " & V.R2S2D.vwpMinY & " " & V.R2S2D.vwpMaxX & " " & V.R2S2D.vwpMaxY)
+            Assert.True(dentro.Sel)
+            Assert.False(fuori.Sel)
+        End Sub
+
+        <Fact>
+        Public Sub ZoomCommandsAndWheelChangeTheViewLimits()
+            Dim r = V.R2S2D
+            F.Digita("zoomfi", "0,0", "20,10")
+            Console.WriteLine("zf " & F.Main.getActiveWindow().ToString & " " & F.Main.CmdIS.VarCmdP & "/" & F.Main.CmdIS.VarCmdS & " " & r.vwpMinX & " " & r.vwpMinY & " " & r.vwpMaxX & " " & r.vwpMaxY)
+            Assert.Equal(5.0, (r.vwpMinY + r.vwpMaxY) / 2, 6)
+            Dim w = r.vwpMaxX - r.vwpMinX
+            F.Digita("zoompi")
+            Assert.True(r.vwpMaxX - r.vwpMinX < w)
+            F.Digita("zoomme", "zoomme")
+            Assert.True(r.vwpMaxX - r.vwpMinX > w)
+            NuovoPunto("PZ1", 500, 400, 0)
+            F.Digita("zoompt", "PZ1")
+            Assert.Equal(500.0, (r.vwpMinX + r.vwpMaxX) / 2, 6)
+            Assert.Equal(400.0, (r.vwpMinY + r.vwpMaxY) / 2, 6)
+            w = r.vwpMaxX - r.vwpMinX
+            Dim sx0 = Sx(501), sy0 = Sy(401)
+            Mouse(V.PicCADPianta, "OnMouseWheel", sx0, sy0, 120)
+            Assert.True(r.vwpMaxX - r.vwpMinX < w)
+            Assert.Equal(501.0, r.ScreenToRealX(sx0), 1)
+            F.Digita("zoomli")
+            Dim lim = Doc.Get3DLimits()
+            Assert.True(r.vwpMinX <= lim.Min.x AndAlso r.vwpMaxX >= lim.Max.x)
+        End Sub
+
+        <Fact>
+        Public Sub View3DProjectsEntitiesTurnsAndGivesClicksToTheCommand()
+            F.Digita("linea", "400,400", "410,404", "")
+            Dim v3 = F.Main.mCAD3DWindow
+            If v3.Visible Then v3.Activate() Else F.Digita("vista3d")
+            Application.DoEvents()
+            F.Digita("zoomli")
+            Dim r = v3.R2S3D
+            Dim s1 = Math.Sin(r.AngOriz * Math.PI / 200), c1 = Math.Cos(r.AngOriz * Math.PI / 200)
+            Dim s2 = Math.Sin(r.AngVert * Math.PI / 200), c2 = Math.Cos(r.AngVert * Math.PI / 200)
+            Dim o = r.OrigineVista3D
+            Dim px = CInt(r.RealToScreenX3D(frm_CAD3D.From3Dto2DX(r.DistPtoVis, s1, s2, c1, c2, 405 - o.x, 402 - o.y, -o.z)))
+            Dim py = CInt(r.RealToScreenY3D(frm_CAD3D.From3Dto2DY(r.DistPtoVis, s1, s2, c1, c2, 405 - o.x, 402 - o.y, -o.z)))
+            v3.GBuffers.BufferBitmap3D.Save("/tmp/jv/3d.png")
+            Assert.True(Disegnato(v3.GBuffers.BufferBitmap3D, px, py, v3.GBuffers.BkColor3D))
+
+            Dim ents = Doc.GetEntDisPianta(), n = ents.GetCount()
+            v3.btnSelezione3D.Checked = True
+            F.Digita("linea")
+            Mouse(v3.PicCAD3D, "OnMouseDown", px, py)
+            Mouse(v3.PicCAD3D, "OnMouseUp", px, py)
+            F.Digita("0,0", "")
+            Assert.Equal(n + 1, ents.GetCount())
+            Assert.Equal(405.0, ents.EntDisPiantaByIndex(n + 1).VertexCoords(1).x, 0)
+            Assert.Equal(402.0, ents.EntDisPiantaByIndex(n + 1).VertexCoords(1).y, 0)
+
+            v3.AltoToolStripMenuItem.PerformClick()
+            Assert.Equal(0.0, r.AngVert)
+            v3.btnOrbita3D.Checked = True
+            Mouse(v3.PicCAD3D, "OnMouseDown", 300, 300)
+            Mouse(v3.PicCAD3D, "OnMouseMove", 360, 300)
+            Mouse(v3.PicCAD3D, "OnMouseUp", 360, 300)
+            v3.btnOrbita3D.Checked = False
+            Console.WriteLine("orbit " & r.AngOriz & " " & r.AngVert)
+            Assert.NotEqual(0.0, r.AngOriz)
+        End Sub
+    End Class
+
+End Namespace
