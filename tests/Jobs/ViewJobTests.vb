@@ -78,7 +78,6 @@ Namespace Jobs
             Assert.True(Disegnato(bmp, Sx(105), Sy(102.5), bg))
             Assert.True(Disegnato(bmp, Sx(123), Sy(100), bg))
             Assert.True(Disegnato(bmp, Sx(105), Sy(95), bg))
-            bmp.Save("/tmp/jv/plan.png")
             Assert.False(Disegnato(bmp, Sx(115), Sy(95), bg))
         End Sub
 
@@ -107,7 +106,6 @@ Namespace Jobs
             Dim i As Integer, sub_i As Integer, c As co3d, tipo As Short
             V.CoordByOsnap(i, sub_i, c, tipo, False, New Point(Sx(210) - 3, Sy(200) + 2))
             Array.Copy(prima, F.Main.Osnap, prima.Length)
-            Console.WriteLine("snap " & i & " " & tipo & " " & V.R2S2D.vwpMinX & " " & V.R2S2D.vwpMinY & " " & V.R2S2D.vwpMaxX & " " & V.R2S2D.vwpMaxY & " " & F.Main.getActiveWindow().ToString)
             Assert.Equal(CShort(SnapTypeEnum.PuntoPiuVicino), tipo)
             Assert.Equal(210.0, c.x, 6)
             Assert.Equal(200.0, c.y, 6)
@@ -115,16 +113,14 @@ Namespace Jobs
 
         <Fact>
         Public Sub WindowSelectionSelectsWhatItCovers()
-            F.Digita("linea", "300,300", "302,301", "")
-            Dim ents = Doc.GetEntDisPianta(), dentro = ents.EntDisPiantaByIndex(ents.GetCount())
-            F.Digita("linea", "310,300", "312,301", "")
-            Dim fuori = ents.EntDisPiantaByIndex(ents.GetCount())
+            Dim ents = Doc.GetEntDisPianta(), n = ents.GetCount()
             F.Digita("zoomfi", "295,295", "315,305")
+            F.Digita("linea", "300,300", "302,301", "")
+            F.Digita("linea", "310,300", "312,301", "")
             Rito_ResettaComandi.ResettaComandi()
+            Dim dentro = ents.EntDisPiantaByIndex(n + 1), fuori = ents.EntDisPiantaByIndex(n + 2)
             Mouse(V.PicCADPianta, "OnMouseDown", Sx(299), Sy(299))
-            Console.WriteLine("down " & F.Main.SelFin & " " & CmdExternalData.P1Click.x & "," & CmdExternalData.P1Click.y)
             Mouse(V.PicCADPianta, "OnMouseUp", Sx(305), Sy(303))
-            Console.WriteLine("sel " & F.Main.SelFin & " " & F.Main.CmdIS.VarCmdP & "/" & F.Main.CmdIS.VarCmdS & " " & V.R2S2D.vwpMinX & " " & V.R2S2D.vwpMinY & " " & V.R2S2D.vwpMaxX & " " & V.R2S2D.vwpMaxY)
             Assert.True(dentro.Sel)
             Assert.False(fuori.Sel)
         End Sub
@@ -133,7 +129,6 @@ Namespace Jobs
         Public Sub ZoomCommandsAndWheelChangeTheViewLimits()
             Dim r = V.R2S2D
             F.Digita("zoomfi", "0,0", "20,10")
-            Console.WriteLine("zf " & F.Main.getActiveWindow().ToString & " " & F.Main.CmdIS.VarCmdP & "/" & F.Main.CmdIS.VarCmdS & " " & r.vwpMinX & " " & r.vwpMinY & " " & r.vwpMaxX & " " & r.vwpMaxY)
             Assert.Equal(5.0, (r.vwpMinY + r.vwpMaxY) / 2, 6)
             Dim w = r.vwpMaxX - r.vwpMinX
             F.Digita("zoompi")
@@ -167,7 +162,6 @@ Namespace Jobs
             Dim o = r.OrigineVista3D
             Dim px = CInt(r.RealToScreenX3D(frm_CAD3D.From3Dto2DX(r.DistPtoVis, s1, s2, c1, c2, 405 - o.x, 402 - o.y, -o.z)))
             Dim py = CInt(r.RealToScreenY3D(frm_CAD3D.From3Dto2DY(r.DistPtoVis, s1, s2, c1, c2, 405 - o.x, 402 - o.y, -o.z)))
-            v3.GBuffers.BufferBitmap3D.Save("/tmp/jv/3d.png")
             Assert.True(Disegnato(v3.GBuffers.BufferBitmap3D, px, py, v3.GBuffers.BkColor3D))
 
             Dim ents = Doc.GetEntDisPianta(), n = ents.GetCount()
@@ -175,7 +169,7 @@ Namespace Jobs
             F.Digita("linea")
             Mouse(v3.PicCAD3D, "OnMouseDown", px, py)
             Mouse(v3.PicCAD3D, "OnMouseUp", px, py)
-            F.Digita("0,0", "")
+            F.Digita("406,390", "")
             Assert.Equal(n + 1, ents.GetCount())
             Assert.Equal(405.0, ents.EntDisPiantaByIndex(n + 1).VertexCoords(1).x, 0)
             Assert.Equal(402.0, ents.EntDisPiantaByIndex(n + 1).VertexCoords(1).y, 0)
@@ -187,7 +181,6 @@ Namespace Jobs
             Mouse(v3.PicCAD3D, "OnMouseMove", 360, 300)
             Mouse(v3.PicCAD3D, "OnMouseUp", 360, 300)
             v3.btnOrbita3D.Checked = False
-            Console.WriteLine("orbit " & r.AngOriz & " " & r.AngVert)
             Assert.NotEqual(0.0, r.AngOriz)
         End Sub
     End Class
