@@ -123,6 +123,7 @@ Namespace Jobs
             Mouse(V.PicCADPianta, "OnMouseUp", Sx(305), Sy(303))
             Assert.True(dentro.Sel)
             Assert.False(fuori.Sel)
+            EvidenziaSelezione.Evidenzia(F.Main.DimFontTB, F.Main.CmdIS)
         End Sub
 
         <Fact>
@@ -144,6 +145,15 @@ Namespace Jobs
             Mouse(V.PicCADPianta, "OnMouseWheel", sx0, sy0, 120)
             Assert.True(r.vwpMaxX - r.vwpMinX < w)
             Assert.Equal(501.0, r.ScreenToRealX(sx0), 1)
+            Dim x0 = r.vwpMinX, y0 = r.vwpMinY
+            F.Digita("pandin")
+            Mouse(V.PicCADPianta, "OnMouseDown", 100, 100)
+            Mouse(V.PicCADPianta, "OnMouseMove", 150, 80)
+            Mouse(V.PicCADPianta, "OnMouseUp", 150, 80)
+            F.Digita("x")
+            Assert.Equal(x0 - 50 / r.FattScreen, r.vwpMinX, 6)
+            Assert.Equal(y0 - 20 / r.FattScreen, r.vwpMinY, 6)
+            Assert.Equal("", F.Main.CmdIS.VarCmdP)
             F.Digita("zoomli")
             Dim lim = Doc.Get3DLimits()
             Assert.True(r.vwpMinX <= lim.Min.x AndAlso r.vwpMaxX >= lim.Max.x)
