@@ -184,6 +184,12 @@ Namespace Jobs
             Assert.Equal(405.0, ents.EntDisPiantaByIndex(n + 1).VertexCoords(1).x, 0)
             Assert.Equal(402.0, ents.EntDisPiantaByIndex(n + 1).VertexCoords(1).y, 0)
 
+            Dim w = r.MaxX3D - r.MinX3D
+            Mouse(v3.PicCAD3D, "OnMouseWheel", px, py, 120)
+            Dim w2 = r.MaxX3D - r.MinX3D
+            Assert.True(w2 < w)
+            F.Digita("zoomme")
+            Assert.True(r.MaxX3D - r.MinX3D > w2)
             v3.AltoToolStripMenuItem.PerformClick()
             Assert.Equal(0.0, r.AngVert)
             v3.btnOrbita3D.Checked = True
