@@ -335,6 +335,8 @@ Partial Class rito
         ' Layer 0 is created only for an empty job.
         opt.createLayer0 = newEmptyjob
         var_global.createAndActivateDocument(opt)
+        ' The old job's layer names go at once: the boxes shown below let Mono repaint the list.
+        ListLayer.Items.Clear()
         Dim docCorrente As CubeDocument = var_global.getActiveDocument
 
         ' resets di singletons

@@ -87,6 +87,30 @@ Namespace Jobs
         End Sub
 
         <Fact>
+        Public Sub LayerButtonsMoveSelectedToCurrentAndTurnAllOnAndUnlocked()
+            Dim doc = var_global.getActiveDocument()
+            F.Digita("linea", "0,0", "2,1", "")
+            Dim ents = doc.GetEntDisPianta()
+            Dim l = ents.EntDisPiantaByIndex(ents.GetCount())
+            Dim lay = doc.GetLayers()
+            If Not lay.LayerExists("jrito") Then lay.AddNewLayer("jrito")
+            F.Main.PopolaListaLayer()
+            Dim i = lay.LayerIndexByName("jrito")
+            lay.SetActiveLayerIndex(i)
+            Premi(F.Main.RibbonButtonLayerSpostaSu)
+            l.Sel = True
+            F.Digita(MsgLoaderImp.GetMsg(601))
+            Assert.Equal(i, CInt(l.Layer))
+            Assert.False(l.Sel)
+            lay.LayerByIndex(i).Visibile = False
+            lay.LayerByIndex(i).Bloccato = True
+            Premi(F.Main.RibbonButtonLayerOnTutti)
+            Premi(F.Main.RibbonButtonLayerSblTutti)
+            Assert.True(lay.LayerByIndex(i).Visibile)
+            Assert.False(lay.LayerByIndex(i).Bloccato)
+        End Sub
+
+        <Fact>
         Public Sub ClosingAnUnsavedJobAsksAndNoKeepsTheWindow()
             F.Digita("linea", "0,0", "1,1", "")
             Assert.False(var_global.Salvato)
