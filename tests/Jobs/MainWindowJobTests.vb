@@ -18,11 +18,16 @@ Namespace Jobs
             Application.DoEvents()
         End Sub
 
+        ' Texts of the message boxes answered by Rispondi (Mono's box keeps its text in msgbox_text).
+        Private Shared ReadOnly Letti As New List(Of String)
+
         ' Answers every modal box the job opens (e.g. "set the predefined reference system?") with r.
         Private Shared Function Rispondi(r As DialogResult) As Timer
             Dim t As New Timer With {.Interval = 300}
             AddHandler t.Tick, Sub()
                                    For Each fo In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList()
+                                       Dim c = fo.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                                       If c IsNot Nothing Then Letti.Add(CStr(c.GetValue(fo)))
                                        fo.DialogResult = r
                                    Next
                                End Sub
@@ -108,6 +113,23 @@ Namespace Jobs
             Premi(F.Main.RibbonButtonLayerSblTutti)
             Assert.True(lay.LayerByIndex(i).Visibile)
             Assert.False(lay.LayerByIndex(i).Bloccato)
+        End Sub
+
+        <Fact>
+        Public Sub MeasureButtonsShowDistanceAndArea()
+            Dim t = Rispondi(DialogResult.OK)
+            Letti.Clear()
+            Premi(F.Main.RibbonButtonMisDist)
+            F.Digita("0,0,0", "3,4,12")
+            ' area: two vertices are refused, three give area and perimeter; the prompt returns to the first vertex
+            Premi(F.Main.RibbonButtonMisArea)
+            F.Digita("0,0", "4,0", "f", "4,3", "f")
+            t.Dispose()
+            Assert.Equal(3, Letti.Count)
+            Assert.StartsWith(MsgLoaderImp.GetMsg(1552) & " 13.000" & vbCrLf & MsgLoaderImp.GetMsg(1553) & " 5.000", Letti(0))
+            Assert.Equal(MsgLoaderImp.GetMsg(1061), Letti(1))
+            Assert.Equal(MsgLoaderImp.GetMsg(342) & ": 6.000" & vbCrLf & MsgLoaderImp.GetMsg(639) & " 12.000", Letti(2))
+            Assert.Equal(MsgLoaderImp.GetMsg(1221), F.Main.LblIstruz.Text)
         End Sub
 
         <Fact>
