@@ -132,6 +132,25 @@ Namespace Jobs
             Assert.Equal(MsgLoaderImp.GetMsg(1221), F.Main.LblIstruz.Text)
         End Sub
 
+        ' Settings (command 14 from the orb menu): OK applies the zoom factor, Cancel leaves it.
+        <Fact>
+        Public Sub SettingsDialogOkAppliesAndCancelLeaves()
+            For Each r In {DialogResult.OK, DialogResult.Cancel}
+                Dim t As New Timer With {.Interval = 300}
+                AddHandler t.Tick, Sub()
+                                       Dim fo = Application.OpenForms.OfType(Of frmImpostazioni)().FirstOrDefault()
+                                       If fo Is Nothing Then Return
+                                       fo.txtFattZoom.Text = If(r = DialogResult.OK, "3", "7")
+                                       fo.DialogResult = r
+                                   End Sub
+                t.Start()
+                Premi(F.Main.RibbonOrbMenuItemImpostazioni)
+                t.Dispose()
+                Assert.Equal(3S, F.Main.FattZoom)
+                Assert.Equal(3.0, CDbl(CubeOffice.My.MySettings.Default.FattZoom))
+            Next
+        End Sub
+
         <Fact>
         Public Sub ClosingAnUnsavedJobAsksAndNoKeepsTheWindow()
             F.Digita("linea", "0,0", "1,1", "")
