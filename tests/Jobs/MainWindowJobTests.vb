@@ -132,22 +132,40 @@ Namespace Jobs
             Assert.Equal(MsgLoaderImp.GetMsg(1221), F.Main.LblIstruz.Text)
         End Sub
 
-        ' Settings (command 14 from the orb menu): OK applies the zoom factor, Cancel leaves it.
+        ' Fills the first open dialog of type T with fai, which also closes it.
+        Private Shared Function Guida(Of T As Form)(fai As Action(Of T)) As Timer
+            Dim tm As New Timer With {.Interval = 300}
+            AddHandler tm.Tick, Sub()
+                                    Dim fo = Application.OpenForms.OfType(Of T)().FirstOrDefault()
+                                    If fo IsNot Nothing Then fai(fo)
+                                End Sub
+            tm.Start()
+            Return tm
+        End Function
+
+        ' Settings (command 14 from the orb menu): OK applies the zoom factor, Cancel leaves it;
+        ' the units dialog applies the distance unit.
         <Fact>
-        Public Sub SettingsDialogOkAppliesAndCancelLeaves()
+        Public Sub SettingsAndUnitsDialogsApplyOnOkOnly()
             For Each r In {DialogResult.OK, DialogResult.Cancel}
-                Dim t As New Timer With {.Interval = 300}
-                AddHandler t.Tick, Sub()
-                                       Dim fo = Application.OpenForms.OfType(Of frmImpostazioni)().FirstOrDefault()
-                                       If fo Is Nothing Then Return
-                                       fo.txtFattZoom.Text = If(r = DialogResult.OK, "3", "7")
-                                       fo.DialogResult = r
-                                   End Sub
-                t.Start()
-                Premi(F.Main.RibbonOrbMenuItemImpostazioni)
-                t.Dispose()
+                Using Guida(Of frmImpostazioni)(Sub(fo)
+                                                    fo.txtFattZoom.Text = If(r = DialogResult.OK, "3", "7")
+                                                    fo.DialogResult = r
+                                                End Sub)
+                    Premi(F.Main.RibbonOrbMenuItemImpostazioni)
+                End Using
                 Assert.Equal(3S, F.Main.FattZoom)
                 Assert.Equal(3.0, CDbl(CubeOffice.My.MySettings.Default.FattZoom))
+            Next
+            For Each u In {"cm", "m"}
+                Using Guida(Of FrmUnitàMisure)(Sub(fo)
+                                                   fo.ListUniMis.Text = u
+                                                   fo.DialogResult = DialogResult.OK
+                                               End Sub)
+                    Premi(F.Main.RibbonButtonUnitàMisura)
+                End Using
+                Assert.Equal(u, AppShared.ModUniMeasure.UnitDistSymb)
+                Assert.Equal(If(u = "cm", 100.0, 1.0), AppShared.ModUniMeasure.UniMisDist)
             Next
         End Sub
 
