@@ -169,6 +169,30 @@ Namespace Jobs
             Next
         End Sub
 
+        ' Recent jobs: a listed job swaps with the first, a new one pushes the list down; a missing
+        ' recent job is reported and the open job stays.
+        <Fact>
+        Public Sub RecentJobsListAndMissingRecentFile()
+            Dim st = CubeOffice.My.MySettings.Default
+            Dim chiama = Sub(nome As String, args() As Object) F.Main.GetType().GetMethod(nome, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(F.Main, args)
+            Dim aperto = var_global.FileThpAperto
+            st.LavRec1 = "A" : st.LavRec2 = "B" : st.LavRec3 = "C"
+            var_global.FileThpAperto = "C"
+            chiama("AggiornaLavoriRecenti", Nothing)
+            Assert.Equal({"C", "B", "A"}, {st.LavRec1, st.LavRec2, st.LavRec3})
+            var_global.FileThpAperto = "D"
+            chiama("AggiornaLavoriRecenti", Nothing)
+            Assert.Equal({"D", "C", "B", "A"}, {st.LavRec1, st.LavRec2, st.LavRec3, st.LavRec4})
+            var_global.FileThpAperto = aperto
+            Dim n = var_global.getActiveDocument().GetEntDisPianta().GetCount()
+            Letti.Clear()
+            Using Rispondi(DialogResult.OK)
+                chiama("ApriFileRecente", {"/nonexistent/x.job"})
+            End Using
+            Assert.Equal({MsgLoaderImp.GetMsg(1992)}, Letti)
+            Assert.Equal(n, var_global.getActiveDocument().GetEntDisPianta().GetCount())
+        End Sub
+
         <Fact>
         Public Sub ClosingAnUnsavedJobAsksAndNoKeepsTheWindow()
             F.Digita("linea", "0,0", "1,1", "")
