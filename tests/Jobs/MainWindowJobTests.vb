@@ -42,6 +42,19 @@ Namespace Jobs
             Assert.NotNull(var_global.getActiveDocument())
             Assert.True(F.Main.TbBarraComando.Visible)
             ' Mono lays a tool strip out at each item's preferred width, an empty text box's being 0
+            ' the start path of My.MyApplication: the splash, then the main window already shown
+            Dim app As New CubeOffice.My.MyApplication()
+            Const NP = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance
+            For Each m In {"OnCreateSplashScreen", "OnCreateMainForm"}
+                app.GetType().GetMethod(m, NP).Invoke(app, Nothing)
+            Next
+            Assert.Same(F.Main, app.GetType().GetProperty("MainForm", NP).GetValue(app))
+            Dim sp = Assert.IsType(Of frm_splash)(app.GetType().GetProperty("SplashScreen", NP).GetValue(app))
+            sp.Show()
+            Application.DoEvents()
+            Assert.False(CubeOfficeAppCore.AppStartupClass.AppIsQuitting)
+            Assert.Contains(CubeOfficeAppCore.VersionCheck.getVersion(), sp.lbl_ver.Text)
+            sp.Close()
             Assert.True(F.Main.RigaComando.Width >= 100, "RigaComando width " & F.Main.RigaComando.Width)
         End Sub
 
