@@ -105,7 +105,7 @@ Namespace Jobs
         End Sub
 
         <Fact>
-        Public Sub LayerButtonsMoveSelectedToCurrentAndTurnAllOnAndUnlocked()
+        Public Sub LayerButtonsActOnTheSelectedEntitysLayer()
             Dim doc = var_global.getActiveDocument()
             F.Digita("linea", "0,0", "2,1", "")
             Dim ents = doc.GetEntDisPianta()
@@ -120,12 +120,17 @@ Namespace Jobs
             F.Digita(MsgLoaderImp.GetMsg(601))
             Assert.Equal(i, CInt(l.Layer))
             Assert.False(l.Sel)
-            lay.LayerByIndex(i).Visibile = False
-            lay.LayerByIndex(i).Bloccato = True
+            ' isolate, lock and hide the layer of the selected line
+            For Each b In {F.Main.RibbonButtonLayerIsola, F.Main.RibbonButtonLayerBlocca, F.Main.RibbonButtonLayerSpegni}
+                Premi(b)
+                l.Sel = True
+                F.Digita(MsgLoaderImp.GetMsg(601))
+                If b Is F.Main.RibbonButtonLayerIsola Then Assert.Equal({False, True}, {lay.LayerByIndex(1).Visibile, lay.LayerByIndex(i).Visibile})
+            Next
+            Assert.Equal({False, True}, {lay.LayerByIndex(i).Visibile, lay.LayerByIndex(i).Bloccato})
             Premi(F.Main.RibbonButtonLayerOnTutti)
             Premi(F.Main.RibbonButtonLayerSblTutti)
-            Assert.True(lay.LayerByIndex(i).Visibile)
-            Assert.False(lay.LayerByIndex(i).Bloccato)
+            Assert.Equal({True, True, False}, {lay.LayerByIndex(1).Visibile, lay.LayerByIndex(i).Visibile, lay.LayerByIndex(i).Bloccato})
         End Sub
 
         <Fact>
