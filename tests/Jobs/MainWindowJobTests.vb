@@ -21,13 +21,14 @@ Namespace Jobs
         ' Texts of the message boxes answered by Rispondi (Mono's box keeps its text in msgbox_text).
         Private Shared ReadOnly Letti As New List(Of String)
 
-        ' Answers every modal box the job opens (e.g. "set the predefined reference system?") with r.
+        ' Answers every message box the job opens (e.g. "set the predefined reference system?") with r.
         Private Shared Function Rispondi(r As DialogResult) As Timer
             Dim t As New Timer With {.Interval = 300}
             AddHandler t.Tick, Sub()
                                    For Each fo In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList()
                                        Dim c = fo.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                                       If c IsNot Nothing Then Letti.Add(CStr(c.GetValue(fo)))
+                                       If c Is Nothing Then Continue For
+                                       Letti.Add(CStr(c.GetValue(fo)))
                                        fo.DialogResult = r
                                    Next
                                End Sub
@@ -67,7 +68,9 @@ Namespace Jobs
             Dim n = var_global.getActiveDocument().GetEntDisPianta().GetCount()
             F.Main.SalvaLavoro(file, False, 1)
             Assert.True(IO.File.Exists(file))
-            F.Main.NuovoLavoroSub(True)
+            Using Guida(Of frm_NewJobOpts)(Sub(fo) fo.DialogResult = DialogResult.OK)
+                Premi(F.Main.RibbonButtonNuovo)
+            End Using
             Assert.Equal(0, var_global.getActiveDocument().GetEntDisPianta().GetCount())
             Dim ok As Boolean, tbk As String = ""
             F.Main.LeggeLavoro(file, 1, ok, tbk)
