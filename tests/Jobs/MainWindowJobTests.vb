@@ -131,6 +131,14 @@ Namespace Jobs
                 If b Is F.Main.RibbonButtonLayerIsola Then Assert.Equal({False, True}, {lay.LayerByIndex(1).Visibile, lay.LayerByIndex(i).Visibile})
             Next
             Assert.Equal({False, True}, {lay.LayerByIndex(i).Visibile, lay.LayerByIndex(i).Bloccato})
+            ' with nothing selected the command says so and stays at its selection step
+            Letti.Clear()
+            Using Rispondi(DialogResult.OK)
+                Premi(F.Main.RibbonButtonLayerBlocca)
+                F.Digita(MsgLoaderImp.GetMsg(601))
+            End Using
+            Assert.Equal({MsgLoaderImp.GetMsg(1416)}, Letti)
+            Assert.Equal(1S, F.Main.CmdIS.VarCmdS)
             Premi(F.Main.RibbonButtonLayerOnTutti)
             Premi(F.Main.RibbonButtonLayerSblTutti)
             Assert.Equal({True, True, False}, {lay.LayerByIndex(1).Visibile, lay.LayerByIndex(i).Visibile, lay.LayerByIndex(i).Bloccato})
