@@ -18,11 +18,17 @@ Namespace Jobs
             Application.DoEvents()
         End Sub
 
-        ' Answers every modal box the job opens (e.g. "set the predefined reference system?") with r.
+        ' Texts of the message boxes answered by Rispondi (Mono's box keeps its text in msgbox_text).
+        Private Shared ReadOnly Letti As New List(Of String)
+
+        ' Answers every message box the job opens (e.g. "set the predefined reference system?") with r.
         Private Shared Function Rispondi(r As DialogResult) As Timer
             Dim t As New Timer With {.Interval = 300}
             AddHandler t.Tick, Sub()
                                    For Each fo In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList()
+                                       Dim c = fo.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                                       If c Is Nothing Then Continue For
+                                       Letti.Add(CStr(c.GetValue(fo)))
                                        fo.DialogResult = r
                                    Next
                                End Sub
@@ -37,6 +43,19 @@ Namespace Jobs
             Assert.NotNull(var_global.getActiveDocument())
             Assert.True(F.Main.TbBarraComando.Visible)
             ' Mono lays a tool strip out at each item's preferred width, an empty text box's being 0
+            ' the start path of My.MyApplication: the splash, then the main window already shown
+            Dim app As New CubeOffice.My.MyApplication()
+            Const NP = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance
+            For Each m In {"OnCreateSplashScreen", "OnCreateMainForm"}
+                app.GetType().GetMethod(m, NP).Invoke(app, Nothing)
+            Next
+            Assert.Same(F.Main, app.GetType().GetProperty("MainForm", NP).GetValue(app))
+            Dim sp = Assert.IsType(Of frm_splash)(app.GetType().GetProperty("SplashScreen", NP).GetValue(app))
+            sp.Show()
+            Application.DoEvents()
+            Assert.False(CubeOfficeAppCore.AppStartupClass.AppIsQuitting)
+            Assert.Contains(CubeOfficeAppCore.VersionCheck.getVersion(), sp.lbl_ver.Text)
+            sp.Close()
             Assert.True(F.Main.RigaComando.Width >= 100, "RigaComando width " & F.Main.RigaComando.Width)
         End Sub
 
@@ -49,7 +68,9 @@ Namespace Jobs
             Dim n = var_global.getActiveDocument().GetEntDisPianta().GetCount()
             F.Main.SalvaLavoro(file, False, 1)
             Assert.True(IO.File.Exists(file))
-            F.Main.NuovoLavoroSub(True)
+            Using Guida(Of frm_NewJobOpts)(Sub(fo) fo.DialogResult = DialogResult.OK)
+                Premi(F.Main.RibbonButtonNuovo)
+            End Using
             Assert.Equal(0, var_global.getActiveDocument().GetEntDisPianta().GetCount())
             Dim ok As Boolean, tbk As String = ""
             F.Main.LeggeLavoro(file, 1, ok, tbk)
@@ -84,6 +105,121 @@ Namespace Jobs
             t.Dispose()
             Assert.Equal(testi(0), testi(testi.Count - 1))
             Assert.True(testi.Distinct().Count() >= 2, String.Join(" / ", testi))
+        End Sub
+
+        <Fact>
+        Public Sub LayerButtonsActOnTheSelectedEntitysLayer()
+            Dim doc = var_global.getActiveDocument()
+            F.Digita("linea", "0,0", "2,1", "")
+            Dim ents = doc.GetEntDisPianta()
+            Dim l = ents.EntDisPiantaByIndex(ents.GetCount())
+            Dim lay = doc.GetLayers()
+            If Not lay.LayerExists("jrito") Then lay.AddNewLayer("jrito")
+            F.Main.PopolaListaLayer()
+            Dim i = lay.LayerIndexByName("jrito")
+            lay.SetActiveLayerIndex(i)
+            Premi(F.Main.RibbonButtonLayerSpostaSu)
+            l.Sel = True
+            F.Digita(MsgLoaderImp.GetMsg(601))
+            Assert.Equal(i, CInt(l.Layer))
+            Assert.False(l.Sel)
+            ' isolate, lock and hide the layer of the selected line
+            For Each b In {F.Main.RibbonButtonLayerIsola, F.Main.RibbonButtonLayerBlocca, F.Main.RibbonButtonLayerSpegni}
+                Premi(b)
+                l.Sel = True
+                F.Digita(MsgLoaderImp.GetMsg(601))
+                If b Is F.Main.RibbonButtonLayerIsola Then Assert.Equal({False, True}, {lay.LayerByIndex(1).Visibile, lay.LayerByIndex(i).Visibile})
+            Next
+            Assert.Equal({False, True}, {lay.LayerByIndex(i).Visibile, lay.LayerByIndex(i).Bloccato})
+            ' with nothing selected the command says so and stays at its selection step
+            Letti.Clear()
+            Using Rispondi(DialogResult.OK)
+                Premi(F.Main.RibbonButtonLayerBlocca)
+                F.Digita(MsgLoaderImp.GetMsg(601))
+            End Using
+            Assert.Equal({MsgLoaderImp.GetMsg(1416)}, Letti)
+            Assert.Equal(1S, F.Main.CmdIS.VarCmdS)
+            Premi(F.Main.RibbonButtonLayerOnTutti)
+            Premi(F.Main.RibbonButtonLayerSblTutti)
+            Assert.Equal({True, True, False}, {lay.LayerByIndex(1).Visibile, lay.LayerByIndex(i).Visibile, lay.LayerByIndex(i).Bloccato})
+        End Sub
+
+        <Fact>
+        Public Sub MeasureButtonsShowDistanceAndArea()
+            Dim t = Rispondi(DialogResult.OK)
+            Letti.Clear()
+            Premi(F.Main.RibbonButtonMisDist)
+            F.Digita("0,0,0", "3,4,12")
+            ' area: two vertices are refused, three give area and perimeter; the prompt returns to the first vertex
+            Premi(F.Main.RibbonButtonMisArea)
+            F.Digita("0,0", "4,0", "f", "4,3", "f")
+            t.Dispose()
+            Assert.Equal(3, Letti.Count)
+            Assert.StartsWith(MsgLoaderImp.GetMsg(1552) & " 13.000" & vbCrLf & MsgLoaderImp.GetMsg(1553) & " 5.000", Letti(0))
+            Assert.Equal(MsgLoaderImp.GetMsg(1061), Letti(1))
+            Assert.Equal(MsgLoaderImp.GetMsg(342) & ": 6.000" & vbCrLf & MsgLoaderImp.GetMsg(639) & " 12.000", Letti(2))
+            Assert.Equal(MsgLoaderImp.GetMsg(1221), F.Main.LblIstruz.Text)
+        End Sub
+
+        ' Fills the first open dialog of type T with fai, which also closes it.
+        Private Shared Function Guida(Of T As Form)(fai As Action(Of T)) As Timer
+            Dim tm As New Timer With {.Interval = 300}
+            AddHandler tm.Tick, Sub()
+                                    Dim fo = Application.OpenForms.OfType(Of T)().FirstOrDefault()
+                                    If fo IsNot Nothing Then fai(fo)
+                                End Sub
+            tm.Start()
+            Return tm
+        End Function
+
+        ' Settings (command 14 from the orb menu): OK applies the zoom factor, Cancel leaves it;
+        ' the units dialog applies the distance unit.
+        <Fact>
+        Public Sub SettingsAndUnitsDialogsApplyOnOkOnly()
+            For Each r In {DialogResult.OK, DialogResult.Cancel}
+                Using Guida(Of frmImpostazioni)(Sub(fo)
+                                                    fo.txtFattZoom.Text = If(r = DialogResult.OK, "3", "7")
+                                                    fo.DialogResult = r
+                                                End Sub)
+                    Premi(F.Main.RibbonOrbMenuItemImpostazioni)
+                End Using
+                Assert.Equal(3S, F.Main.FattZoom)
+                Assert.Equal(3.0, CDbl(CubeOffice.My.MySettings.Default.FattZoom))
+            Next
+            For Each u In {"cm", "m"}
+                Using Guida(Of FrmUnitàMisure)(Sub(fo)
+                                                   fo.ListUniMis.Text = u
+                                                   fo.DialogResult = DialogResult.OK
+                                               End Sub)
+                    Premi(F.Main.RibbonButtonUnitàMisura)
+                End Using
+                Assert.Equal(u, AppShared.ModUniMeasure.UnitDistSymb)
+                Assert.Equal(If(u = "cm", 100.0, 1.0), AppShared.ModUniMeasure.UniMisDist)
+            Next
+        End Sub
+
+        ' Recent jobs: a listed job swaps with the first, a new one pushes the list down; a missing
+        ' recent job is reported and the open job stays.
+        <Fact>
+        Public Sub RecentJobsListAndMissingRecentFile()
+            Dim st = CubeOffice.My.MySettings.Default
+            Dim chiama = Sub(nome As String, args() As Object) F.Main.GetType().GetMethod(nome, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(F.Main, args)
+            Dim aperto = var_global.FileThpAperto
+            st.LavRec1 = "A" : st.LavRec2 = "B" : st.LavRec3 = "C"
+            var_global.FileThpAperto = "C"
+            chiama("AggiornaLavoriRecenti", Nothing)
+            Assert.Equal({"C", "B", "A"}, {st.LavRec1, st.LavRec2, st.LavRec3})
+            var_global.FileThpAperto = "D"
+            chiama("AggiornaLavoriRecenti", Nothing)
+            Assert.Equal({"D", "C", "B", "A"}, {st.LavRec1, st.LavRec2, st.LavRec3, st.LavRec4})
+            var_global.FileThpAperto = aperto
+            Dim n = var_global.getActiveDocument().GetEntDisPianta().GetCount()
+            Letti.Clear()
+            Using Rispondi(DialogResult.OK)
+                chiama("ApriFileRecente", {"/nonexistent/x.job"})
+            End Using
+            Assert.Equal({MsgLoaderImp.GetMsg(1992)}, Letti)
+            Assert.Equal(n, var_global.getActiveDocument().GetEntDisPianta().GetCount())
         End Sub
 
         <Fact>
