@@ -28,12 +28,12 @@ Namespace CubeDoc
             Return ItemAt(i)
         End Function
 
-        ''' <summary>Index of the live layer with this name (case-insensitive), 0 when none.</summary>
+        ''' <summary>Index of the live layer with this name (case-insensitive), -1 when none (the callers test for a negative index).</summary>
         Public Function LayerIndexByName(nome As String) As Integer
             For i = 0 To Items.Count - 1
                 If Not Items(i).IsDeleted() AndAlso String.Equals(Items(i).Nome, nome, StringComparison.OrdinalIgnoreCase) Then Return i + 1
             Next
-            Return 0
+            Return -1
         End Function
 
         Public Function LayerByName(nome As String) As Layer

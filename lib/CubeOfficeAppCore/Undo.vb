@@ -163,7 +163,8 @@ Namespace CubeOfficeAppCore
                 Case 41, CubeDoc.Types.UndoEvents.urDelCnt
                     doc.GetContorni().DeleteAllContorniAfterIndex(r.ReadInt32())
                 Case 128
-                    doc.GetLayers().DeleteAllLayersAfterIndex(r.ReadInt32())
+                    ' The automatic boundary writes the layer count as a Short.
+                    doc.GetLayers().DeleteAllLayersAfterIndex(r.ReadInt16())
                 Case UndoCodeEnum.UndoPiazzaRaster
                     doc.GetEntRaster().DeleteAllEntRasterAfterIndex(r.ReadInt32())
                 Case 13, 14, 15, 22, 49, UndoCodeEnum.UndoGeoreferenziaRaster, UndoCodeEnum.UndoJoinPictureToDocumentCoordinates

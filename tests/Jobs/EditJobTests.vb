@@ -7,10 +7,20 @@ Namespace Jobs
     ' The edit commands typed on the command line, each followed by undo.
     <Collection("rito"), Trait("Category", "Rito")>
     Public Class EditJobTests
+        Implements IDisposable
         Private ReadOnly F As RitoFixture
+        Private ReadOnly Snap As Boolean
 
+        ' Object snap off: with the view zoomed out to the whole drawing it would pull typed points onto
+        ' nearby ends.
         Public Sub New(f As RitoFixture)
             Me.F = f
+            Snap = f.Main.SnapOggetto
+            f.Main.SnapOggetto = False
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            F.Main.SnapOggetto = Snap
         End Sub
 
         Private Shared ReadOnly Property Ents As CubeDoc.CubeEntDisPianta
@@ -186,11 +196,7 @@ Namespace Jobs
 
             Dim s = Linea(25, 85, 35, 85)
             Dim n = Ents.GetCount()
-            ' Object snap off, as it would pull the typed break points onto the line's ends.
-            Dim snap = F.Main.SnapOggetto
-            F.Main.SnapOggetto = False
             F.Digita("spezza") : Clic(28, 85) : F.Digita("28,85", "31,85", "")
-            F.Main.SnapOggetto = snap
             AssertVertice(s, 2, 28, 85)
             AssertVertice(Ents.EntDisPiantaByIndex(n + 1), 1, 31, 85)
             Annulla()
@@ -248,6 +254,34 @@ Namespace Jobs
             Assert.Equal(5, CInt(b.Colore))
             Annulla()
             Assert.Equal(prima, b.Colore)
+        End Sub
+
+        <Fact>
+        Public Sub ContautomBuildsTheBoundaryAndSelinterniSelectsThePointsInside()
+            Dim doc = var_global.getActiveDocument()
+            Dim dentro = doc.GetPuntiTopo().AddNewPoint("EJ1"), fuori = doc.GetPuntiTopo().AddNewPoint("EJ2")
+            dentro.AddFixedCoords(True, 5, 205, 0)
+            fuori.AddFixedCoords(True, 25, 205, 0)
+            Linea(0, 200, 10, 200) : Linea(10, 200, 10, 210) : Linea(10, 210, 0, 210)
+            Dim l = Linea(0, 210, 0, 200), strato = l.Layer
+            Dim n = doc.GetContorni().GetCount()
+            Rispondi("Yes")
+            Compila(Of frm_PropCont)(Sub(fm) Return)
+            F.Digita("contautom", "5,205")
+            Dim c = doc.GetContorni().ContornoByIndex(n + 1)
+            Assert.Equal(n + 1, doc.GetContorni().GetCount())
+            Assert.Equal(5, CInt(c.NumV))
+            Assert.False(doc.GetLayers().LayerByIndex(l.Layer).Visibile)
+            Annulla() : Annulla()
+            Assert.Equal(strato, l.Layer)
+
+            ' The boundary picked (as in the project tree) before the command, which then starts at its second step.
+            c.Sel = True
+            F.Digita("selinterni")
+            Assert.True(dentro.Sel)
+            Assert.False(fuori.Sel)
+            F.Digita("")
+            doc.GetPuntiTopo().UnselectAll()
         End Sub
     End Class
 
