@@ -168,6 +168,10 @@ Namespace Jobs
             Assert.Same(a, Ents.EntDisPiantaByIndex(n))
             Annulla()
             Assert.Same(a, Ents.EntDisPiantaByIndex(n - 1))
+            Seleziona("ordinedisse", 5, 60)
+            Assert.Same(a, Ents.EntDisPiantaByIndex(1))
+            Annulla()
+            Assert.Same(a, Ents.EntDisPiantaByIndex(n - 1))
 
             F.Digita("polilinea", "0,66", "10,66", "10,70", "f", "")
             n = Ents.GetCount()
@@ -282,6 +286,30 @@ Namespace Jobs
             Assert.False(fuori.Sel)
             F.Digita("")
             doc.GetPuntiTopo().UnselectAll()
+        End Sub
+
+        <Fact>
+        Public Sub WrongAnswersAreRefusedAndTheStepKept()
+            Dim l = Linea(0, 180, 10, 180)
+            ' Confirming an empty selection warns and goes back to selecting.
+            F.Digita("sposta")
+            Rispondi("OK")
+            F.Digita("ins")
+            Assert.Equal(1, F.Main.CmdIS.VarCmdS)
+            ' A negative scale factor warns and waits for another factor.
+            F.Digita("", "scala") : Clic(5, 180) : F.Digita("ins", "0,180")
+            Rispondi("OK")
+            F.Digita("-2")
+            Assert.Equal(4, F.Main.CmdIS.VarCmdS)
+            AssertVertice(l, 2, 10, 180)
+            ' A fillet radius of zero warns and keeps both lines picked for another radius.
+            Dim b = Linea(10, 180, 10, 190)
+            F.Digita("", "raccorda") : Clic(5, 180) : Clic(10, 185)
+            Rispondi("OK")
+            F.Digita("0")
+            Assert.Equal(3, F.Main.CmdIS.VarCmdS)
+            AssertVertice(l, 2, 10, 180)
+            F.Digita("")
         End Sub
     End Class
 
