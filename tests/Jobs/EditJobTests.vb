@@ -98,6 +98,23 @@ Namespace Jobs
             AssertVertice(l, 2, 13, 4)
             Annulla()
             AssertVertice(Ents.EntDisPiantaByIndex(Ents.GetCount()), 2, 10, 0)
+
+            ' With a survey point in the selection, Yes moves it too, under an undo record of its own.
+            Dim pt = var_global.getActiveDocument().GetPuntiTopo().AddNewPoint("EJM")
+            pt.AddFixedCoords(True, 2, -8, 0)
+            l = Ents.EntDisPiantaByIndex(Ents.GetCount())
+            F.Digita("sposta") : Clic(5, 0) : Clic(2, -8)
+            F.Digita("ins", "0,0")
+            Rispondi("Yes")
+            F.Digita("3,4")
+            AssertVertice(l, 2, 13, 4)
+            Assert.Equal(5.0, pt.Pos.x, 6)
+            Assert.Equal(-4.0, pt.Pos.y, 6)
+            Annulla()
+            Assert.Equal(-8.0, pt.Pos.y, 6)
+            AssertVertice(l, 2, 13, 4)
+            Annulla()
+            AssertVertice(l, 2, 10, 0)
         End Sub
 
         <Fact>
