@@ -261,7 +261,8 @@ Namespace CubeDoc
             Tipo = r.ReadInt16() : Layer = r.ReadInt16() : OffsetX = r.ReadDouble() : OffsetY = r.ReadDouble()
             Simbolo = r.ReadInt16() : DimSimb = r.ReadDouble() : RotSimb = r.ReadDouble() : HFont = r.ReadSingle() : NomeFont = r.ReadString()
             ColoreTxt = r.ReadInt32() : ColoreSimb = r.ReadInt32() : sqmE = r.ReadDouble() : sqmN = r.ReadDouble() : sqmZ = r.ReadDouble()
-            Deleted = r.ReadBoolean() : Sel = r.ReadBoolean()
+            ' The selection flag is skipped: undo runs on a reset selection and leaves it so.
+            Deleted = r.ReadBoolean() : r.ReadBoolean()
         End Sub
 
         Public Sub WriteCoordsOriginDataToUndoStream(w As IO.BinaryWriter)

@@ -160,6 +160,15 @@ Namespace Jobs
             Annulla()
             Assert.Equal(CubeDoc.Types.EntityTypeEnum.Linea, Ents.EntDisPiantaByIndex(n).EntityType)
             AssertVertice(Ents.EntDisPiantaByIndex(n), 1, 0, 40)
+
+            ' A survey point with nothing depending on it goes without a question, and comes back unselected.
+            Dim pt = var_global.getActiveDocument().GetPuntiTopo().AddNewPoint("EJC")
+            pt.AddFixedCoords(True, 20, 40, 0)
+            Seleziona("cancella", 20, 40)
+            Assert.True(pt.IsDeleted())
+            Annulla()
+            Assert.False(pt.IsDeleted())
+            Assert.False(pt.Sel)
         End Sub
 
         <Fact>
