@@ -7,10 +7,20 @@ Namespace Jobs
     ' The edit commands typed on the command line, each followed by undo.
     <Collection("rito"), Trait("Category", "Rito")>
     Public Class EditJobTests
+        Implements IDisposable
         Private ReadOnly F As RitoFixture
+        Private ReadOnly Snap As Boolean
 
+        ' Object snap off: with the view zoomed out to the whole drawing it would pull typed points onto
+        ' nearby ends.
         Public Sub New(f As RitoFixture)
             Me.F = f
+            Snap = f.Main.SnapOggetto
+            f.Main.SnapOggetto = False
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            F.Main.SnapOggetto = Snap
         End Sub
 
         Private Shared ReadOnly Property Ents As CubeDoc.CubeEntDisPianta
@@ -88,6 +98,23 @@ Namespace Jobs
             AssertVertice(l, 2, 13, 4)
             Annulla()
             AssertVertice(Ents.EntDisPiantaByIndex(Ents.GetCount()), 2, 10, 0)
+
+            ' With a survey point in the selection, Yes moves it too, under an undo record of its own.
+            Dim pt = var_global.getActiveDocument().GetPuntiTopo().AddNewPoint("EJM")
+            pt.AddFixedCoords(True, 2, -8, 0)
+            l = Ents.EntDisPiantaByIndex(Ents.GetCount())
+            F.Digita("sposta") : Clic(5, 0) : Clic(2, -8)
+            F.Digita("ins", "0,0")
+            Rispondi("Yes")
+            F.Digita("3,4")
+            AssertVertice(l, 2, 13, 4)
+            Assert.Equal(5.0, pt.Pos.x, 6)
+            Assert.Equal(-4.0, pt.Pos.y, 6)
+            Annulla()
+            Assert.Equal(-8.0, pt.Pos.y, 6)
+            AssertVertice(l, 2, 13, 4)
+            Annulla()
+            AssertVertice(l, 2, 10, 0)
         End Sub
 
         <Fact>
@@ -95,10 +122,13 @@ Namespace Jobs
             Dim l = Linea(0, 20, 10, 20)
             Dim n = Ents.GetCount()
             Seleziona("copia", 5, 20)
-            F.Digita("0,0", "0,5")
-            Assert.Equal(n + 1, Ents.GetCount())
+            F.Digita("0,0", "0,5", "0,8")
+            Assert.Equal(n + 2, Ents.GetCount())
             AssertVertice(Ents.EntDisPiantaByIndex(n + 1), 2, 10, 25)
+            AssertVertice(Ents.EntDisPiantaByIndex(n + 2), 2, 10, 28)
             AssertVertice(l, 2, 10, 20)
+            Annulla()
+            Assert.Equal(n + 1, Ents.GetCount())
             Annulla()
             Assert.Equal(n, Ents.GetCount())
             AssertVertice(l, 2, 10, 20)
@@ -133,6 +163,15 @@ Namespace Jobs
             Annulla()
             Assert.Equal(CubeDoc.Types.EntityTypeEnum.Linea, Ents.EntDisPiantaByIndex(n).EntityType)
             AssertVertice(Ents.EntDisPiantaByIndex(n), 1, 0, 40)
+
+            ' A survey point with nothing depending on it goes without a question, and comes back unselected.
+            Dim pt = var_global.getActiveDocument().GetPuntiTopo().AddNewPoint("EJC")
+            pt.AddFixedCoords(True, 20, 40, 0)
+            Seleziona("cancella", 20, 40)
+            Assert.True(pt.IsDeleted())
+            Annulla()
+            Assert.False(pt.IsDeleted())
+            Assert.False(pt.Sel)
         End Sub
 
         <Fact>
@@ -156,6 +195,10 @@ Namespace Jobs
             a = Ents.EntDisPiantaByIndex(n - 1)
             Seleziona("ordinedispr", 5, 60)
             Assert.Same(a, Ents.EntDisPiantaByIndex(n))
+            Annulla()
+            Assert.Same(a, Ents.EntDisPiantaByIndex(n - 1))
+            Seleziona("ordinedisse", 5, 60)
+            Assert.Same(a, Ents.EntDisPiantaByIndex(1))
             Annulla()
             Assert.Same(a, Ents.EntDisPiantaByIndex(n - 1))
 
@@ -186,11 +229,7 @@ Namespace Jobs
 
             Dim s = Linea(25, 85, 35, 85)
             Dim n = Ents.GetCount()
-            ' Object snap off, as it would pull the typed break points onto the line's ends.
-            Dim snap = F.Main.SnapOggetto
-            F.Main.SnapOggetto = False
             F.Digita("spezza") : Clic(28, 85) : F.Digita("28,85", "31,85", "")
-            F.Main.SnapOggetto = snap
             AssertVertice(s, 2, 28, 85)
             AssertVertice(Ents.EntDisPiantaByIndex(n + 1), 1, 31, 85)
             Annulla()
@@ -248,6 +287,58 @@ Namespace Jobs
             Assert.Equal(5, CInt(b.Colore))
             Annulla()
             Assert.Equal(prima, b.Colore)
+        End Sub
+
+        <Fact>
+        Public Sub ContautomBuildsTheBoundaryAndSelinterniSelectsThePointsInside()
+            Dim doc = var_global.getActiveDocument()
+            Dim dentro = doc.GetPuntiTopo().AddNewPoint("EJ1"), fuori = doc.GetPuntiTopo().AddNewPoint("EJ2")
+            dentro.AddFixedCoords(True, 5, 205, 0)
+            fuori.AddFixedCoords(True, 25, 205, 0)
+            Linea(0, 200, 10, 200) : Linea(10, 200, 10, 210) : Linea(10, 210, 0, 210)
+            Dim l = Linea(0, 210, 0, 200), strato = l.Layer
+            Dim n = doc.GetContorni().GetCount()
+            Rispondi("Yes")
+            Compila(Of frm_PropCont)(Sub(fm) Return)
+            F.Digita("contautom", "5,205")
+            Dim c = doc.GetContorni().ContornoByIndex(n + 1)
+            Assert.Equal(n + 1, doc.GetContorni().GetCount())
+            Assert.Equal(5, CInt(c.NumV))
+            Assert.False(doc.GetLayers().LayerByIndex(l.Layer).Visibile)
+            Annulla() : Annulla()
+            Assert.Equal(strato, l.Layer)
+
+            ' The boundary picked (as in the project tree) before the command, which then starts at its second step.
+            c.Sel = True
+            F.Digita("selinterni")
+            Assert.True(dentro.Sel)
+            Assert.False(fuori.Sel)
+            F.Digita("")
+            doc.GetPuntiTopo().UnselectAll()
+        End Sub
+
+        <Fact>
+        Public Sub WrongAnswersAreRefusedAndTheStepKept()
+            Dim l = Linea(0, 180, 10, 180)
+            ' Confirming an empty selection warns and goes back to selecting.
+            F.Digita("sposta")
+            Rispondi("OK")
+            F.Digita("ins")
+            Assert.Equal(1, F.Main.CmdIS.VarCmdS)
+            ' A negative scale factor warns and waits for another factor.
+            F.Digita("", "scala") : Clic(5, 180) : F.Digita("ins", "0,180")
+            Rispondi("OK")
+            F.Digita("-2")
+            Assert.Equal(4, F.Main.CmdIS.VarCmdS)
+            AssertVertice(l, 2, 10, 180)
+            ' A fillet radius of zero warns and keeps both lines picked for another radius.
+            Dim b = Linea(10, 180, 10, 190)
+            F.Digita("", "raccorda") : Clic(5, 180) : Clic(10, 185)
+            Rispondi("OK")
+            F.Digita("0")
+            Assert.Equal(3, F.Main.CmdIS.VarCmdS)
+            AssertVertice(l, 2, 10, 180)
+            F.Digita("")
         End Sub
     End Class
 
