@@ -8,7 +8,9 @@ Namespace LibrettoMisure
 
         ''' <summary>
         ''' Solves the n×n system Uda·x = Udl by Gaussian elimination with partial pivoting; Udl
-        ''' receives x and Uda is overwritten. False (Udl unchanged) when the matrix is singular.
+        ''' receives x and Uda is overwritten. False (Udl unchanged) when the matrix is singular: a pivot
+        ''' at rounding level (1e-15) of the largest diagonal; the 7-parameter Molodensky system's scale
+        ''' pivot is rightly near 1e-13 of it (metres against radians against a unitless scale).
         ''' </summary>
         Public Function CalcoloMatrice(n As Integer) As Boolean
             Dim a = CType(Uda.Clone(), Double(,)), b = CType(Udl.Clone(), Double())
@@ -21,7 +23,7 @@ Namespace LibrettoMisure
                 For i = k + 1 To n - 1
                     If Math.Abs(a(i, k)) > Math.Abs(a(p, k)) Then p = i
                 Next
-                If Math.Abs(a(p, k)) <= scala * 0.000000000001 Then Return False
+                If Math.Abs(a(p, k)) <= scala * 0.000000000000001 Then Return False
                 If p <> k Then
                     For j = 0 To n - 1
                         Dim t = a(k, j) : a(k, j) = a(p, j) : a(p, j) = t

@@ -226,7 +226,8 @@ Namespace Jobs
         End Sub
 
         ' GPS baselines in the field book and plane points of the same names, the plane ones made from
-        ' the GPS ones through known Helmert parameters: the dialog computes those parameters back.
+        ' the GPS ones through known Helmert parameters: the dialog computes those parameters back,
+        ' by Helmert and by Molodensky.
         <Fact>
         Public Sub Calcolo7ParametriComputesKnownHelmertParameters()
             Dim d = CubeOfficeAppCore.var_global.getActiveDocument()
@@ -256,6 +257,10 @@ Namespace Jobs
                     Assert.Equal(5.0, CDbl(frm.txt_FattoreScala.Text), 3)
                     Assert.Equal(0.0, CDbl(frm.DataGridViewPunti.Rows(2).Cells(8).Value), 3)
                     Assert.True(frm.btn_creaSistema.Enabled)
+                    frm.btn_Molodensky.PerformClick()
+                    Assert.Equal(Ty, CDbl(frm.txt_Ty.Text), 1)
+                    Assert.Equal(Ry * 180 / Math.PI * 3600, CDbl(frm.txt_Ry.Text), 3)
+                    Assert.Equal(5.0, CDbl(frm.txt_FattoreScala.Text), 2)
                 End Sub)
         End Sub
 
