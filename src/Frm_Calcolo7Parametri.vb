@@ -215,8 +215,8 @@ Public Class Frm_Calcolo7Parametri
             ' same coordinate sums.
             matrixLinKin(3, 3) = matrixLinKin(1, 1)
             matrixLinKin(5, 1) = matrixLinKin(1, 5) : matrixLinKin(3, 6) = matrixLinKin(1, 5)
-            matrixLinKin(6, 3) = matrixLinKin(1, 5) : matrixLinKin(5, 5) = 6
-            matrixLinKin(6, 6) = 6 : matrixLinKin(2, 1) = matrixLinKin(1, 2)
+            matrixLinKin(6, 3) = matrixLinKin(1, 5) : matrixLinKin(5, 5) = ContaPuntiSelezionati
+            matrixLinKin(6, 6) = ContaPuntiSelezionati : matrixLinKin(2, 1) = matrixLinKin(1, 2)
             matrixLinKin(3, 4) = matrixLinKin(1, 2) : matrixLinKin(4, 3) = matrixLinKin(1, 2)
             matrixLinKin(4, 4) = matrixLinKin(2, 2) : matrixLinKin(5, 2) = matrixLinKin(2, 5)
             matrixLinKin(4, 6) = matrixLinKin(2, 5) : matrixLinKin(6, 4) = matrixLinKin(2, 5)

@@ -279,6 +279,30 @@ Namespace Jobs
                 End Sub)
         End Sub
 
+        ' The false origin fits grid = affine(lat, lon) to the ticked pairs (here exactly affine) and
+        ' takes its value at their mean latitude and longitude rounded to the second.
+        <Fact>
+        Public Sub Calcolo7ParametriFalseOriginFromAffineFit()
+            Dim d = CubeOfficeAppCore.var_global.getActiveDocument()
+            Dim st = d.GetFieldbook().AddNewSurvey("fo").AddNewGPSStation("base")
+            Dim geo = {({45.0, 9.0}), ({45.1, 9.0}), ({45.0, 9.2}), ({45.2, 9.1})}
+            Dim griglia = Function(lat As Double, lon As Double) New CubeDoc.Types.co3d(1000 + 2000 * lat + 300 * lon, 5000 - 100 * lat + 1500 * lon, 0)
+            For i = 0 To geo.Length - 1
+                st.AddNewGPSBaseline("FO" & i).SetGeogDegAtGround(geo(i)(0), geo(i)(1), 0)
+                d.GetPuntiTopo().AddNewPoint("FO" & i).AddFixedCoords(True, griglia(geo(i)(0), geo(i)(1)))
+            Next
+            ConDialogo(Of Frm_Calcolo7Parametri)(AppShared.MsgLoader.GetMsg(2542),
+                Sub(frm)
+                    For Each r As DataGridViewRow In frm.DataGridViewPunti.Rows
+                        r.Cells(0).Value = ("" & CStr(r.Cells(1).Value)).StartsWith("FO")
+                    Next
+                    frm.btn_impostaFalseOrigine.PerformClick()
+                    Dim o = griglia(45 + 4.5 / 60, 9 + 4.5 / 60)
+                    Assert.Equal(o.x, CDbl(frm.txt_FalsoEst.Text), 2)
+                    Assert.Equal(o.y, CDbl(frm.txt_FalsoNord.Text), 2)
+                End Sub)
+        End Sub
+
     End Class
 
 End Namespace
