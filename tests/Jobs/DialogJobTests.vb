@@ -303,6 +303,35 @@ Namespace Jobs
                 End Sub)
         End Sub
 
+        ' Pairs from files: the geographic file (degrees minutes seconds) starts the list, the grid
+        ' file ticks and fills the rows of the same names; each file is chosen with its separator.
+        <Fact>
+        Public Sub Calcolo7ParametriLoadsPairsFromFiles()
+            Dim geo = IO.Path.Combine(IO.Path.GetTempPath(), "c7geo.txt"), pia = IO.Path.Combine(IO.Path.GetTempPath(), "c7pia.txt")
+            IO.File.WriteAllLines(geo, {"A;45 30 36 N;9 15 0 E;120.5", "B;45 31 0 N;9 16 0 E;130"})
+            IO.File.WriteAllLines(pia, {"B;1000.25;2000.5;128", "X;1;2;3"})
+            ConDialogo(Of Frm_Calcolo7Parametri)(AppShared.MsgLoader.GetMsg(2542),
+                Sub(frm)
+                    For Each c In {Tuple.Create(geo, frm.btnSelFileGeografiche, frm.btn_confermaPuntiRoto), Tuple.Create(pia, frm.btnSelFileCartesiane, frm.btn_confermaPuntiNoti)}
+                        ConDialogo(Of ArchPunti.frmImpFileTesto)(Sub() c.Item2.PerformClick(),
+                            Sub(f)
+                                Dim campo = Function(n As String) GetType(ArchPunti.frmImpFileTesto).GetField(n, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
+                                CType(campo("txtFile"), TextBox).Text = c.Item1
+                                CType(campo("cmbSeparatore"), ComboBox).SelectedIndex = 1
+                                CType(f.AcceptButton, Button).PerformClick()
+                            End Sub)
+                        c.Item3.PerformClick()
+                    Next
+                    Assert.Equal(2, frm.ContaLinee)
+                    Assert.Equal(45.51, frm.PuntiCalcolo(0).Geografiche.Lat, 9)
+                    Assert.Equal(9.25, frm.PuntiCalcolo(0).Geografiche.Lon, 9)
+                    Assert.False(CBool(frm.DataGridViewPunti.Rows(0).Cells(0).Value))
+                    Assert.True(CBool(frm.DataGridViewPunti.Rows(1).Cells(0).Value))
+                    Assert.Equal(1000.25, frm.PuntiCalcolo(1).Cartesiane.x)
+                    Assert.Equal(128.0, frm.PuntiCalcolo(1).Cartesiane.z)
+                End Sub)
+        End Sub
+
     End Class
 
 End Namespace
