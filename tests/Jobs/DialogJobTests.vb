@@ -261,6 +261,22 @@ Namespace Jobs
                     Assert.Equal(Ty, CDbl(frm.txt_Ty.Text), 1)
                     Assert.Equal(Ry * 180 / Math.PI * 3600, CDbl(frm.txt_Ry.Text), 3)
                     Assert.Equal(5.0, CDbl(frm.txt_FattoreScala.Text), 2)
+                    ' "Create system" saves the parameters as a new system of the user's.
+                    Dim file = RefSysDatumDB.FileSistemiUtente()
+                    Dim righe = If(IO.File.Exists(file), IO.File.ReadAllLines(file), Nothing)
+                    Try
+                        ConDialogo(Of Frm_AggiungeSistema)(Sub() frm.btn_creaSistema.PerformClick(),
+                            Sub(f)
+                                f.txt_NuovoPaese.Text = "Prova" : f.txt_nuovaProiezione.Text = "UTM" : f.txt_nuovoDatum.Text = "Locale"
+                                CType(GetType(Frm_AggiungeSistema).GetField("_btn_OK", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f), Button).PerformClick()
+                            End Sub)
+                        Dim nuovo = RefSysDatumDB.SystemList.Single(Function(x) x.NomePaese = "Prova")
+                        Assert.Equal(Ty, nuovo.DatumR.Ty, 1)
+                        Assert.Equal(5.0, nuovo.DatumR.Fs_ppm, 2)
+                    Finally
+                        RefSysDatumDB.SystemList.RemoveAll(Function(x) x.NomePaese = "Prova")
+                        If righe Is Nothing Then IO.File.Delete(file) Else IO.File.WriteAllLines(file, righe)
+                    End Try
                 End Sub)
         End Sub
 
