@@ -226,7 +226,8 @@ Namespace Jobs
         End Sub
 
         ' GPS baselines in the field book and plane points of the same names, the plane ones made from
-        ' the GPS ones through known Helmert parameters: the dialog computes those parameters back.
+        ' the GPS ones through known Helmert parameters: the dialog computes those parameters back,
+        ' by Helmert and by Molodensky.
         <Fact>
         Public Sub Calcolo7ParametriComputesKnownHelmertParameters()
             Dim d = CubeOfficeAppCore.var_global.getActiveDocument()
@@ -256,6 +257,26 @@ Namespace Jobs
                     Assert.Equal(5.0, CDbl(frm.txt_FattoreScala.Text), 3)
                     Assert.Equal(0.0, CDbl(frm.DataGridViewPunti.Rows(2).Cells(8).Value), 3)
                     Assert.True(frm.btn_creaSistema.Enabled)
+                    frm.btn_Molodensky.PerformClick()
+                    Assert.Equal(Ty, CDbl(frm.txt_Ty.Text), 1)
+                    Assert.Equal(Ry * 180 / Math.PI * 3600, CDbl(frm.txt_Ry.Text), 3)
+                    Assert.Equal(5.0, CDbl(frm.txt_FattoreScala.Text), 2)
+                    ' "Create system" saves the parameters as a new system of the user's.
+                    Dim file = RefSysDatumDB.FileSistemiUtente()
+                    Dim righe = If(IO.File.Exists(file), IO.File.ReadAllLines(file), Nothing)
+                    Try
+                        ConDialogo(Of Frm_AggiungeSistema)(Sub() frm.btn_creaSistema.PerformClick(),
+                            Sub(f)
+                                f.txt_NuovoPaese.Text = "Prova" : f.txt_nuovaProiezione.Text = "UTM" : f.txt_nuovoDatum.Text = "Locale"
+                                CType(GetType(Frm_AggiungeSistema).GetField("_btn_OK", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f), Button).PerformClick()
+                            End Sub)
+                        Dim nuovo = RefSysDatumDB.SystemList.Single(Function(x) x.NomePaese = "Prova")
+                        Assert.Equal(Ty, nuovo.DatumR.Ty, 1)
+                        Assert.Equal(5.0, nuovo.DatumR.Fs_ppm, 2)
+                    Finally
+                        RefSysDatumDB.SystemList.RemoveAll(Function(x) x.NomePaese = "Prova")
+                        If righe Is Nothing Then IO.File.Delete(file) Else IO.File.WriteAllLines(file, righe)
+                    End Try
                 End Sub)
         End Sub
 
@@ -271,6 +292,59 @@ Namespace Jobs
                     Assert.Equal({AppShared.MsgLoader.GetMsg(80008)}, Messaggi(Sub() frm.btn_Helmert.PerformClick()))
                     Assert.Equal(tx, frm.txt_Tx.Text)
                     Assert.False(frm.btn_creaSistema.Enabled)
+                End Sub)
+        End Sub
+
+        ' The false origin fits grid = affine(lat, lon) to the ticked pairs (here exactly affine) and
+        ' takes its value at their mean latitude and longitude rounded to the second.
+        <Fact>
+        Public Sub Calcolo7ParametriFalseOriginFromAffineFit()
+            Dim d = CubeOfficeAppCore.var_global.getActiveDocument()
+            Dim st = d.GetFieldbook().AddNewSurvey("fo").AddNewGPSStation("base")
+            Dim geo = {({45.0, 9.0}), ({45.1, 9.0}), ({45.0, 9.2}), ({45.2, 9.1})}
+            Dim griglia = Function(lat As Double, lon As Double) New CubeDoc.Types.co3d(1000 + 2000 * lat + 300 * lon, 5000 - 100 * lat + 1500 * lon, 0)
+            For i = 0 To geo.Length - 1
+                st.AddNewGPSBaseline("FO" & i).SetGeogDegAtGround(geo(i)(0), geo(i)(1), 0)
+                d.GetPuntiTopo().AddNewPoint("FO" & i).AddFixedCoords(True, griglia(geo(i)(0), geo(i)(1)))
+            Next
+            ConDialogo(Of Frm_Calcolo7Parametri)(AppShared.MsgLoader.GetMsg(2542),
+                Sub(frm)
+                    For Each r As DataGridViewRow In frm.DataGridViewPunti.Rows
+                        r.Cells(0).Value = ("" & CStr(r.Cells(1).Value)).StartsWith("FO")
+                    Next
+                    frm.btn_impostaFalseOrigine.PerformClick()
+                    Dim o = griglia(45 + 4.5 / 60, 9 + 4.5 / 60)
+                    Assert.Equal(o.x, CDbl(frm.txt_FalsoEst.Text), 2)
+                    Assert.Equal(o.y, CDbl(frm.txt_FalsoNord.Text), 2)
+                End Sub)
+        End Sub
+
+        ' Pairs from files: the geographic file (degrees minutes seconds) starts the list, the grid
+        ' file ticks and fills the rows of the same names; each file is chosen with its separator.
+        <Fact>
+        Public Sub Calcolo7ParametriLoadsPairsFromFiles()
+            Dim geo = IO.Path.Combine(IO.Path.GetTempPath(), "c7geo.txt"), pia = IO.Path.Combine(IO.Path.GetTempPath(), "c7pia.txt")
+            IO.File.WriteAllLines(geo, {"A;45 30 36 N;9 15 0 E;120.5", "B;45 31 0 N;9 16 0 E;130"})
+            IO.File.WriteAllLines(pia, {"B;1000.25;2000.5;128", "X;1;2;3"})
+            ConDialogo(Of Frm_Calcolo7Parametri)(AppShared.MsgLoader.GetMsg(2542),
+                Sub(frm)
+                    For Each c In {Tuple.Create(geo, frm.btnSelFileGeografiche, frm.btn_confermaPuntiRoto), Tuple.Create(pia, frm.btnSelFileCartesiane, frm.btn_confermaPuntiNoti)}
+                        ConDialogo(Of ArchPunti.frmImpFileTesto)(Sub() c.Item2.PerformClick(),
+                            Sub(f)
+                                Dim campo = Function(n As String) GetType(ArchPunti.frmImpFileTesto).GetField(n, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
+                                CType(campo("txtFile"), TextBox).Text = c.Item1
+                                CType(campo("cmbSeparatore"), ComboBox).SelectedIndex = 1
+                                CType(f.AcceptButton, Button).PerformClick()
+                            End Sub)
+                        c.Item3.PerformClick()
+                    Next
+                    Assert.Equal(2, frm.ContaLinee)
+                    Assert.Equal(45.51, frm.PuntiCalcolo(0).Geografiche.Lat, 9)
+                    Assert.Equal(9.25, frm.PuntiCalcolo(0).Geografiche.Lon, 9)
+                    Assert.False(CBool(frm.DataGridViewPunti.Rows(0).Cells(0).Value))
+                    Assert.True(CBool(frm.DataGridViewPunti.Rows(1).Cells(0).Value))
+                    Assert.Equal(1000.25, frm.PuntiCalcolo(1).Cartesiane.x)
+                    Assert.Equal(128.0, frm.PuntiCalcolo(1).Cartesiane.z)
                 End Sub)
         End Sub
 
