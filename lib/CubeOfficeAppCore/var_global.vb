@@ -190,8 +190,10 @@ Namespace CubeOfficeAppCore
         Public ContaRiserva As Integer
         Public GPSDataBase(0) As String
         Public GPSPhoto(0) As String
-        ' The new point's fields as typed: 0 name, 1 font, 2 symbol, 3 description, 4 code, 5/6 colours, 7 layer ...
-        Public LocalVarStringNewPoint(20) As String
+        ' The new point's fields: 0 name, 1 font, 2 symbol, 3 description, 4 code, 5/6 symbol and text colours,
+        ' 7 layer, 8 text height, 9 symbol size, 10 symbol rotation (grads), 11/12 label offsets; the values
+        ' ValoriDefaultPuntiTopo gives a point, on layer "0".
+        Public LocalVarStringNewPoint() As String = {"1", "Arial", "1", "", "", "1", "1", "0", "4", "2", "0", "0", "0", "", "", "", "", "", "", "", ""}
 
         Public Sub FattoreScalaPixel2D(Optional ByVal keepViewport As Boolean = True)
             AppReferences.RitoIntf.FattoreScalaPixel2D(keepViewport)

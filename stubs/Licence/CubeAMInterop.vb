@@ -1,6 +1,7 @@
 ' Stand-in for the licence-server interface CubeAMInterop.CubeAMImportsForCubeMgr that
-' Cube_mgr_activation and frm_splash call. No server is reachable: there is no serial number, and
-' every code is refused (0 is "refused" for each check).
+' Cube_mgr_activation and frm_splash call. No server is reachable: the installation shows a fixed
+' stand-in serial number (it licenses nothing), and every purchase or activation code is refused
+' (0 is "refused" for each check), so no activation ever succeeds and no key is made.
 Namespace CubeAMInterop
 
     Public Class CubeAMImportsForCubeMgr
@@ -9,16 +10,20 @@ Namespace CubeAMInterop
             Return IntPtr.Zero
         End Function
 
+        Private Const SerialeSostituto As String = "STANDIN-0000-0000"
+
+        ' 1 when the serial is the one this installation shows, so the form goes on to check its fields.
         Public Shared Function abc3(ByVal handle As IntPtr, ByVal serialNumber As String) As Integer
-            Return 0
+            Return If(serialNumber = SerialeSostituto, 1, 0)
         End Function
 
         Public Shared Function abc4(ByVal handle As IntPtr, ByVal activationCode As String) As Integer
             Return 0
         End Function
 
-        Public Shared Function abc9(ByVal serialBuffer As String, ByVal length As Integer) As Integer
-            Return 0
+        Public Shared Function abc9(ByRef serialBuffer As String, ByVal length As Integer) As Integer
+            serialBuffer = SerialeSostituto
+            Return 1
         End Function
 
         Public Shared Function abc10(ByVal purchaseCode As String) As Integer

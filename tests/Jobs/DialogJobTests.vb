@@ -59,8 +59,8 @@ Namespace Jobs
         End Function
 
         ' The link variant only says it needs a dedicated key. The manager variant opens the activation
-        ' dialog; with no serial number from the licence library, OK shows that one message and the
-        ' dialog stays open.
+        ' dialog: OK with the fields empty names the licensee as invalid; with the fields filled, the
+        ' purchase code is refused by the licence library, and the dialog stays open.
         <Fact>
         Public Sub ActivationMenuItemIsRefused()
             Dim orb = Sub() F.Main.GetType().GetMethod("RibbonOrbMenuAttivazione_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(F.Main, {Nothing, EventArgs.Empty})
@@ -71,7 +71,12 @@ Namespace Jobs
                                     Dim frm = Application.OpenForms.OfType(Of Cube_mgr_activation).FirstOrDefault()
                                     If frm Is Nothing OrElse Not frm.Visible Then Return
                                     tm.Stop()
+                                    frm.tbLicenseeName.Text = ""
                                     testi = Messaggi(Sub() frm.btnOk.PerformClick())
+                                    frm.tbLicenseeName.Text = "Mario Rossi" : frm.tbLicenseeCity.Text = "Roma"
+                                    frm.tbUserCountry.Text = "IT" : frm.tbUserEmail.Text = "m.rossi@example.com"
+                                    frm.rbIHaveAPCode.Checked = True : frm.tbPCode.Text = "1234"
+                                    testi.AddRange(Messaggi(Sub() frm.btnOk.PerformClick()))
                                     aperto = frm.Visible
                                     frm.Close()
                                 End Sub
@@ -84,7 +89,7 @@ Namespace Jobs
                 CubeDoc.ModuleAppID.appID = CubeDoc.ModuleAppID.appIDEnum._cubelink_
             End Try
             Assert.True(aperto)
-            Assert.Equal({AppShared.MsgLoader.GetMsg(68518)}, testi)
+            Assert.Equal({AppShared.MsgLoader.GetMsg(68519), AppShared.MsgLoader.GetMsg(68523)}, testi)
         End Sub
 
         ' About (infosu) shows the splash with its version; a click closes it.

@@ -50,7 +50,6 @@ Namespace Jobs
                         F.Main.ScrClick = New Point(CInt(F.Main.mCAD2DWindow.R2S2D.RealToScreenX(Val(c(0)))), CInt(F.Main.mCAD2DWindow.R2S2D.RealToScreenY(Val(c(1)))))
                     End If
                     F.Digita(r)
-                    Console.Error.WriteLine("DBG [" & r & "] S=" & F.Main.CmdIS.VarCmdS & " P=" & F.Main.CmdIS.VarCmdP & " lbl=" & F.Main.LblIstruz.Text & " n=" & Ents.GetCount())
                 Next
             Finally
                 t.Stop()
@@ -150,7 +149,7 @@ Namespace Jobs
             Disegna(Nothing, "polilinea", "20,8", "26,8", "f")
             Dim punti = CubeOfficeAppCore.var_global.getActiveDocument().GetPuntiTopo()
             Dim prima = punti.GetCount()
-            Disegna(Nothing, "puntiequistep", "clic 23,8", "ins", "n", "2", "EQ1")
+            Disegna(Nothing, "puntiequistep", "clic 23,8", "ins", "p", "2", "EQ1")
             Assert.Equal(prima + 2, punti.GetCount())
         End Sub
     End Class
