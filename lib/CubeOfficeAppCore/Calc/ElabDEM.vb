@@ -36,6 +36,12 @@ Namespace CubeOfficeAppCore
                     X.Add(px) : Y.Add(py) : Z.Add(zq)
                 Next
             Next
+            AggiungiFacceTIN(doc, X, Y, Z, pq, n)
+        End Sub
+
+        ''' <summary>The TIN of the points X, Y, Z (1-based) inside the outline pq (n sides) added as 3D faces
+        ''' in the current style, after one undo record for the added entities.</summary>
+        Friend Shared Sub AggiungiFacceTIN(ByVal doc As CubeDocument, ByVal X As List(Of Double), ByVal Y As List(Of Double), ByVal Z As List(Of Double), ByVal pq() As Integer, ByVal n As Integer)
             Dim tx() As Double = Nothing, ty() As Double = Nothing, tz() As Double = Nothing
             If Not New ClassTri().TriangolaPunti(X.ToArray(), Y.ToArray(), Z.ToArray(), pq, n, Nothing, Nothing, tx, ty, tz, 0) Then Return
             Dim ents = doc.GetEntDisPianta()

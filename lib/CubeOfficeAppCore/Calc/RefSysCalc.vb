@@ -66,24 +66,7 @@ Namespace CubeOfficeAppCore
                 X.Add(c.x) : Y.Add(c.y) : Z.Add(Z(vicino))
                 pq(X.Count - 1 - n) = X.Count - 1
             Next
-            Dim tx() As Double = Nothing, ty() As Double = Nothing, tz() As Double = Nothing
-            If Not New ClassTri().TriangolaPunti(X.ToArray(), Y.ToArray(), Z.ToArray(), pq, 4, Nothing, Nothing, tx, ty, tz, 0) Then Return
-            Dim ents = doc.GetEntDisPianta()
-            var_global.ReindirFileUndo()
-            var_global.MemUndo.Write(1S)
-            var_global.MemUndo.Write(CShort(ActiveWindowModule.getActiveWindow()))
-            var_global.MemUndo.Write(ents.GetCount())
-            var_global.MemUndo.Close()
-            For f = 1 To tx.GetUpperBound(0) \ 3
-                Dim t = ents.AddNewEntityOfType_AutoUID(EntityTypeEnum.FACCE3D)
-                t.SetVertexCount(3, True)
-                t.Colore = var_global.ImpostDis(1)
-                t.TipoLin = var_global.ImpostDis(2)
-                t.Spessore = var_global.ImpostDis(3)
-                For v = 0 To 2
-                    t.SetVertexCoords(v + 1, tx(3 * f - 2 + v), ty(3 * f - 2 + v), tz(3 * f - 2 + v))
-                Next
-            Next
+            ElabDEM.AggiungiFacceTIN(doc, X, Y, Z, pq, 4)
         End Sub
 
         ''' <summary>"N45E011.hgt" for the tile whose south-west corner is (lat, lon).</summary>
