@@ -25,6 +25,19 @@ Namespace CubeOfficeAppCore
         End Function
 
         ''' <summary>Draws a screen polyline; segments reaching past the range GDI+ takes are clipped to it.</summary>
+        ' The side of a grip square, in pixels.
+        Friend Const LatoGrip As Single = 8
+
+        ' True when the screen point (sx, sy) falls on the grip at p.
+        Friend Function Vicino(ByVal p As PointF, ByVal sx As Single, ByVal sy As Single) As Boolean
+            Return Abs(p.X - sx) <= LatoGrip / 2 AndAlso Abs(p.Y - sy) <= LatoGrip / 2
+        End Function
+
+        Friend Sub DisegnaGrip(ByVal g As ExtendedGraphics, ByVal p As PointF, ByVal riempimento As Brush)
+            g.FillRectangle(riempimento, p.X - LatoGrip / 2, p.Y - LatoGrip / 2, LatoGrip, LatoGrip)
+            g.DrawRectangle(Pens.Gray, p.X - LatoGrip / 2, p.Y - LatoGrip / 2, LatoGrip, LatoGrip)
+        End Sub
+
         Friend Sub DisegnaSpezzata(ByVal g As ExtendedGraphics, ByVal pen As Pen, ByVal pts As PointF())
             Dim lim As Single = LimiteSchermo
             If EntroLimiti(pts) Then

@@ -12,7 +12,6 @@ Namespace CubeOfficeAppCore
     ''' </summary>
     Public Class Graf3D
 
-        Private Const LatoGrip As Single = 8
         Private ReadOnly ox, oy, oz, dpv, fatt, minX, minY As Double
         Private ReadOnly s1, s2, c1, c2 As Double
         Private ReadOnly finX, finY As Integer
@@ -58,15 +57,6 @@ Namespace CubeOfficeAppCore
                     DisegnaSpezzata(g, pen, pl.Select(Function(p) Proietta(p)).ToArray())
                 End If
             Next
-        End Sub
-
-        Private Shared Function Vicino(ByVal p As PointF, ByVal sx As Single, ByVal sy As Single) As Boolean
-            Return Abs(p.X - sx) <= LatoGrip / 2 AndAlso Abs(p.Y - sy) <= LatoGrip / 2
-        End Function
-
-        Private Shared Sub DisegnaGrip(ByVal g As ExtendedGraphics, ByVal p As PointF, ByVal riempimento As Brush)
-            g.FillRectangle(riempimento, p.X - LatoGrip / 2, p.Y - LatoGrip / 2, LatoGrip, LatoGrip)
-            g.DrawRectangle(Pens.Gray, p.X - LatoGrip / 2, p.Y - LatoGrip / 2, LatoGrip, LatoGrip)
         End Sub
 
 #Region "Scene"

@@ -13,7 +13,6 @@ Namespace CubeOfficeAppCore
     ''' </summary>
     Public Class GrafPianta
 
-        Private Const LatoGrip As Single = 8
 
         Private Shared ReadOnly Property R2S As CalcR2S2D
             Get
@@ -40,15 +39,6 @@ Namespace CubeOfficeAppCore
                     DisegnaSpezzata(g, pen, pts)
                 End If
             Next
-        End Sub
-
-        Private Shared Function Vicino(ByVal p As PointF, ByVal sx As Single, ByVal sy As Single) As Boolean
-            Return Abs(p.X - sx) <= LatoGrip / 2 AndAlso Abs(p.Y - sy) <= LatoGrip / 2
-        End Function
-
-        Private Shared Sub DisegnaGrip(ByVal g As ExtendedGraphics, ByVal p As PointF, ByVal riempimento As Brush)
-            g.FillRectangle(riempimento, p.X - LatoGrip / 2, p.Y - LatoGrip / 2, LatoGrip, LatoGrip)
-            g.DrawRectangle(Pens.Gray, p.X - LatoGrip / 2, p.Y - LatoGrip / 2, LatoGrip, LatoGrip)
         End Sub
 
 #Region "Grips"
