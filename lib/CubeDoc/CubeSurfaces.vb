@@ -88,8 +88,8 @@ Namespace CubeDoc
     End Class
 
     ''' <summary>
-    ''' The point clouds, indexed 0..GetCount-1. The clouds are CubePCLCoreInterop.CubePointCloudBase
-    ''' objects of the stubs library, which builds on this one, so they are held untyped here.
+    ''' The point clouds, indexed 0..GetCount-1: CubePointCloudBase objects, held untyped (the callers bind
+    ''' to them late).
     ''' </summary>
     Public Class CubePointClouds
         Inherits CubeList(Of Object)
@@ -114,7 +114,7 @@ Namespace CubeDoc
         End Sub
 
         Public Sub AddNewPointCloudPCL(nome As String, file As String, cloud As Object)
-            Items.Add(cloud)
+            Items.Add(New CubePointCloudBase(nome, file, cloud))
             Names.Add(nome)
             Files.Add(file)
         End Sub

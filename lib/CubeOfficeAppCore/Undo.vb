@@ -153,7 +153,8 @@ Namespace CubeOfficeAppCore
                         punti.PointByIndex(i).ReadCoordsOriginDataFromUndoStream(r)
                     Next
                 Case CubeUndoOpCode.UNDO_ADDPOINTCLOUD
-                    doc.GetPointClouds().DeleteAllPointCloudsAfterIndex(r.ReadInt32())
+                    ' The record holds the count before the import; the clouds are numbered from 0.
+                    doc.GetPointClouds().DeleteAllPointCloudsAfterIndex(r.ReadInt32() - 1)
                 Case UnDoTypeEnum.ImportaDEM
                     Dim dems As CubeDoc.CubeDEMs = doc.GetDEMs()
                     Dim n As Integer = r.ReadInt32()

@@ -1,0 +1,140 @@
+Imports Xunit
+Imports CubeOffice
+Imports CubeOfficeAppCore
+
+Namespace Jobs
+
+    ' Copy and paste through the clipboard, and the DXF and point-cloud imports, typed on the command line.
+    <Collection("rito"), Trait("Category", "Rito")>
+    Public Class ImportJobTests
+        Implements IDisposable
+        Private ReadOnly F As RitoFixture
+        Private ReadOnly Snap As Boolean
+
+        Public Sub New(f As RitoFixture)
+            Me.F = f
+            Snap = f.Main.SnapOggetto
+            f.Main.SnapOggetto = False
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            F.Main.SnapOggetto = Snap
+        End Sub
+
+        Private Shared ReadOnly Property Doc As CubeDoc.CubeDocument
+            Get
+                Return var_global.getActiveDocument()
+            End Get
+        End Property
+
+        ' A left click on the drawing at x,y as the 2D view sends it.
+        Private Sub Clic(x As Double, y As Double)
+            Cmd_zoomli.ZoomLimits()
+            Dim r = F.Main.mCAD2DWindow.R2S2D
+            F.Main.ScrClick = New Point(CInt(r.RealToScreenX(x)), CInt(r.RealToScreenY(y)))
+            F.Digita(x & "," & y)
+        End Sub
+
+        ' Answers the next message box with the button reading testo, as a user would.
+        Private Shared Sub Rispondi(testo As String)
+            Dim t As New Timer With {.Interval = 100}
+            AddHandler t.Tick,
+                Sub()
+                    For Each fm As Form In Application.OpenForms
+                        For Each b In fm.Controls.OfType(Of Button)()
+                            If b.Text.Replace("&", "") = testo AndAlso fm.Modal Then t.Dispose() : b.PerformClick() : Return
+                        Next
+                    Next
+                End Sub
+            t.Start()
+        End Sub
+
+        <Fact>
+        Public Sub CopiaappuntiThenIncollaappuntiAtAPointAndAnnulla()
+            F.Digita("linea", "0,300", "10,300", "")
+            Dim n = Doc.GetEntDisPianta().GetCount()
+            F.Digita("copiaappunti") : Clic(5, 300) : F.Digita("ins", "0,300")
+            Assert.StartsWith("thpclipcad;", Clipboard.GetText())
+            F.Digita("incollaappunti")
+            Rispondi("No")
+            F.Digita("20,310")
+            Assert.Equal(n + 1, Doc.GetEntDisPianta().GetCount())
+            Dim c = Doc.GetEntDisPianta().EntDisPiantaByIndex(n + 1)
+            Assert.Equal(30.0, c.VertexCoords(2).x, 6)
+            Assert.Equal(310.0, c.VertexCoords(2).y, 6)
+            F.Digita("", "annulla")
+            Assert.Equal(n, Doc.GetEntDisPianta().GetCount())
+        End Sub
+
+        <Fact>
+        Public Sub DxfinImportsLayersLinePointAndText()
+            Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "ijt.dxf")
+            IO.File.WriteAllText(file, String.Join(vbLf, "0", "SECTION", "2", "TABLES", "0", "TABLE", "2", "LAYER",
+                "0", "LAYER", "2", "IJTMURI", "70", "4", "62", "-3", "0", "ENDTAB", "0", "ENDSEC",
+                "0", "SECTION", "2", "ENTITIES",
+                "0", "LINE", "8", "IJTMURI", "10", "1.5", "20", "2", "30", "0", "11", "11.5", "21", "2", "31", "0",
+                "0", "POINT", "8", "0", "10", "3", "20", "4", "30", "5",
+                "0", "TEXT", "8", "IJTMURI", "10", "6", "20", "7", "30", "0", "40", "2.5", "1", "Ciao", "50", "90",
+                "0", "ENDSEC", "0", "EOF"))
+            Dim ents = Doc.GetEntDisPianta(), layers = Doc.GetLayers()
+            Dim n = ents.GetCount(), nl = layers.GetCount()
+            ScegliFile(file)
+            F.Digita("dxfin")
+            Assert.Equal(n + 3, ents.GetCount())
+            Dim muri = layers.LayerByIndex(layers.LayerIndexByName("IJTMURI"))
+            Assert.Equal(3, CInt(muri.Colore))
+            Assert.False(muri.Visibile)
+            Assert.True(muri.Bloccato)
+            Dim l = ents.EntDisPiantaByIndex(n + 1), p = ents.EntDisPiantaByIndex(n + 2), t = ents.EntDisPiantaByIndex(n + 3)
+            Assert.Equal(layers.LayerIndexByName("IJTMURI"), CInt(l.Layer))
+            Assert.Equal(11.5, l.VertexCoords(2).x, 6)
+            Assert.Equal(CubeDoc.Types.EntityTypeEnum.Punto, p.EntityType)
+            Assert.Equal(5.0, p.VertexCoords(1).z, 6)
+            Assert.Equal("Ciao", t.Stri)
+            Assert.Equal(2.5, t.VertexCoords(2).x, 6)
+            Assert.Equal(-Math.PI / 2, t.VertexCoords(2).y, 6)
+            F.Digita("annulla")
+            Assert.Equal(n, ents.GetCount())
+            Assert.Equal(nl, layers.GetCount())
+        End Sub
+
+        <Fact>
+        Public Sub PclinAddsTheCloudOfAnXyzFileAndAnnullaTakesItBack()
+            Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "ijt.xyz")
+            IO.File.WriteAllText(file, "# x y z" & vbLf & "1 2 3" & vbLf & "4.5,6,7" & vbLf & "-1;8;9 255 0 0" & vbLf)
+            Dim pcs = Doc.GetPointClouds()
+            Dim n = pcs.GetCount()
+            ScegliFile(file)
+            F.Digita("pclin")
+            Assert.Equal(n + 1, pcs.GetCount())
+            Dim c As CubeDoc.CubePointCloudBase = pcs.PointCloudByIndex_Base0(n)
+            Assert.Equal("ijt.xyz", c.Nome)
+            Assert.Equal(3, c.GetNumP())
+            Dim lim As CubeDoc.Types.coRect3d
+            Assert.True(c.Get3DLimits(lim))
+            Assert.Equal(-1.0, lim.min.x, 6)
+            Assert.Equal(9.0, lim.max.z, 6)
+            F.Main.RigeneraGrafica(False)
+            F.Digita("annulla")
+            Assert.Equal(n, pcs.GetCount())
+        End Sub
+
+        ' Answers the next file dialog with the path, as a user typing it and pressing Open.
+        Private Shared Sub ScegliFile(path As String)
+            Dim t As New Timer With {.Interval = 100}
+            AddHandler t.Tick,
+                Sub()
+                    For Each fm As Form In Application.OpenForms
+                        Dim nome = fm.Controls.OfType(Of ComboBox)().FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
+                        If Not fm.Modal OrElse nome Is Nothing Then Continue For
+                        t.Dispose()
+                        nome.Text = path
+                        fm.Controls.OfType(Of Button)().First(Function(b) b.Text = "Open").PerformClick()
+                        Return
+                    Next
+                End Sub
+            t.Start()
+        End Sub
+    End Class
+
+End Namespace
