@@ -29,6 +29,7 @@ Namespace CubeDoc
             EntDisPianta.Doc = Me
             Fieldbook.Doc = Me
             Contorni.Doc = Me
+            PointClouds.Doc = Me
         End Sub
 
         Public Function GetLayers() As CubeLayers

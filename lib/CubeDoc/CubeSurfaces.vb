@@ -96,6 +96,7 @@ Namespace CubeDoc
 
         Public Names As New List(Of String)
         Public Files As New List(Of String)
+        Friend Doc As CubeBaseDocument
 
         Protected Overrides ReadOnly Property Base1 As Boolean
             Get
@@ -113,8 +114,9 @@ Namespace CubeDoc
             DeleteAfter(idx)
         End Sub
 
+        ''' <summary>Appends the loaded cloud on the active layer.</summary>
         Public Sub AddNewPointCloudPCL(nome As String, file As String, cloud As Object)
-            Items.Add(New CubePointCloudBase(nome, file, cloud))
+            Items.Add(New CubePointCloudBase(nome, file, cloud) With {.Layer = If(Doc Is Nothing, 0, Doc.GetActiveLayerIndex())})
             Names.Add(nome)
             Files.Add(file)
         End Sub
