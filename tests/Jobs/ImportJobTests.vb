@@ -50,6 +50,23 @@ Namespace Jobs
             Return t
         End Function
 
+        ' Answers the next file dialog with the path, as a user typing it and pressing Open.
+        Private Shared Sub ScegliFile(path As String)
+            Dim t As New Timer With {.Interval = 100}
+            AddHandler t.Tick,
+                Sub()
+                    For Each fm As Form In Application.OpenForms
+                        Dim nome = fm.Controls.OfType(Of ComboBox)().FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
+                        If Not fm.Modal OrElse nome Is Nothing Then Continue For
+                        t.Dispose()
+                        nome.Text = path
+                        fm.Controls.OfType(Of Button)().First(Function(b) b.Text = "Open").PerformClick()
+                        Return
+                    Next
+                End Sub
+            t.Start()
+        End Sub
+
         Private Shared Sub Scrivi(file As String, ParamArray righe() As String)
             IO.File.WriteAllText(file, String.Join(vbLf, righe))
         End Sub
@@ -199,7 +216,7 @@ Namespace Jobs
             Assert.True(c.Get3DLimits(lim))
             Assert.Equal(-1.0, lim.min.x, 6)
             Assert.Equal(9.0, lim.max.z, 6)
-            F.Main.RigeneraGrafica(False)
+            F.Main.RigeneraGrafica(False) ' draws its outline
             F.Digita("annulla")
             Assert.Equal(n, pcs.GetCount())
         End Sub
@@ -215,23 +232,6 @@ Namespace Jobs
             F.Digita("pclin")
             Assert.False(r.Enabled)
             Assert.Equal(n, pcs.GetCount())
-        End Sub
-
-        ' Answers the next file dialog with the path, as a user typing it and pressing Open.
-        Private Shared Sub ScegliFile(path As String)
-            Dim t As New Timer With {.Interval = 100}
-            AddHandler t.Tick,
-                Sub()
-                    For Each fm As Form In Application.OpenForms
-                        Dim nome = fm.Controls.OfType(Of ComboBox)().FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
-                        If Not fm.Modal OrElse nome Is Nothing Then Continue For
-                        t.Dispose()
-                        nome.Text = path
-                        fm.Controls.OfType(Of Button)().First(Function(b) b.Text = "Open").PerformClick()
-                        Return
-                    Next
-                End Sub
-            t.Start()
         End Sub
     End Class
 
