@@ -91,6 +91,7 @@ Namespace Jobs
         <Fact>
         Public Sub ClipboardRefusesNoSelectionAndForeignTextAndPastesGroupedWithoutExistingPoints()
             ' Confirming the copy with nothing selected warns and goes back to selecting.
+            F.Main.ResetSelezione()
             F.Digita("copiaappunti")
             Dim r = Rispondi("OK")
             F.Digita("ins")
