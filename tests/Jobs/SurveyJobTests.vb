@@ -1,0 +1,86 @@
+Imports Xunit
+Imports CubeOffice
+Imports CubeOfficeAppCore
+
+Namespace Jobs
+
+    ' Survey-point jobs typed on the command line: stake-out of the selected points, selection of the
+    ' points inside a boundary.
+    <Collection("rito"), Trait("Category", "Rito")>
+    Public Class SurveyJobTests
+        Private ReadOnly F As RitoFixture
+
+        Public Sub New(f As RitoFixture)
+            Me.F = f
+            Rito_ResettaComandi.ResettaComandi()
+            F.Main.SnapOggetto = False
+            F.Digita("zoomfi", "395,395", "425,415")
+        End Sub
+
+        Private Shared ReadOnly Property Doc As CubeDoc.CubeDocument
+            Get
+                Return var_global.getActiveDocument()
+            End Get
+        End Property
+
+        Private Function NuovoPunto(nome As String, x As Double, y As Double) As CubeDoc.CubePuntoTopo
+            Dim p = Doc.GetPuntiTopo().AddNewPoint(nome)
+            F.Main.ValoriDefaultPuntiTopo(p)
+            p.Layer = Doc.GetActiveLayerIndex()
+            p.AddFixedCoords(False, x, y, 0)
+            Return p
+        End Function
+
+        ' Types the lines ("clic x,y" clicks the plan there), closing the message boxes (their titles go to
+        ' avvisi); each stake-out dialog shown adds whether it was told of a selected CAD point.
+        Private Sub Esegui(avvisi As List(Of String), dialoghi As List(Of String), ParamArray righe() As String)
+            Dim t As New Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub()
+                                   For Each fm As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                       If fm.GetType().Name = "MessageBoxForm" Then avvisi.Add(fm.Text) : fm.Close()
+                                       Dim g = TryCast(fm, frm_StakeOut), s = TryCast(fm, frm_StakeOutTopo)
+                                       If g IsNot Nothing AndAlso Not dialoghi.Contains("gps " & g.pointCADselected) Then dialoghi.Add("gps " & g.pointCADselected)
+                                       If s IsNot Nothing AndAlso Not dialoghi.Contains("topo " & s.pointCADselected) Then dialoghi.Add("topo " & s.pointCADselected)
+                                   Next
+                               End Sub
+            t.Start()
+            Try
+                For Each r In righe
+                    If r.StartsWith("clic ") Then
+                        r = r.Substring(5)
+                        Dim c = r.Split(","c), v = F.Main.mCAD2DWindow.R2S2D
+                        F.Main.ScrClick = New Point(CInt(v.RealToScreenX(Val(c(0)))), CInt(v.RealToScreenY(Val(c(1)))))
+                    End If
+                    F.Digita(r)
+                Next
+            Finally
+                t.Stop()
+            End Try
+        End Sub
+
+        <Fact>
+        Public Sub PicchettamentoDeiPuntiScelti()
+            Dim p = NuovoPunto("PK1", 400, 400)
+            F.Digita("punto", "410,400")
+            Rito_ResettaComandi.ResettaComandi()
+            Dim pc = Doc.GetEntDisPianta().EntDisPiantaByIndex(Doc.GetEntDisPianta().GetCount())
+            Dim avvisi As New List(Of String), dialoghi As New List(Of String)
+            ' With no survey point selected it warns and goes back to the selection.
+            Esegui(avvisi, dialoghi, "picchettamento", "ins")
+            Assert.Single(avvisi)
+            Assert.Empty(dialoghi)
+            Assert.Equal(1, F.Main.CmdIS.VarCmdS)
+            ' The GPS dialog is told that a CAD point is among the selection; the entities are then deselected.
+            Esegui(avvisi, dialoghi, "clic 400,400", "clic 410,400", "ins")
+            Assert.Equal({"gps True"}, dialoghi)
+            Assert.False(pc.Sel)
+            p.Sel = False
+            Assert.Equal("", F.Main.CmdIS.VarCmdP)
+            ' The total-station one, with the survey point alone.
+            dialoghi.Clear()
+            Esegui(avvisi, dialoghi, "ptatopo", "clic 400,400", "ins")
+            Assert.Equal({"topo False"}, dialoghi)
+        End Sub
+    End Class
+
+End Namespace
