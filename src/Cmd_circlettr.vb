@@ -89,10 +89,13 @@ Friend Class Cmd_circlettr
                     DisegnaCrocetta(P1Click.x, P1Click.y)
                 End If
                 SetLblIstruz(MsgLoader.GetMsg(840))
+                GoTo Fine3
             Else
                 CmdIS.VarCmdS = CmdIS.VarCmdS + 1
             End If
-        ElseIf CmdIS.VarCmdS = 4 Then
+        End If
+        ' A typed radius goes on to step 4 in the same call, while Raggio still holds it.
+        If CmdIS.VarCmdS = 4 Then
             If Raggio = 0 Then
                 EstraiCoordinate(StriCmd, mCoord, mTipoInput, Raggio)
                 If mTipoInput = 0 Then

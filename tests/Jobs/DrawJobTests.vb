@@ -108,6 +108,18 @@ Namespace Jobs
         End Sub
 
         <Fact>
+        Public Sub CerchioTangenteADueLineeConRaggioDigitato()
+            Disegna(Nothing, "linea", "28,-9", "38,-9", "")
+            Disegna(Nothing, "linea", "28,-9", "28,-2", "")
+            ' The typed radius draws the circle at once, 2 away from both lines.
+            Dim c = Disegna(Nothing, "cerchiottr", "35,-9", "28,-6", "2").Single()
+            Rito_ResettaComandi.ResettaComandi()
+            Assert.Equal(2.0, c.VertexCoords(2).x, 6)
+            Assert.Equal(2.0, c.VertexCoords(1).x - 28, 6)
+            Assert.Equal(2.0, c.VertexCoords(1).y + 9, 6)
+        End Sub
+
+        <Fact>
         Public Sub TestoDinamicoConAltezzaNullaRifiutata()
             Dim avvisi As New List(Of String)
             Assert.Empty(Disegna(avvisi, "testodin", "0,0", "10,0", "0"))
