@@ -184,7 +184,7 @@ Partial Public Class frm_CAD2D
         Next
         'Contorni
         If CmdIS.VarCmdP = MsgLoader.GetMsg(1046) Or CmdIS.VarCmdP = MsgLoader.GetMsg(1043) _
-        Or CmdIS.VarCmdP = MsgLoader.GetMsg(1116) Then
+        Or CmdIS.VarCmdP = MsgLoader.GetMsg(1116) Or CmdIS.VarCmdP = MsgLoader.GetMsg(2711) Then
             Dim ar2 As Integer = Contorni.GetCount
             For inti = 1 To ar2
                 Dim con As Contorno = Contorni.ContornoByIndex(inti)

@@ -81,6 +81,37 @@ Namespace Jobs
             Esegui(avvisi, dialoghi, "ptatopo", "clic 400,400", "ins")
             Assert.Equal({"topo False"}, dialoghi)
         End Sub
+
+        ' A right-to-left drag across the lower sides of a closed polyline and of a boundary picks both
+        ' (crossing window) but none of the points; confirming selects the points inside either.
+        <Fact>
+        Public Sub SelezioneDeiPuntiInterniAContorniPresiConFinestra()
+            Dim avvisi As New List(Of String)
+            Esegui(avvisi, New List(Of String), "selinterni", "ins")
+            Assert.Single(avvisi)
+            Rito_ResettaComandi.ResettaComandi()
+            F.Digita("polilinea", "413,403", "418,403", "418,408", "413,408", "c")
+            Dim k = Doc.GetContorni().AddNewContorno_AutoUID()
+            k.Tipo = 1 : k.NumV = 4
+            k.vertex = {Nothing, New CubeDoc.Types.co3d(419, 403, 0), New CubeDoc.Types.co3d(424, 403, 0), New CubeDoc.Types.co3d(424, 408, 0), New CubeDoc.Types.co3d(419, 408, 0)}
+            k.ColTl = New Short(4) {}
+            Dim a = NuovoPunto("SI1", 415, 405), b = NuovoPunto("SI2", 421, 405), c = NuovoPunto("SI3", 416, 411)
+            F.Digita("selinterni")
+            Dim v = F.Main.mCAD2DWindow
+            For Each e In {"OnMouseDown", "OnMouseUp"}
+                Dim x = If(e = "OnMouseDown", 425, 412), y = If(e = "OnMouseDown", 404, 402)
+                Dim m As New MouseEventArgs(MouseButtons.Left, 1, CInt(v.R2S2D.RealToScreenX(x)), CInt(v.R2S2D.RealToScreenY(y)), 0)
+                GetType(Control).GetMethod(e, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(v.PicCADPianta, {m})
+                Application.DoEvents()
+            Next
+            Assert.True(k.sel)
+            Assert.False(a.Sel)
+            F.Digita("ins")
+            Assert.True(a.Sel)
+            Assert.True(b.Sel)
+            Assert.False(c.Sel)
+            a.Sel = False : b.Sel = False
+        End Sub
     End Class
 
 End Namespace
