@@ -89,7 +89,7 @@ Partial Public Class rito
         frm.opOsnap10.Checked = Osnap(10)
         frm.opOsnap11.Checked = Osnap(11)
         frm.opOsnap12.Checked = Osnap(12)
-        frm.opOsnap14.Checked = Osnap(13)
+        frm.opOsnap13.Checked = Osnap(13)
         frm.opOsnap14.Checked = Osnap(14)
         frm.txtDimOsnap.Text = DimSimbOsnap.MyOutFormat("0")
         frm.txtDimSa.Text = dim_sa.MyOutFormat("0")
@@ -230,7 +230,7 @@ Partial Public Class rito
             Osnap(10) = frm.opOsnap10.Checked
             Osnap(11) = frm.opOsnap11.Checked
             Osnap(12) = frm.opOsnap12.Checked
-            Osnap(13) = frm.opOsnap14.Checked
+            Osnap(13) = frm.opOsnap13.Checked
             Osnap(14) = frm.opOsnap14.Checked
 
 
@@ -317,6 +317,8 @@ Partial Public Class rito
         F.txt_offset2.Text = DMOffSet2.MyOutFormat(dec_mis)
         F.txt_DimSimb.Text = DMSimb.MyOutFormat(dec_mis)
         F.txt_DimFont.Text = DMHText.MyOutFormat(dec_mis)
+        F.txt_Prefix.Text = DMPrefix
+        F.txt_Suffix.Text = DMSuffix
         F.ListFont.Text = DMFont
         F.ListPosiz.SelectedIndex = DMPosQt
         F.ListPrecDec.SelectedIndex = DMPrec

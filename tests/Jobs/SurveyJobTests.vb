@@ -5,7 +5,7 @@ Imports CubeOfficeAppCore
 Namespace Jobs
 
     ' Survey-point jobs typed on the command line: stake-out of the selected points, selection of the
-    ' points inside a boundary.
+    ' points inside a boundary; the snap and dimension-style settings.
     <Collection("rito"), Trait("Category", "Rito")>
     Public Class SurveyJobTests
         Private ReadOnly F As RitoFixture
@@ -57,6 +57,20 @@ Namespace Jobs
                 t.Stop()
             End Try
         End Sub
+
+        ' Confirms the first open dialog of type T with OK after fai has filled it.
+        Private Shared Function Conferma(Of T As Form)(fai As Action(Of T)) As Timer
+            Dim tm As New Timer With {.Interval = 100}
+            AddHandler tm.Tick, Sub()
+                                    Dim fo = Application.OpenForms.OfType(Of T)().FirstOrDefault()
+                                    If fo Is Nothing Then Return
+                                    tm.Stop()
+                                    fai(fo)
+                                    fo.DialogResult = DialogResult.OK
+                                End Sub
+            tm.Start()
+            Return tm
+        End Function
 
         <Fact>
         Public Sub PicchettamentoDeiPuntiScelti()
@@ -111,6 +125,29 @@ Namespace Jobs
             Assert.True(b.Sel)
             Assert.False(c.Sel)
             a.Sel = False : b.Sel = False
+        End Sub
+
+        ' The settings read and write snap 13 (parameter grid) on a box of its own, not on the cloud snap's;
+        ' the dimension style keeps its prefix and suffix through OK.
+        <Fact>
+        Public Sub ImpostazioniSnap13EStileQuotePrefisso()
+            F.Main.Osnap(13) = True : F.Main.Osnap(14) = False
+            Dim letti As New List(Of Boolean)
+            Using Conferma(Of frmImpostazioni)(Sub(fo)
+                                                   letti.AddRange({fo.opOsnap13.Checked, fo.opOsnap14.Checked})
+                                                   fo.opOsnap13.Checked = False : fo.opOsnap14.Checked = True
+                                               End Sub)
+                F.Digita("impostazioni")
+            End Using
+            Assert.Equal({True, False}, letti)
+            Assert.Equal({False, True}, {F.Main.Osnap(13), F.Main.Osnap(14)})
+            F.Main.Osnap(14) = False
+            F.Main.DMPrefix = "L=" : F.Main.DMSuffix = " m"
+            Using Conferma(Of frm_StileQt)(Sub(fo)
+                                           End Sub)
+                F.Digita(MsgLoaderImp.GetMsg(10))
+            End Using
+            Assert.Equal({"L=", " m"}, {F.Main.DMPrefix, F.Main.DMSuffix})
         End Sub
     End Class
 

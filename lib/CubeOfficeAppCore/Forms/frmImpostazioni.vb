@@ -19,7 +19,7 @@ Namespace CubeOfficeAppCore
         Public opOsnap1 As New CheckBox, opOsnap2 As New CheckBox, opOsnap3 As New CheckBox, opOsnap4 As New CheckBox
         Public opOsnap5 As New CheckBox, opOsnap6 As New CheckBox, opOsnap7 As New CheckBox, opOsnap8 As New CheckBox
         Public opOsnap9 As New CheckBox, opOsnap10 As New CheckBox, opOsnap11 As New CheckBox, opOsnap12 As New CheckBox
-        Public opOsnap14 As New CheckBox
+        Public opOsnap13 As New CheckBox, opOsnap14 As New CheckBox
         Public txtDimOsnap As New TextBox, txtDimSa As New TextBox
         Public opPuntPolar As New CheckBox, txtPassoPuntPolar As New TextBox
         Public opSistCart As New RadioButton, OpSistCatasto As New RadioButton
@@ -65,10 +65,10 @@ Namespace CubeOfficeAppCore
             Dim s = Pagina(tc, "Snap")
             Opzione(s, opOrto, "Orto")
             Opzione(s, opOsnap, "Snap ad oggetto")
-            Dim nomi() As String = {"Fine", "Medio", "Centro", "Punto", "Quadrante", "Intersezione", "Perpendicolare", "Tangente", "Vicino", "Vertice", "Punto topografico", "Inserimento", "Estensione"}
-            Dim cb() As CheckBox = {opOsnap1, opOsnap2, opOsnap3, opOsnap4, opOsnap5, opOsnap6, opOsnap7, opOsnap8, opOsnap9, opOsnap10, opOsnap11, opOsnap12, opOsnap14}
+            ' Snaps 1 to 14 (rito.Osnap), named as their toolbar buttons (messages 689 to 701, and 703).
+            Dim cb() As CheckBox = {opOsnap1, opOsnap2, opOsnap3, opOsnap4, opOsnap5, opOsnap6, opOsnap7, opOsnap8, opOsnap9, opOsnap10, opOsnap11, opOsnap12, opOsnap13, opOsnap14}
             For i = 0 To cb.Length - 1
-                Opzione(s, cb(i), nomi(i))
+                Opzione(s, cb(i), MsgLoaderImp.GetMsg(If(i < 13, 689 + i, 703)))
             Next
             Riga(s, "Dimensione simbolo snap", txtDimOsnap)
             Riga(s, "Area di selezione", txtDimSa)
