@@ -117,6 +117,13 @@ Namespace Jobs
             Assert.Equal(2.0, c.VertexCoords(2).x, 6)
             Assert.Equal(2.0, c.VertexCoords(1).x - 28, 6)
             Assert.Equal(2.0, c.VertexCoords(1).y + 9, 6)
+            ' Two parallel lines have no circle: it warns and asks for the first entity again.
+            Disegna(Nothing, "linea", "33,-8", "33,-2", "")
+            Dim avvisi As New List(Of String)
+            Assert.Empty(Disegna(avvisi, "cerchiottr", "28,-3", "33,-4", "1"))
+            Assert.Single(avvisi)
+            Assert.Equal(CubeOfficeAppCore.MsgLoaderImp.GetMsg(1234), F.Main.LblIstruz.Text)
+            Rito_ResettaComandi.ResettaComandi()
         End Sub
 
         <Fact>
