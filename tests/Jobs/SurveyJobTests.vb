@@ -1,0 +1,154 @@
+Imports Xunit
+Imports CubeOffice
+Imports CubeOfficeAppCore
+
+Namespace Jobs
+
+    ' Survey-point jobs typed on the command line: stake-out of the selected points, selection of the
+    ' points inside a boundary; the snap and dimension-style settings.
+    <Collection("rito"), Trait("Category", "Rito")>
+    Public Class SurveyJobTests
+        Private ReadOnly F As RitoFixture
+
+        Public Sub New(f As RitoFixture)
+            Me.F = f
+            Rito_ResettaComandi.ResettaComandi()
+            F.Main.SnapOggetto = False
+            F.Digita("zoomfi", "395,395", "425,415")
+        End Sub
+
+        Private Shared ReadOnly Property Doc As CubeDoc.CubeDocument
+            Get
+                Return var_global.getActiveDocument()
+            End Get
+        End Property
+
+        Private Function NuovoPunto(nome As String, x As Double, y As Double) As CubeDoc.CubePuntoTopo
+            Dim p = Doc.GetPuntiTopo().AddNewPoint(nome)
+            F.Main.ValoriDefaultPuntiTopo(p)
+            p.Layer = Doc.GetActiveLayerIndex()
+            p.AddFixedCoords(False, x, y, 0)
+            Return p
+        End Function
+
+        ' Types the lines ("clic x,y" clicks the plan there), closing the message boxes (their titles go to
+        ' avvisi); each stake-out dialog shown adds whether it was told of a selected CAD point.
+        Private Sub Esegui(avvisi As List(Of String), dialoghi As List(Of String), ParamArray righe() As String)
+            Dim t As New Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub()
+                                   For Each fm As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                       If fm.GetType().Name = "MessageBoxForm" Then avvisi.Add(fm.Text) : fm.Close()
+                                       Dim g = TryCast(fm, frm_StakeOut), s = TryCast(fm, frm_StakeOutTopo)
+                                       If g IsNot Nothing AndAlso Not dialoghi.Contains("gps " & g.pointCADselected) Then dialoghi.Add("gps " & g.pointCADselected)
+                                       If s IsNot Nothing AndAlso Not dialoghi.Contains("topo " & s.pointCADselected) Then dialoghi.Add("topo " & s.pointCADselected)
+                                   Next
+                               End Sub
+            t.Start()
+            Try
+                For Each r In righe
+                    If r.StartsWith("clic ") Then
+                        r = r.Substring(5)
+                        Dim c = r.Split(","c), v = F.Main.mCAD2DWindow.R2S2D
+                        F.Main.ScrClick = New Point(CInt(v.RealToScreenX(Val(c(0)))), CInt(v.RealToScreenY(Val(c(1)))))
+                    End If
+                    F.Digita(r)
+                Next
+            Finally
+                t.Stop()
+            End Try
+        End Sub
+
+        ' Confirms the first open dialog of type T with OK after fai has filled it.
+        Private Shared Function Conferma(Of T As Form)(fai As Action(Of T)) As Timer
+            Dim tm As New Timer With {.Interval = 100}
+            AddHandler tm.Tick, Sub()
+                                    Dim fo = Application.OpenForms.OfType(Of T)().FirstOrDefault()
+                                    If fo Is Nothing Then Return
+                                    tm.Stop()
+                                    fai(fo)
+                                    fo.DialogResult = DialogResult.OK
+                                End Sub
+            tm.Start()
+            Return tm
+        End Function
+
+        <Fact>
+        Public Sub PicchettamentoDeiPuntiScelti()
+            Dim p = NuovoPunto("PK1", 400, 400)
+            F.Digita("punto", "410,400")
+            Rito_ResettaComandi.ResettaComandi()
+            Dim pc = Doc.GetEntDisPianta().EntDisPiantaByIndex(Doc.GetEntDisPianta().GetCount())
+            Dim avvisi As New List(Of String), dialoghi As New List(Of String)
+            ' With no survey point selected it warns and goes back to the selection.
+            Esegui(avvisi, dialoghi, "picchettamento", "ins")
+            Assert.Single(avvisi)
+            Assert.Empty(dialoghi)
+            Assert.Equal(1, F.Main.CmdIS.VarCmdS)
+            ' The GPS dialog is told that a CAD point is among the selection; the entities are then deselected.
+            Esegui(avvisi, dialoghi, "clic 400,400", "clic 410,400", "ins")
+            Assert.Equal({"gps True"}, dialoghi)
+            Assert.False(pc.Sel)
+            p.Sel = False
+            Assert.Equal("", F.Main.CmdIS.VarCmdP)
+            ' The total-station one, with the survey point alone.
+            dialoghi.Clear()
+            Esegui(avvisi, dialoghi, "ptatopo", "clic 400,400", "ins")
+            Assert.Equal({"topo False"}, dialoghi)
+        End Sub
+
+        ' A right-to-left drag across the lower sides of a closed polyline and of a boundary picks both
+        ' (crossing window) but none of the points; confirming selects the points inside either.
+        <Fact>
+        Public Sub SelezioneDeiPuntiInterniAContorniPresiConFinestra()
+            Dim avvisi As New List(Of String)
+            Esegui(avvisi, New List(Of String), "selinterni", "ins")
+            Assert.Single(avvisi)
+            Rito_ResettaComandi.ResettaComandi()
+            F.Digita("polilinea", "413,403", "418,403", "418,408", "413,408", "c")
+            Dim k = Doc.GetContorni().AddNewContorno_AutoUID()
+            k.Tipo = 1 : k.NumV = 4
+            k.vertex = {Nothing, New CubeDoc.Types.co3d(419, 403, 0), New CubeDoc.Types.co3d(424, 403, 0), New CubeDoc.Types.co3d(424, 408, 0), New CubeDoc.Types.co3d(419, 408, 0)}
+            k.ColTl = New Short(4) {}
+            Dim a = NuovoPunto("SI1", 415, 405), b = NuovoPunto("SI2", 421, 405), c = NuovoPunto("SI3", 416, 411)
+            F.Digita("selinterni")
+            Dim v = F.Main.mCAD2DWindow
+            For Each e In {"OnMouseDown", "OnMouseUp"}
+                Dim x = If(e = "OnMouseDown", 425, 412), y = If(e = "OnMouseDown", 404, 402)
+                Dim m As New MouseEventArgs(MouseButtons.Left, 1, CInt(v.R2S2D.RealToScreenX(x)), CInt(v.R2S2D.RealToScreenY(y)), 0)
+                GetType(Control).GetMethod(e, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(v.PicCADPianta, {m})
+                Application.DoEvents()
+            Next
+            Assert.True(k.sel)
+            Assert.False(a.Sel)
+            F.Digita("ins")
+            Assert.True(a.Sel)
+            Assert.True(b.Sel)
+            Assert.False(c.Sel)
+            a.Sel = False : b.Sel = False
+        End Sub
+
+        ' The settings read and write snap 13 (parameter grid) on a box of its own, not on the cloud snap's;
+        ' the dimension style keeps its prefix and suffix through OK.
+        <Fact>
+        Public Sub ImpostazioniSnap13EStileQuotePrefisso()
+            F.Main.Osnap(13) = True : F.Main.Osnap(14) = False
+            Dim letti As New List(Of Boolean)
+            Using Conferma(Of frmImpostazioni)(Sub(fo)
+                                                   letti.AddRange({fo.opOsnap13.Checked, fo.opOsnap14.Checked})
+                                                   fo.opOsnap13.Checked = False : fo.opOsnap14.Checked = True
+                                               End Sub)
+                F.Digita("impostazioni")
+            End Using
+            Assert.Equal({True, False}, letti)
+            Assert.Equal({False, True}, {F.Main.Osnap(13), F.Main.Osnap(14)})
+            F.Main.Osnap(14) = False
+            F.Main.DMPrefix = "L=" : F.Main.DMSuffix = " m"
+            Using Conferma(Of frm_StileQt)(Sub(fo)
+                                           End Sub)
+                F.Digita(MsgLoaderImp.GetMsg(10))
+            End Using
+            Assert.Equal({"L=", " m"}, {F.Main.DMPrefix, F.Main.DMSuffix})
+        End Sub
+    End Class
+
+End Namespace
