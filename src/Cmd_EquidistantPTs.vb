@@ -49,7 +49,7 @@ Public Class Cmd_EquidistantPTs
                     Contorno.Sel = False
                     Exit Sub
                 Case Else
-                    SetLblIstruz(MsgLoader.GetMsg(2584))
+                    SetLblIstruz(MsgLoader.GetMsg(2805))
                     CmdIS.VarCmdS = 3
             End Select
         ElseIf (CmdIS.VarCmdS = 3) Then

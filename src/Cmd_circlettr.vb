@@ -88,7 +88,7 @@ Friend Class Cmd_circlettr
                 If ThpFinCAD = CubeOfficeAppCore.AppWindowIDs.ActiveWindowEnum.View_PcWindFin Then
                     DisegnaCrocetta(P1Click.x, P1Click.y)
                 End If
-                SetLblIstruz(MsgLoader.GetMsg(840))
+                SetLblIstruz(MsgLoader.GetMsg(2803))
             Else
                 CmdIS.VarCmdS = CmdIS.VarCmdS + 1
             End If

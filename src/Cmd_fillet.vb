@@ -46,7 +46,7 @@ Inherits CmdBaseClass
                 End With
                 EvidenziaSelezione.Evidenzia(DimFontTB, CmdIS)
                 CmdIS.VarCmdS = 3
-                SetLblIstruz(MsgLoader.GetMsg(1777))
+                SetLblIstruz(MsgLoader.GetMsg(2804))
             End If
         ElseIf CmdIS.VarCmdS = 3 Then
             Dim Numero3 As String = ""

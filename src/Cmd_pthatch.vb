@@ -25,7 +25,7 @@ Friend Class Cmd_pthatch
                 rito.VettCoord(rito.NumVC) = p3dPL
 
                 CmdIS.VarCmdS = 2
-                SetLblIstruz(AppShared.MsgLoader.GetMsg(1060))
+                SetLblIstruz(AppShared.MsgLoader.GetMsg(2807))
                 CmdIS.VarCmdOpDef = AppShared.MsgLoader.GetMsg(825)
 
             End If

@@ -51,7 +51,7 @@ Partial Public Class rito
             End If
             ' Encoding.Default is the system ANSI code page under .NET Framework.
             Dim FileLista As New System.IO.StreamWriter(mStrTempFolder & "listaent.txt", False, System.Text.Encoding.Default)
-            strLista = MsgLoaderImp.GetMsg(1528)
+            strLista = MsgLoaderImp.GetMsg(2808)
             FileLista.WriteLine(strLista)
             FileLista.WriteLine("")
             NumEnt = entGrafiche.GetCount()

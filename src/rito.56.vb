@@ -46,7 +46,7 @@ Partial Public Class rito
             If EstraiCoordinate(StriCmd, CoordMouse, NumDec, Perc, "") Then
                 CmdExternalData.P1Click = CoordMouse
                 CmdIS.VarCmdS = 2
-                LblIstruz.Text = MsgLoaderImp.GetMsg(1689)
+                LblIstruz.Text = MsgLoaderImp.GetMsg(2806)
             End If
         ElseIf CmdIS.VarCmdS = 2 Then
             EstraiCoordinate(StriCmd, CoordMouse, NumDec, DamasteG, "")
@@ -125,7 +125,7 @@ Partial Public Class rito
             If EstraiCoordinate(StriCmd, CoordMouse, NumDec, Perc, "") Then
                 CmdExternalData.P1Click = CoordMouse
                 CmdIS.VarCmdS = 2
-                LblIstruz.Text = MsgLoaderImp.GetMsg(1689)
+                LblIstruz.Text = MsgLoaderImp.GetMsg(2806)
             End If
         ElseIf CmdIS.VarCmdS = 2 Then
             EstraiCoordinate(StriCmd, CoordMouse, NumDec, DamasteG, "")
@@ -193,7 +193,7 @@ Partial Public Class rito
             If EstraiCoordinate(StriCmd, CoordMouse, NumDec, Perc, "") Then
                 CmdExternalData.P1Click = CoordMouse
                 CmdIS.VarCmdS = 2
-                LblIstruz.Text = MsgLoaderImp.GetMsg(1689)
+                LblIstruz.Text = MsgLoaderImp.GetMsg(2806)
             End If
         ElseIf CmdIS.VarCmdS = 2 Then
             EstraiCoordinate(StriCmd, CoordMouse, NumDec, DamasteG, "")

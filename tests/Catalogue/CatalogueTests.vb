@@ -60,6 +60,25 @@ Namespace Catalogue
         End Sub
 
         <Fact>
+        Public Sub PromptsThatSharedAnIdShowTheirOwnText()
+            ' New id, then the id its place shared (the other place keeps that one).
+            Dim coppie(,) As Integer = {{2803, 840}, {2804, 1777}, {2805, 2584}, {2806, 1689}, {2807, 1060}, {2808, 1528}, {2809, 2465}, {2810, 1670}, {2811, 1822}}
+            For Each lang In {LanguageID.ita, LanguageID.eng, LanguageID.por}
+                MsgLoaderImp.SelectLanguage(lang)
+                For i = 0 To coppie.GetUpperBound(0)
+                    Assert.False(MsgLoaderImp.GetMsg(coppie(i, 0)).StartsWith("#"), $"{lang} {coppie(i, 0)}")
+                    Assert.NotEqual(MsgLoaderImp.GetMsg(coppie(i, 1)), MsgLoaderImp.GetMsg(coppie(i, 0)))
+                Next
+            Next
+            MsgLoaderImp.SelectLanguage(LanguageID.ita)
+            ' Typed offset asks the distance; its later steps (1822) ask the entity.
+            Dim cmd As New CmdInputState.CmdInputStateHolder("test")
+            Dim prompt As String = "", isc As Short, inizia, aspetta As Boolean, numVC As Integer
+            Assert.True(New ClsCmd().EseguiComandoInviato(AppWindowIDs.ActiveWindowEnum.wndCAD2D, ClsCmd.GetCmdName(803), cmd.VarCmdP, prompt, cmd.VarCmdS, cmd.VarCmdOpDef, cmd.CmdTrasp, isc, inizia, aspetta, numVC))
+            Assert.Equal(MsgLoaderImp.GetMsg(2811), prompt)
+        End Sub
+
+        <Fact>
         Public Sub GetMsgFollowsSelectedLanguage()
             MsgLoaderImp.SelectLanguage(LanguageID.eng)
             Assert.Equal("Warning", MsgLoader.GetMsg(458))

@@ -42,7 +42,7 @@ Namespace CubeOfficeAppCore
             If chiuso AndAlso asse(0).Dist2D(asse(asse.Count - 1)) > 0 Then asse.Add(asse(0))
             Dim punti = Profilo(asse, facce, tutti)
             If punti.Count < 2 Then
-                MessageBox.Show(MsgLoaderImp.GetMsg(1670), MsgLoaderImp.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                MessageBox.Show(MsgLoaderImp.GetMsg(2810), MsgLoaderImp.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Return False
             End If
             Dim lim = doc.Get3DLimits()

@@ -63,7 +63,7 @@ Namespace CubeOfficeAppCore
         Protected Overrides Function Conferma() As Boolean
             Dim v As Double = Numero(txtValore.Text)
             If Not NumeroValido(txtValore.Text) OrElse v <= 0 OrElse v > 1 Then
-                MessageBox.Show(MsgLoaderImp.GetMsg(2465), MsgLoaderImp.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                MessageBox.Show(MsgLoaderImp.GetMsg(2809), MsgLoaderImp.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Return False
             End If
             Dim ents = CType(var_global.getActiveDocument(), CubeDoc.CubeBaseDocument).GetEntDisPianta()
