@@ -373,7 +373,7 @@ Partial Public Class rito
                                             MsgLoaderImp.GetMsg(2473), _
                                             MessageBoxButtons.OK, MessageBoxIcon.Information)
                             CmdIS.VarCmdS = 2
-                            LblIstruz.Text = MsgLoaderImp.GetMsg(1193)
+                            LblIstruz.Text = MsgLoaderImp.GetMsg(2812)
                             CmdIS.VarCmdOpDef = ""
                         End If
                     Case MsgLoaderImp.GetMsg(1300)

@@ -62,7 +62,7 @@ Namespace Catalogue
         <Fact>
         Public Sub PromptsThatSharedAnIdShowTheirOwnText()
             ' New id, then the id its place shared (the other place keeps that one).
-            Dim coppie(,) As Integer = {{2803, 840}, {2804, 1777}, {2805, 2584}, {2806, 1689}, {2807, 1060}, {2808, 1528}, {2809, 2465}, {2810, 1670}, {2811, 1822}}
+            Dim coppie(,) As Integer = {{2803, 840}, {2804, 1777}, {2805, 2584}, {2806, 1689}, {2807, 1060}, {2808, 1528}, {2809, 2465}, {2810, 1670}, {2811, 1822}, {2812, 1193}}
             For Each lang In {LanguageID.ita, LanguageID.eng, LanguageID.por}
                 MsgLoaderImp.SelectLanguage(lang)
                 For i = 0 To coppie.GetUpperBound(0)
