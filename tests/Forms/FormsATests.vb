@@ -35,6 +35,41 @@ Namespace Forms
             Assert.True(ep.EntDisPiantaByIndex(2).IsDeleted())
         End Sub
 
+        Private Shared Function Entita(ep As CubeDoc.CubeEntDisPianta, tipo As CubeDoc.Types.EntityTypeEnum, ParamArray xy() As Double) As CubeDoc.Types.Disegno
+            Dim d = ep.AddNewEntityOfType_AutoUID(tipo)
+            d.SetVertexCount(xy.Length \ 2, False)
+            For i = 1 To xy.Length \ 2
+                d.SetVertexCoords(i, xy(2 * i - 2), xy(2 * i - 1), 0)
+            Next
+            Return d
+        End Function
+
+        ' Removing the inside of 0..10: the crossing line keeps both ends as two lines, the closed square
+        ' becomes one open path round its outer corners, the text inside goes; undo takes it all back.
+        <Fact>
+        Public Sub CuttingWindowCutsAtItsEdgeAndUndoTakesTheCutBack()
+            Dim ep = Documento().GetEntDisPianta()
+            Dim l = Entita(ep, CubeDoc.Types.EntityTypeEnum.Linea, -5, 5, 15, 5)
+            Dim q = Entita(ep, CubeDoc.Types.EntityTypeEnum.Polilinea, -5, -5, 5, -5, 5, 5, -5, 5)
+            q.Flags = 1
+            Dim tx = Entita(ep, CubeDoc.Types.EntityTypeEnum.Testo, 5, 5, 1, 0)
+            Dim n = ep.GetCount()
+            FinestraTaglio.Taglia(ep, 0, 0, 10, 10, False)
+            Assert.Equal(n + 1, ep.GetCount())
+            Assert.Equal(0.0, l.VertexCoords(2).x, 9)
+            Assert.Equal({10.0, 15.0}, ep.EntDisPiantaByIndex(n + 1).VertexCoords.Skip(1).Select(Function(p) p.x))
+            Assert.Equal({0.0, -5, -5, 5, 5}, q.VertexCoords.Skip(1).Select(Function(p) p.x))
+            Assert.Equal({5.0, 5, -5, -5, 0}, q.VertexCoords.Skip(1).Select(Function(p) p.y))
+            Assert.Equal(0S, q.Flags)
+            Assert.True(tx.IsDeleted())
+            Call New undo().annulla_azione()
+            Assert.Equal(n, ep.GetCount())
+            Assert.Equal(15.0, l.VertexCoords(2).x)
+            Assert.Equal(4, q.GetVertexCount())
+            Assert.Equal(1S, q.Flags)
+            Assert.False(tx.IsDeleted())
+        End Sub
+
         <Fact>
         Public Sub SelectionByFilterSelectsTheMatchingPoints()
             Dim p = Documento().GetPuntiTopo().PointByIndex(1)

@@ -214,6 +214,28 @@ Namespace Jobs
             Assert.Equal(100.0, CubeOfficeAppCore.var_global.ParamMaxX)
         End Sub
 
+        ' Cutting window (finestrataglio) picked from corner to corner, its inside removed: the line across it
+        ' keeps its two ends as two lines; undo (annulla) puts the whole line back.
+        <Fact>
+        Public Sub FinestraTaglioCutsTheLineAcrossItAndAnnullaRestoresIt()
+            Dim ents = CubeOfficeAppCore.var_global.getActiveDocument().GetEntDisPianta()
+            Dim snap = F.Main.SnapOggetto
+            F.Main.SnapOggetto = False
+            F.Digita("linea", "1995,2005", "2015,2005", "")
+            Dim l = ents.EntDisPiantaByIndex(ents.GetCount()), n = ents.GetCount()
+            ConDialogo(Of CubeOfficeAppCore.FinestraTaglio)(Sub() F.Digita("finestrataglio", "2000,2000", "2010,2010"),
+                Sub(frm)
+                    CType(GetType(CubeOfficeAppCore.FinestraTaglio).GetField("OpInterni", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm), RadioButton).Checked = True
+                    frm.DialogResult = DialogResult.OK
+                End Sub)
+            F.Main.SnapOggetto = snap
+            Assert.Equal(2000.0, l.VertexCoords(2).x, 6)
+            Assert.Equal(2010.0, ents.EntDisPiantaByIndex(n + 1).VertexCoords(1).x, 6)
+            F.Digita("annulla")
+            Assert.Equal(n, ents.GetCount())
+            Assert.Equal(2015.0, l.VertexCoords(2).x, 6)
+        End Sub
+
         ' The language buttons switch the messages, keep the choice in the settings file and say so.
         <Fact>
         Public Sub LanguageButtonSwitchesAndKeepsTheLanguage()
