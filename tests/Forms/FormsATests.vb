@@ -70,6 +70,27 @@ Namespace Forms
             Assert.False(tx.IsDeleted())
         End Sub
 
+        ' The properties and text dialogs each leave an undo record: undo takes the new text away, then
+        ' gives the selected line back its colour.
+        <Fact>
+        Public Sub PropertiesAndTextDialogsAreUndone()
+            Dim ep = Documento().GetEntDisPianta()
+            Dim l = ep.EntDisPiantaByIndex(1), colore = l.Colore
+            l.Sel = True
+            Dim fp As New frm_prop
+            CType(fp.GetType().GetField("TxtColore", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(fp), TextBox).Text = "5"
+            Conferma(fp)
+            Dim ft As New frm_txt(AppWindowIDs.ActiveWindowEnum.wndCAD2D)
+            CType(ft.GetType().GetField("TxtTesto", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(ft), TextBox).Text = "A"
+            Conferma(ft)
+            Assert.Equal(5, l.Colore)
+            Assert.Equal(3, ep.GetCount())
+            Call New undo().annulla_azione()
+            Assert.Equal(2, ep.GetCount())
+            Call New undo().annulla_azione()
+            Assert.Equal(colore, l.Colore)
+        End Sub
+
         <Fact>
         Public Sub SelectionByFilterSelectsTheMatchingPoints()
             Dim p = Documento().GetPuntiTopo().PointByIndex(1)

@@ -85,7 +85,7 @@ Public Class FinestraTaglio
                 via = (tieniDentro AndAlso sDentro = 0 AndAlso sFuori > 0) OrElse (Not tieniDentro AndAlso sFuori = 0 AndAlso sDentro > 0)
             End If
             If Not via AndAlso parti Is Nothing Then Continue For
-            ScriviUndo(registrate, ent, i)
+            MemorizzaDatiUndoCAD(registrate, ent, i)
             If via Then ent.Tipo = 0 : Continue For
             For k = 0 To parti.Count - 1
                 Dim d = If(k = 0, ent, ent.CloneEx(0))
@@ -155,8 +155,9 @@ Public Class FinestraTaglio
         Return New co3d(a.x + (b.x - a.x) * t, a.y + (b.y - a.y) * t, a.z + (b.z - a.z) * t)
     End Function
 
-    ' One entity into the open undo record, laid out as rito.MemorizzaDatiUndoCAD writes it.
-    Private Shared Sub ScriviUndo(ByRef kk As Integer, ByVal d As Disegno, ByVal idx As Integer)
+    ' One entity into the open undo record, laid out as rito.MemorizzaDatiUndoCAD writes it (the dialogs
+    ' here have no way to rito's).
+    Friend Shared Sub MemorizzaDatiUndoCAD(ByRef kk As Integer, ByVal d As Disegno, ByVal idx As Integer)
         Dim w = var_global.MemUndo
         kk += 1
         w.Write(idx)

@@ -1,8 +1,8 @@
 Namespace CubeOfficeAppCore
 
     ' Properties of the selected plan entities: layer, colour, line type and weight. An empty
-    ' field leaves that property as it is; OK sets the others on every selected entity. A cancel is
-    ' reported in var_global.Annulla.
+    ' field leaves that property as it is; OK sets the others on every selected entity, under an undo
+    ' record laid out as copiaprop's (code 37). A cancel is reported in var_global.Annulla.
     Public Class frm_prop
         Inherits Form
 
@@ -26,15 +26,24 @@ Namespace CubeOfficeAppCore
             Dim doc = var_global.getActiveDocument()
             Dim layer As Integer = If(ListLayer.SelectedIndex <= 0, -1, doc.GetLayers().LayerIndexByName(ListLayer.Text))
             Dim ep = doc.GetEntDisPianta()
+            var_global.ReindirFileUndo()
+            var_global.MemUndo.Write(CShort(37))
+            var_global.MemUndo.Write(CShort(AppWindowIDs.ActiveWindowEnum.wndCAD2D))
+            var_global.MemUndo.Seek(4, IO.SeekOrigin.Current)
+            Dim registrate = 0
             For i = 1 To ep.GetCount()
                 Dim ent = ep.EntDisPiantaByIndex(i)
                 If ent.IsDeleted() OrElse Not ent.Sel Then Continue For
+                FinestraTaglio.MemorizzaDatiUndoCAD(registrate, ent, i)
                 If layer > 0 Then ent.Layer = CShort(layer)
                 If TxtColore.Text.Trim() <> "" Then ent.Colore = CInt(Val(TxtColore.Text))
                 If TxtTipoLin.Text.Trim() <> "" Then ent.TipoLin = CInt(Val(TxtTipoLin.Text))
                 If TxtSpessore.Text.Trim() <> "" Then ent.Spessore = CInt(Val(TxtSpessore.Text))
                 ent.Sel = False
             Next
+            var_global.MemUndo.Seek(4, IO.SeekOrigin.Begin)
+            var_global.MemUndo.Write(registrate)
+            var_global.MemUndo.Close()
         End Sub
 
     End Class

@@ -4,7 +4,8 @@ Namespace CubeOfficeAppCore
 
     ' Text (command "testo"): the text picked at var_global.PubPoint, its height in paper mm, its
     ' font and its angle (grads, the azimuth of the baseline as the caller fills it). OK adds the
-    ' text entity to the plan on the active layer.
+    ' text entity to the plan on the active layer, under an undo record of the entity count before it
+    ' (code 1, as dyntext writes it).
     Public Class frm_txt
         Inherits Form
 
@@ -13,9 +14,11 @@ Namespace CubeOfficeAppCore
         Private ReadOnly TxtAltezza As New TextBox With {.Text = "2.5"}
         Private ReadOnly ListFont As ComboBox = Lista(True, FontFamily.Families.Select(Function(ff) CObj(ff.Name)).ToArray())
         Private ReadOnly OpOpaco As New CheckBox
+        Private ReadOnly Finestra As AppWindowIDs.ActiveWindowEnum
 
         Public Sub New(ByVal finestra As AppWindowIDs.ActiveWindowEnum)
             Dim t = Tabella(Me, "Testo")
+            Me.Finestra = finestra
             StartPosition = FormStartPosition.Manual
             ListFont.Text = "Arial"
             Riga(t, "Testo", TxtTesto)
@@ -36,7 +39,13 @@ Namespace CubeOfficeAppCore
             MyBase.OnFormClosing(e)
             If DialogResult <> DialogResult.OK OrElse TxtTesto.Text = "" Then Return
             Dim h As Double = Val(TxtAltezza.Text.Replace(",", ".")) / 1000
-            Dim ent = var_global.getActiveDocument().GetEntDisPianta().AddNewEntityOfType_AutoUID(EntityTypeEnum.Testo)
+            Dim ep = var_global.getActiveDocument().GetEntDisPianta()
+            var_global.ReindirFileUndo()
+            var_global.MemUndo.Write(CShort(1))
+            var_global.MemUndo.Write(CShort(Finestra))
+            var_global.MemUndo.Write(ep.GetCount())
+            var_global.MemUndo.Close()
+            Dim ent = ep.AddNewEntityOfType_AutoUID(EntityTypeEnum.Testo)
             ent.SetVertexCount(2, False)
             ent.Stri = TxtTesto.Text
             ent.StriNomi = ListFont.Text
