@@ -91,6 +91,24 @@ Namespace Forms
             Assert.Equal(colore, l.Colore)
         End Sub
 
+        ' An edited X in the point table moves the point under an undo record; a coordinate that is no
+        ' number changes nothing.
+        <Fact>
+        Public Sub PointTableWritesEditedCellsBackWithUndo()
+            Dim p = Documento().GetPuntiTopo().PointByIndex(1)
+            Using f As New frm_Modeless_TabCoord(Nothing)
+                f.Show()
+                Dim g = f.Controls.OfType(Of DataGridView)().Single()
+                g.Rows(0).Cells(1).Value = "x"
+                Assert.Equal(10.0, p.Pos.x)
+                Assert.Equal(0S, CShort(New undo().LastCodeUndo().code))
+                g.Rows(0).Cells(1).Value = "15.5"
+                Assert.Equal(15.5, p.Pos.x)
+                Call New undo().annulla_azione()
+                Assert.Equal(10.0, p.Pos.x)
+            End Using
+        End Sub
+
         <Fact>
         Public Sub SelectionByFilterSelectsTheMatchingPoints()
             Dim p = Documento().GetPuntiTopo().PointByIndex(1)
