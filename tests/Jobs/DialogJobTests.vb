@@ -236,6 +236,38 @@ Namespace Jobs
             Assert.Equal(2015.0, l.VertexCoords(2).x, 6)
         End Sub
 
+        ' nuovoprofilo draws the typed table as a polyline; profiloesistente on it (selected) writes the
+        ' edited height back, and annulla takes that edit back.
+        <Fact>
+        Public Sub ProfiloNuovoThenEsistenteWithUndo()
+            Dim ents = CubeOfficeAppCore.var_global.getActiveDocument().GetEntDisPianta()
+            Dim campo = Function(frm As Form, nome As String, t As Type) t.GetField(nome, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm)
+            Dim ok = Sub(frm As Form) CType(campo(frm, "BtnOK", GetType(CubeOfficeAppCore.B_Dialogo)), Button).PerformClick()
+            Dim n = ents.GetCount()
+            ConDialogo(Of CubeOfficeAppCore.frm_GestioneProfilo)("nuovoprofilo",
+                Sub(frm)
+                    Dim g = CType(campo(frm, "Tabella", frm.GetType()), DataGridView)
+                    g.Rows.Add("0", "10") : g.Rows.Add("5", "12")
+                    ok(frm)
+                End Sub)
+            Assert.Equal(n + 1, ents.GetCount())
+            Dim p = ents.EntDisPiantaByIndex(n + 1)
+            Assert.Equal(12.0, p.VertexCoords(2).y)
+            ents.UnselectAll() : p.Sel = True
+            ConDialogo(Of CubeOfficeAppCore.frm_GestioneProfilo)("profiloesistente",
+                Sub(frm)
+                    CType(campo(frm, "Tabella", frm.GetType()), DataGridView).Rows(1).Cells(1).Value = "20"
+                    ok(frm)
+                End Sub)
+            Assert.Equal(20.0, p.VertexCoords(2).y)
+            F.Digita("annulla")
+            Assert.Equal(12.0, p.VertexCoords(2).y)
+            ' With no polyline selected it says so and does not open.
+            ents.UnselectAll()
+            Assert.Equal({AppShared.MsgLoader.GetMsg(1677)}, Messaggi(Sub() F.Digita("profiloesistente")))
+            Assert.Empty(Application.OpenForms.OfType(Of CubeOfficeAppCore.frm_GestioneProfilo)())
+        End Sub
+
         ' The language buttons switch the messages, keep the choice in the settings file and say so.
         <Fact>
         Public Sub LanguageButtonSwitchesAndKeepsTheLanguage()

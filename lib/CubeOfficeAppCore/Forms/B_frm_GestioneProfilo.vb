@@ -5,8 +5,9 @@ Namespace CubeOfficeAppCore
 
     ' The profiles as tables of progressive distance and height. DaDove tells where it is opened from:
     ' "NewProfile" (typed by the user and drawn as a polyline on OK), "ExistingProfile" (the selected
-    ' polyline's points, written back on OK) and "MultiProfile" (the names of the profiles just built,
-    ' NomeRadice & n for the ContaAccumuloEnt axes in Accumulaent).
+    ' polyline's points, written back on OK under an undo record of the polyline as it was) and
+    ' "MultiProfile" (the names of the profiles just built, NomeRadice & n for the ContaAccumuloEnt axes
+    ' in Accumulaent).
     Public Class frm_GestioneProfilo
         Inherits B_Dialogo
 
@@ -16,7 +17,7 @@ Namespace CubeOfficeAppCore
         Public NomeRadice As String = ""
 
         Private ReadOnly Tabella As DataGridView = Griglia(300, 300, "Progressiva", "Quota")
-        Private Profilo As Disegno
+        Private Profilo As Disegno, IdxProfilo As Integer
 
         Public Sub New()
             Text = "Gestione profilo"
@@ -27,8 +28,8 @@ Namespace CubeOfficeAppCore
             Dim ents = var_global.getActiveDocument().GetEntDisPianta()
             Select Case DaDove
                 Case "ExistingProfile"
-                    Dim idx = ents.GetFirstSelected(Profilo)
-                    If idx <= 0 OrElse Profilo.Tipo <> EntityTypeEnum.Polilinea Then
+                    IdxProfilo = ents.GetFirstSelected(Profilo)
+                    If IdxProfilo <= 0 OrElse Profilo.Tipo <> EntityTypeEnum.Polilinea Then
                         MessageBox.Show(MsgLoaderImp.GetMsg(1677), MsgLoaderImp.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                         DialogResult = DialogResult.Cancel
                         Return
@@ -74,6 +75,12 @@ Namespace CubeOfficeAppCore
                 var_global.MemUndo.Close()
                 Profilo = ents.AddNewEntityOfType_AutoUID(EntityTypeEnum.Polilinea)
             Else
+                var_global.ReindirFileUndo()
+                var_global.MemUndo.Write(3S)
+                var_global.MemUndo.Write(CShort(ActiveWindowModule.getActiveWindow()))
+                var_global.MemUndo.Write(1)
+                FinestraTaglio.MemorizzaDatiUndoCAD(0, Profilo, IdxProfilo)
+                var_global.MemUndo.Close()
                 x0 = Profilo.VertexCoords(1).x
             End If
             Profilo.SetVertexCount(punti.Count, False)
