@@ -70,6 +70,27 @@ Namespace Forms
             Assert.False(tx.IsDeleted())
         End Sub
 
+        ' Keeping the inside of 0..10: a polyline in and out twice leaves two parts with their heights
+        ' interpolated; a block goes by its first entity, a point outside goes, a circle across stays.
+        <Fact>
+        Public Sub CuttingWindowKeepsTheInsidePartsAndWholeBlocks()
+            Dim ep = Documento().GetEntDisPianta()
+            Dim pl = Entita(ep, CubeDoc.Types.EntityTypeEnum.Polilinea, -10, 2, 20, 2, 20, 8, -10, 8)
+            pl.SetVertexZ(1, 0) : pl.SetVertexZ(2, 30)
+            Dim b1 = Entita(ep, CubeDoc.Types.EntityTypeEnum.Linea, 1, 1, 2, 2), b2 = Entita(ep, CubeDoc.Types.EntityTypeEnum.Linea, 50, 50, 60, 60)
+            b1.NumBlocco = 7 : b2.NumBlocco = 7
+            Dim pt = Entita(ep, CubeDoc.Types.EntityTypeEnum.Punto, 11, 5)
+            Dim c = Entita(ep, CubeDoc.Types.EntityTypeEnum.Cerchio, 9, 5, 3, 0)
+            Dim n = ep.GetCount()
+            FinestraTaglio.Taglia(ep, 0, 0, 10, 10, True)
+            Assert.Equal({0.0, 10}, pl.VertexCoords.Skip(1).Select(Function(p) p.x))
+            Assert.Equal({10.0, 20}, pl.VertexCoords.Skip(1).Select(Function(p) p.z))
+            Assert.Equal({10.0, 0}, ep.EntDisPiantaByIndex(n + 1).VertexCoords.Skip(1).Select(Function(p) p.x))
+            Assert.False(b2.IsDeleted())
+            Assert.True(pt.IsDeleted())
+            Assert.False(c.IsDeleted())
+        End Sub
+
         ' The properties and text dialogs each leave an undo record: undo takes the new text away, then
         ' gives the selected line back its colour.
         <Fact>

@@ -268,6 +268,24 @@ Namespace Jobs
             Assert.Empty(Application.OpenForms.OfType(Of CubeOfficeAppCore.frm_GestioneProfilo)())
         End Sub
 
+        ' The point table (its button's command) takes a typed elevation into the point; annulla puts it back.
+        <Fact>
+        Public Sub PointTableEditsTheElevationWithUndo()
+            Dim p = CubeOfficeAppCore.var_global.getActiveDocument().GetPuntiTopo().AddNewPoint("TC1")
+            p.AddFixedCoords(True, New CubeDoc.Types.co3d(1, 2, 3))
+            F.Digita(AppShared.MsgLoader.GetMsg(2786))
+            Try
+                Dim g = F.Main.mTablePointView.Controls.OfType(Of DataGridView)().Single()
+                g.Rows.Cast(Of DataGridViewRow)().Single(Function(r) CStr(r.Cells(0).Value) = "TC1").Cells(3).Value = "7.25"
+                Assert.Equal(7.25, p.Pos.z)
+                F.Digita("annulla")
+                Assert.Equal(3.0, p.Pos.z)
+            Finally
+                F.Digita(AppShared.MsgLoader.GetMsg(2786))
+            End Try
+            Assert.False(F.Main.mTablePointView.Visible)
+        End Sub
+
         ' The language buttons switch the messages, keep the choice in the settings file and say so.
         <Fact>
         Public Sub LanguageButtonSwitchesAndKeepsTheLanguage()

@@ -4,9 +4,9 @@ Namespace CubeOfficeAppCore
 
     ' The point table, an MDI child of rito created hidden at start: the document's points, read
     ' again each time the window is shown or activated. An edited cell is written back to its point
-    ' as the point properties write it (undo record 31, then a redraw); a name already in use or a
-    ' coordinate that is no number puts the old value back. With AllowClose False a user close is
-    ' reported to the owner (uaeidCloseForm), which hides the window.
+    ' as the point properties write it (undo record 31, field book flagged after a move, then a
+    ' redraw); a name already in use or a coordinate that is no number puts the old value back. With
+    ' AllowClose False a user close is reported to the owner (uaeidCloseForm), which hides the window.
     Public Class frm_Modeless_TabCoord
         Inherits Form
 
@@ -94,6 +94,10 @@ Namespace CubeOfficeAppCore
                     Dim contorno = If(AppReferences.RitoIntf Is Nothing, Nothing, AppReferences.RitoIntf.ElaboraContornoSePuntoCoinvolto(p))
                     p.AddFixedCoords(False, pos)
                     If contorno IsNot Nothing Then CalcDTM.ElaboraContornoForTINOnly(doc.GetContorni().ContornoIndexByContornoRef(contorno))
+                    ' New fixed coordinates: the field book is worked out again, as after the point properties.
+                    doc.GetFieldbook().RecalcSurveys(Nothing)
+                    InOutData.ImportAllGPSSurveysAsTopoPoints(False, True, True, True)
+                    If AppReferences.RitoIntf IsNot Nothing Then AppReferences.RitoIntf.CostruisceLineeLibretto()
                 Case 4
                     p.Descrizione = testo
                     p.UpdateOriginsInfoFollowingPT(testo)
