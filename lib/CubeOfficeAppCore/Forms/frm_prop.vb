@@ -28,7 +28,7 @@ Namespace CubeOfficeAppCore
             Dim ep = doc.GetEntDisPianta()
             var_global.ReindirFileUndo()
             var_global.MemUndo.Write(CShort(37))
-            var_global.MemUndo.Write(CShort(AppWindowIDs.ActiveWindowEnum.wndCAD2D))
+            var_global.MemUndo.Write(CShort(ActiveWindowModule.getActiveWindow()))
             var_global.MemUndo.Seek(4, IO.SeekOrigin.Current)
             Dim registrate = 0
             For i = 1 To ep.GetCount()
