@@ -35,6 +35,101 @@ Namespace Forms
             Assert.True(ep.EntDisPiantaByIndex(2).IsDeleted())
         End Sub
 
+        Private Shared Function Entita(ep As CubeDoc.CubeEntDisPianta, tipo As CubeDoc.Types.EntityTypeEnum, ParamArray xy() As Double) As CubeDoc.Types.Disegno
+            Dim d = ep.AddNewEntityOfType_AutoUID(tipo)
+            d.SetVertexCount(xy.Length \ 2, False)
+            For i = 1 To xy.Length \ 2
+                d.SetVertexCoords(i, xy(2 * i - 2), xy(2 * i - 1), 0)
+            Next
+            Return d
+        End Function
+
+        ' Removing the inside of 0..10: the crossing line keeps both ends as two lines, the closed square
+        ' becomes one open path round its outer corners, the text inside goes; undo takes it all back.
+        <Fact>
+        Public Sub CuttingWindowCutsAtItsEdgeAndUndoTakesTheCutBack()
+            Dim ep = Documento().GetEntDisPianta()
+            Dim l = Entita(ep, CubeDoc.Types.EntityTypeEnum.Linea, -5, 5, 15, 5)
+            Dim q = Entita(ep, CubeDoc.Types.EntityTypeEnum.Polilinea, -5, -5, 5, -5, 5, 5, -5, 5)
+            q.Flags = 1
+            Dim tx = Entita(ep, CubeDoc.Types.EntityTypeEnum.Testo, 5, 5, 1, 0)
+            Dim n = ep.GetCount()
+            FinestraTaglio.Taglia(ep, 0, 0, 10, 10, False)
+            Assert.Equal(n + 1, ep.GetCount())
+            Assert.Equal(0.0, l.VertexCoords(2).x, 9)
+            Assert.Equal({10.0, 15.0}, ep.EntDisPiantaByIndex(n + 1).VertexCoords.Skip(1).Select(Function(p) p.x))
+            Assert.Equal({0.0, -5, -5, 5, 5}, q.VertexCoords.Skip(1).Select(Function(p) p.x))
+            Assert.Equal({5.0, 5, -5, -5, 0}, q.VertexCoords.Skip(1).Select(Function(p) p.y))
+            Assert.Equal(0S, q.Flags)
+            Assert.True(tx.IsDeleted())
+            Call New undo().annulla_azione()
+            Assert.Equal(n, ep.GetCount())
+            Assert.Equal(15.0, l.VertexCoords(2).x)
+            Assert.Equal(4, q.GetVertexCount())
+            Assert.Equal(1S, q.Flags)
+            Assert.False(tx.IsDeleted())
+        End Sub
+
+        ' Keeping the inside of 0..10: a polyline in and out twice leaves two parts with their heights
+        ' interpolated; a block goes by its first entity, a point outside goes, a circle across stays.
+        <Fact>
+        Public Sub CuttingWindowKeepsTheInsidePartsAndWholeBlocks()
+            Dim ep = Documento().GetEntDisPianta()
+            Dim pl = Entita(ep, CubeDoc.Types.EntityTypeEnum.Polilinea, -10, 2, 20, 2, 20, 8, -10, 8)
+            pl.SetVertexZ(1, 0) : pl.SetVertexZ(2, 30)
+            Dim b1 = Entita(ep, CubeDoc.Types.EntityTypeEnum.Linea, 1, 1, 2, 2), b2 = Entita(ep, CubeDoc.Types.EntityTypeEnum.Linea, 50, 50, 60, 60)
+            b1.NumBlocco = 7 : b2.NumBlocco = 7
+            Dim pt = Entita(ep, CubeDoc.Types.EntityTypeEnum.Punto, 11, 5)
+            Dim c = Entita(ep, CubeDoc.Types.EntityTypeEnum.Cerchio, 9, 5, 3, 0)
+            Dim n = ep.GetCount()
+            FinestraTaglio.Taglia(ep, 0, 0, 10, 10, True)
+            Assert.Equal({0.0, 10}, pl.VertexCoords.Skip(1).Select(Function(p) p.x))
+            Assert.Equal({10.0, 20}, pl.VertexCoords.Skip(1).Select(Function(p) p.z))
+            Assert.Equal({10.0, 0}, ep.EntDisPiantaByIndex(n + 1).VertexCoords.Skip(1).Select(Function(p) p.x))
+            Assert.False(b2.IsDeleted())
+            Assert.True(pt.IsDeleted())
+            Assert.False(c.IsDeleted())
+        End Sub
+
+        ' The properties and text dialogs each leave an undo record: undo takes the new text away, then
+        ' gives the selected line back its colour.
+        <Fact>
+        Public Sub PropertiesAndTextDialogsAreUndone()
+            Dim ep = Documento().GetEntDisPianta()
+            Dim l = ep.EntDisPiantaByIndex(1), colore = l.Colore
+            l.Sel = True
+            Dim fp As New frm_prop
+            CType(fp.GetType().GetField("TxtColore", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(fp), TextBox).Text = "5"
+            Conferma(fp)
+            Dim ft As New frm_txt(AppWindowIDs.ActiveWindowEnum.wndCAD2D)
+            CType(ft.GetType().GetField("TxtTesto", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(ft), TextBox).Text = "A"
+            Conferma(ft)
+            Assert.Equal(5, l.Colore)
+            Assert.Equal(3, ep.GetCount())
+            Call New undo().annulla_azione()
+            Assert.Equal(2, ep.GetCount())
+            Call New undo().annulla_azione()
+            Assert.Equal(colore, l.Colore)
+        End Sub
+
+        ' An edited X in the point table moves the point under an undo record; a coordinate that is no
+        ' number changes nothing.
+        <Fact>
+        Public Sub PointTableWritesEditedCellsBackWithUndo()
+            Dim p = Documento().GetPuntiTopo().PointByIndex(1)
+            Using f As New frm_Modeless_TabCoord(Nothing)
+                f.Show()
+                Dim g = f.Controls.OfType(Of DataGridView)().Single()
+                g.Rows(0).Cells(1).Value = "x"
+                Assert.Equal(10.0, p.Pos.x)
+                Assert.Equal(0S, CShort(New undo().LastCodeUndo().code))
+                g.Rows(0).Cells(1).Value = "15.5"
+                Assert.Equal(15.5, p.Pos.x)
+                Call New undo().annulla_azione()
+                Assert.Equal(10.0, p.Pos.x)
+            End Using
+        End Sub
+
         <Fact>
         Public Sub SelectionByFilterSelectsTheMatchingPoints()
             Dim p = Documento().GetPuntiTopo().PointByIndex(1)

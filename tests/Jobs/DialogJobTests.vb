@@ -214,6 +214,78 @@ Namespace Jobs
             Assert.Equal(100.0, CubeOfficeAppCore.var_global.ParamMaxX)
         End Sub
 
+        ' Cutting window (finestrataglio) picked from corner to corner, its inside removed: the line across it
+        ' keeps its two ends as two lines; undo (annulla) puts the whole line back.
+        <Fact>
+        Public Sub FinestraTaglioCutsTheLineAcrossItAndAnnullaRestoresIt()
+            Dim ents = CubeOfficeAppCore.var_global.getActiveDocument().GetEntDisPianta()
+            Dim snap = F.Main.SnapOggetto
+            F.Main.SnapOggetto = False
+            F.Digita("linea", "1995,2005", "2015,2005", "")
+            Dim l = ents.EntDisPiantaByIndex(ents.GetCount()), n = ents.GetCount()
+            ConDialogo(Of CubeOfficeAppCore.FinestraTaglio)(Sub() F.Digita("finestrataglio", "2000,2000", "2010,2010"),
+                Sub(frm)
+                    CType(GetType(CubeOfficeAppCore.FinestraTaglio).GetField("OpInterni", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm), RadioButton).Checked = True
+                    frm.DialogResult = DialogResult.OK
+                End Sub)
+            F.Main.SnapOggetto = snap
+            Assert.Equal(2000.0, l.VertexCoords(2).x, 6)
+            Assert.Equal(2010.0, ents.EntDisPiantaByIndex(n + 1).VertexCoords(1).x, 6)
+            F.Digita("annulla")
+            Assert.Equal(n, ents.GetCount())
+            Assert.Equal(2015.0, l.VertexCoords(2).x, 6)
+        End Sub
+
+        ' nuovoprofilo draws the typed table as a polyline; profiloesistente on it (selected) writes the
+        ' edited height back, and annulla takes that edit back.
+        <Fact>
+        Public Sub ProfiloNuovoThenEsistenteWithUndo()
+            Dim ents = CubeOfficeAppCore.var_global.getActiveDocument().GetEntDisPianta()
+            Dim campo = Function(frm As Form, nome As String, t As Type) t.GetField(nome, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm)
+            Dim ok = Sub(frm As Form) CType(campo(frm, "BtnOK", GetType(CubeOfficeAppCore.B_Dialogo)), Button).PerformClick()
+            Dim n = ents.GetCount()
+            ConDialogo(Of CubeOfficeAppCore.frm_GestioneProfilo)("nuovoprofilo",
+                Sub(frm)
+                    Dim g = CType(campo(frm, "Tabella", frm.GetType()), DataGridView)
+                    g.Rows.Add("0", "10") : g.Rows.Add("5", "12")
+                    ok(frm)
+                End Sub)
+            Assert.Equal(n + 1, ents.GetCount())
+            Dim p = ents.EntDisPiantaByIndex(n + 1)
+            Assert.Equal(12.0, p.VertexCoords(2).y)
+            ents.UnselectAll() : p.Sel = True
+            ConDialogo(Of CubeOfficeAppCore.frm_GestioneProfilo)("profiloesistente",
+                Sub(frm)
+                    CType(campo(frm, "Tabella", frm.GetType()), DataGridView).Rows(1).Cells(1).Value = "20"
+                    ok(frm)
+                End Sub)
+            Assert.Equal(20.0, p.VertexCoords(2).y)
+            F.Digita("annulla")
+            Assert.Equal(12.0, p.VertexCoords(2).y)
+            ' With no polyline selected it says so and does not open.
+            ents.UnselectAll()
+            Assert.Equal({AppShared.MsgLoader.GetMsg(1677)}, Messaggi(Sub() F.Digita("profiloesistente")))
+            Assert.Empty(Application.OpenForms.OfType(Of CubeOfficeAppCore.frm_GestioneProfilo)())
+        End Sub
+
+        ' The point table (its button's command) takes a typed elevation into the point; annulla puts it back.
+        <Fact>
+        Public Sub PointTableEditsTheElevationWithUndo()
+            Dim p = CubeOfficeAppCore.var_global.getActiveDocument().GetPuntiTopo().AddNewPoint("TC1")
+            p.AddFixedCoords(True, New CubeDoc.Types.co3d(1, 2, 3))
+            F.Digita(AppShared.MsgLoader.GetMsg(2786))
+            Try
+                Dim g = F.Main.mTablePointView.Controls.OfType(Of DataGridView)().Single()
+                g.Rows.Cast(Of DataGridViewRow)().Single(Function(r) CStr(r.Cells(0).Value) = "TC1").Cells(3).Value = "7.25"
+                Assert.Equal(7.25, p.Pos.z)
+                F.Digita("annulla")
+                Assert.Equal(3.0, p.Pos.z)
+            Finally
+                F.Digita(AppShared.MsgLoader.GetMsg(2786))
+            End Try
+            Assert.False(F.Main.mTablePointView.Visible)
+        End Sub
+
         ' The language buttons switch the messages, keep the choice in the settings file and say so.
         <Fact>
         Public Sub LanguageButtonSwitchesAndKeepsTheLanguage()
