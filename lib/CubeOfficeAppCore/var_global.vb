@@ -35,6 +35,22 @@ Namespace CubeOfficeAppCore
             MemUndo = New BinaryWriter(File.Create(undo.FileAzione(undo.NumeroAzioni)))
         End Sub
 
+        ' One entity into the open undo record, laid out as rito.MemorizzaDatiUndoCAD writes it (the dialogs
+        ' have no way to rito's).
+        Friend Sub MemorizzaDatiUndoCAD(ByRef kk As Integer, ByVal d As CubeDoc.Types.Disegno, ByVal idx As Integer)
+            Dim w = var_global.MemUndo
+            kk += 1
+            w.Write(idx)
+            w.Write(CShort(d.EntityType))
+            w.Write(d.Colore) : w.Write(d.Flags) : w.Write(d.Layer) : w.Write(d.Num)
+            w.Write(d.NumBlocco) : w.Write(d.Spessore) : w.Write(d.TipoLin)
+            w.Write(If(d.Stri, "")) : w.Write(If(d.StriNomi, ""))
+            w.Write(d.GetVertexCount())
+            For j = 0 To d.GetVertexCount()
+                w.Write(d.get_VertexCoords(j).x) : w.Write(d.get_VertexCoords(j).y) : w.Write(d.get_VertexCoords(j).z)
+            Next
+        End Sub
+
         ' One outline into the open record: its index, then its data. kk counts the outlines written.
         Public Sub MemorizzaDatiUndoContorno(ByRef kk As Integer, ByVal contorno As CubeDoc.Contorno, ByVal idx As Integer)
             kk += 1

@@ -79,7 +79,7 @@ Namespace CubeOfficeAppCore
                 var_global.MemUndo.Write(3S)
                 var_global.MemUndo.Write(CShort(ActiveWindowModule.getActiveWindow()))
                 var_global.MemUndo.Write(1)
-                FinestraTaglio.MemorizzaDatiUndoCAD(0, Profilo, IdxProfilo)
+                var_global.MemorizzaDatiUndoCAD(0, Profilo, IdxProfilo)
                 var_global.MemUndo.Close()
                 x0 = Profilo.VertexCoords(1).x
             End If

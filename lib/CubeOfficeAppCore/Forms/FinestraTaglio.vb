@@ -155,22 +155,6 @@ Public Class FinestraTaglio
         Return New co3d(a.x + (b.x - a.x) * t, a.y + (b.y - a.y) * t, a.z + (b.z - a.z) * t)
     End Function
 
-    ' One entity into the open undo record, laid out as rito.MemorizzaDatiUndoCAD writes it (the dialogs
-    ' here have no way to rito's).
-    Friend Shared Sub MemorizzaDatiUndoCAD(ByRef kk As Integer, ByVal d As Disegno, ByVal idx As Integer)
-        Dim w = var_global.MemUndo
-        kk += 1
-        w.Write(idx)
-        w.Write(CShort(d.EntityType))
-        w.Write(d.Colore) : w.Write(d.Flags) : w.Write(d.Layer) : w.Write(d.Num)
-        w.Write(d.NumBlocco) : w.Write(d.Spessore) : w.Write(d.TipoLin)
-        w.Write(If(d.Stri, "")) : w.Write(If(d.StriNomi, ""))
-        w.Write(d.GetVertexCount())
-        For j = 0 To d.GetVertexCount()
-            w.Write(d.get_VertexCoords(j).x) : w.Write(d.get_VertexCoords(j).y) : w.Write(d.get_VertexCoords(j).z)
-        Next
-    End Sub
-
 End Class
 
 End Namespace

@@ -34,7 +34,7 @@ Namespace CubeOfficeAppCore
             For i = 1 To ep.GetCount()
                 Dim ent = ep.EntDisPiantaByIndex(i)
                 If ent.IsDeleted() OrElse Not ent.Sel Then Continue For
-                FinestraTaglio.MemorizzaDatiUndoCAD(registrate, ent, i)
+                var_global.MemorizzaDatiUndoCAD(registrate, ent, i)
                 If layer > 0 Then ent.Layer = CShort(layer)
                 If TxtColore.Text.Trim() <> "" Then ent.Colore = CInt(Val(TxtColore.Text))
                 If TxtTipoLin.Text.Trim() <> "" Then ent.TipoLin = CInt(Val(TxtTipoLin.Text))
