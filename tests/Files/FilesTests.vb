@@ -49,6 +49,11 @@ Namespace FilesTests
             doc.GetDEMs().Items.Add(New CubeDEM With {.Nome = "dem", .NColonne = 3})
             Dim c = doc.GetContorni().AddNewContorno_AutoUID()
             c.Nome = "101" : c.NumV = 1 : c.vertex = {New co3d, New co3d(5, 6, 0)}
+            Dim xyz = TempFile("xyz")
+            IO.File.WriteAllText(xyz, "1 2 3" & vbLf & "4 5 6")
+            Dim pc As New CubePCLCoreInterop.StxPointCloud
+            Assert.Equal(0, pc.LoadFromFile(xyz, 0))
+            doc.GetPointClouds().AddNewPointCloudPCL("nuvola", xyz, pc)
 
             Dim f = TempFile("thp")
             Dim inP As New CubeProjectSaver.SalvaFileLavoroInParams With {.FileLavoro = f, .ScalaPianta = 500, .DMFont = "Courier", .BufferBitmapPianta = New Bitmap(400, 300)}
@@ -82,6 +87,8 @@ Namespace FilesTests
             Assert.Equal("c:\foto.jpg", doc2.GetEntRaster().EntRasterByIndex(1).FileRaster)
             Assert.Equal(3, doc2.GetDEMs().DEMByIndex(0).NColonne)
             Assert.Equal(6.0, doc2.GetContorni().ContornoByIndex(1).vertex(1).y)
+            Dim pc2 As CubePointCloudBase = doc2.GetPointClouds().PointCloudByIndex_Base0(0)
+            Assert.Equal(Tuple.Create("nuvola", 2, 2), Tuple.Create(pc2.Nome, pc2.GetNumP(), pc2.Layer))
         End Sub
 
         <Fact>

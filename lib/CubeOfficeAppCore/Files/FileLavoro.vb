@@ -124,7 +124,7 @@ Namespace CubeOfficeAppCore
             w.WriteLine(Riga("eob", ""))
         End Sub
 
-        ''' <summary>The document's collections; the point clouds are left out: their data live in the cloud library, not in the document.</summary>
+        ''' <summary>The document's collections; the point clouds are left out: their data live in their files, which [nuvole] names.</summary>
         Private Function CampiDocumento() As IEnumerable(Of FieldInfo)
             Return GetType(CubeBaseDocument).GetFields(BindingFlags.Public Or BindingFlags.Instance).Where(Function(f) Not f.FieldType.IsValueType AndAlso f.Name <> "PointClouds")
         End Function
@@ -142,6 +142,10 @@ Namespace CubeOfficeAppCore
                     If v Is Nothing Then Continue For
                     w.WriteLine("[doc:" & f.Name & "]")
                     ScriviOggetto(w, "@", v)
+                Next
+                w.WriteLine("[nuvole]")
+                For Each c As CubePointCloudBase In doc.PointClouds.Items
+                    w.WriteLine(Riga(c.Nome, c.FileName, c.Layer))
                 Next
             End Using
         End Sub
@@ -208,6 +212,18 @@ Namespace CubeOfficeAppCore
                 Next
                 letto = True
             Next
+            Dim nuvole As List(Of String) = Nothing
+            If soloCampi Is Nothing AndAlso sezioni.TryGetValue("[nuvole]", nuvole) Then
+                ' Each cloud is loaded again from its file; one whose file is gone or unreadable is left out.
+                doc.PointClouds.DeleteAllPointCloudsAfterIndex(-1)
+                For Each l In nuvole
+                    Dim c = l.Split(Chr(1))
+                    Dim pc As New CubePCLCoreInterop.StxPointCloud
+                    If c.Length < 3 OrElse Not IO.File.Exists(c(1)) OrElse pc.LoadFromFile(c(1), 0) <> 0 Then Continue For
+                    doc.PointClouds.AddNewPointCloudPCL(c(0), c(1), pc)
+                    CType(doc.PointClouds.Items.Last(), CubePointCloudBase).Layer = CInt(LeggiNum(c(2)))
+                Next
+            End If
             Ricollega(doc)
             Return letto
         End Function
