@@ -54,6 +54,17 @@ Namespace Jobs
             Assert.Equal(10.0, l.VertexCoords(2).x, 6)
             Assert.Equal(5.0, l.VertexCoords(2).y, 6)
         End Sub
+
+        ' Registered commands prompt with a catalogue text, not the "#id" of a missing one.
+        <Fact>
+        Public Sub RegisteredCommandsPromptWithCatalogueTexts()
+            For Each c In {"cancella", "arrotcurve", "demin"}
+                F.Digita(c)
+                Assert.Equal(c, F.Main.CmdIS.VarCmdP)
+                Assert.DoesNotMatch("#\d", F.Main.LblIstruz.Text)
+                Rito_ResettaComandi.ResettaComandi()
+            Next
+        End Sub
     End Class
 
 End Namespace

@@ -203,6 +203,25 @@ Namespace Jobs
             v3.btnOrbita3D.Checked = False
             Assert.NotEqual(0.0, r.AngOriz)
         End Sub
+        ' The plan's right-click menu: the item captioned "cancel selection" clears it, the other one inverts it.
+        <Fact>
+        Public Sub ContextMenuCancelSelectionClearsIt()
+            F.Digita("linea", "400,424", "410,424", "")
+            F.Digita("linea", "400,420", "410,420", "")
+            Dim ents = Doc.GetEntDisPianta(), l = ents.EntDisPiantaByIndex(ents.GetCount())
+            F.Main.ResetSelezione()
+            l.Sel = True
+            F.Main.TastoDestroMouse(New MouseEventArgs(MouseButtons.Right, 1, 10, 10, 0))
+            F.Main.PopMenuSelez.Close()
+            Dim voci = F.Main.PopMenuSelez.Items.OfType(Of ToolStripMenuItem)()
+            voci.First(Function(v) {"Annulla selezione", "Cancel selection", "Cancelar seleção"}.Contains(v.Text)).PerformClick()
+            Assert.False(l.Sel)
+            Assert.Equal(0, ents.CountSelected())
+            voci.First(Function(v) {"Inverti selezione", "Invert selection", "Inverter seleção"}.Contains(v.Text)).PerformClick()
+            Assert.True(l.Sel)
+            F.Main.ResetSelezione()
+        End Sub
+
     End Class
 
 End Namespace
