@@ -1,0 +1,169 @@
+Imports Xunit
+Imports CubeOffice
+Imports CubeOfficeAppCore
+Imports CubeDoc.Types
+
+Namespace Jobs
+
+    ' Jobs of the 3D models, raster and land-registry tabs, started from their ribbon buttons on a new job:
+    ' DTM of an outline and its contour lines, polyline/contour/B-spline conversions, raster edits,
+    ' vertex and direction points.
+    <Collection("rito"), Trait("Category", "Rito")>
+    Public Class ModelRasterJobTests
+        Private ReadOnly F As RitoFixture
+        Private ReadOnly Avvisi As New List(Of String)
+        Private Shared ReadOnly IC As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
+
+        Public Sub New(f As RitoFixture)
+            Me.F = f
+            ' a new job asks whether to set the predefined reference system: no
+            Dim t As New Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList().ForEach(Sub(x) x.DialogResult = DialogResult.No)
+            t.Start()
+            F.Main.NuovoLavoroSub(True)
+            t.Dispose()
+            Rito_ResettaComandi.ResettaComandi()
+            F.Main.SnapOggetto = False
+            F.Digita("zoomfi", "-5,-15", "75,25")
+        End Sub
+
+        Private Shared ReadOnly Property Doc As CubeDoc.CubeDocument
+            Get
+                Return var_global.getActiveDocument()
+            End Get
+        End Property
+
+        ' Presses the button, then types the lines; message boxes are answered with risposta (their texts go
+        ' to Avvisi), other dialogs are handed to dialogo.
+        Private Sub Esegui(b As RibbonItem, risposta As DialogResult, dialogo As Action(Of Form), ParamArray righe() As String)
+            Dim t As New Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub()
+                                   For Each fm In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList()
+                                       Dim c = fm.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                                       If c IsNot Nothing Then
+                                           Avvisi.Add(CStr(c.GetValue(fm)))
+                                           fm.DialogResult = risposta
+                                       ElseIf dialogo IsNot Nothing Then
+                                           dialogo(fm)
+                                       End If
+                                   Next
+                               End Sub
+            t.Start()
+            Try
+                GetType(RibbonItem).GetMethod("Premi", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(b, {True})
+                F.Digita(righe)
+            Finally
+                t.Dispose()
+            End Try
+        End Sub
+
+        Private Function Polilinea(chiusa As Boolean, ParamArray punti() As String) As Disegno
+            F.Digita("polilinea")
+            F.Digita(punti)
+            F.Digita(If(chiusa, "c", "f"))
+            Rito_ResettaComandi.ResettaComandi()
+            Dim ents = Doc.GetEntDisPianta()
+            Return ents.EntDisPiantaByIndex(ents.GetCount())
+        End Function
+
+        Private Function Conta(tipo As EntityTypeEnum) As Integer
+            Dim ents = Doc.GetEntDisPianta()
+            Return Enumerable.Range(1, ents.GetCount()).Count(Function(i) ents.EntDisPiantaByIndex(i).Tipo = tipo)
+        End Function
+
+        <Fact>
+        Public Sub DtmOfAClosedOutlineThenItsContourLines()
+            Dim rnd As New Random(3)
+            For i = 1 To 12
+                Dim p = Doc.GetPuntiTopo().AddNewPoint("D" & i)
+                F.Main.ValoriDefaultPuntiTopo(p)
+                p.Layer = Doc.GetActiveLayerIndex()
+                p.AddFixedCoords(False, 1 + rnd.NextDouble() * 18, 1 + rnd.NextDouble() * 18, 100 + rnd.NextDouble() * 10)
+            Next
+            Polilinea(False, "30,0", "40,5")
+            Polilinea(True, "0,0,100", "20,0,102", "20,20,104", "0,20,103")
+            ' an open polyline is refused as outline; the closed one gives 2n - 2 - h faces (16 points, 4 on the hull)
+            Esegui(F.Main.RibbonButtonElabDTM, DialogResult.OK, Nothing, "35,2.5", "10,0")
+            Assert.Equal({MsgLoaderImp.GetMsg(1868)}, Avvisi)
+            Assert.Equal(26, Conta(EntityTypeEnum.FACCE3D))
+            Rito_ResettaComandi.ResettaComandi()
+            ' contour lines every metre, flat, the main ones (every 5) thicker; cancelled, none
+            Dim n = Doc.GetEntDisPianta().GetCount()
+            Esegui(F.Main.RibbonButtonCurveLivello, DialogResult.OK, Sub(fm) fm.DialogResult = DialogResult.Cancel)
+            Assert.Equal(n, Doc.GetEntDisPianta().GetCount())
+            Esegui(F.Main.RibbonButtonCurveLivello, DialogResult.OK, Sub(fm) fm.AcceptButton.PerformClick())
+            Dim curve = Enumerable.Range(n + 1, Doc.GetEntDisPianta().GetCount() - n).Select(Function(i) Doc.GetEntDisPianta().EntDisPiantaByIndex(i)).ToList()
+            Dim zMax = Enumerable.Range(1, 12).Max(Function(i) Doc.GetPuntiTopo().PointByIndex(i).Pos.z)
+            Assert.Equal(Enumerable.Range(101, CInt(Math.Floor(zMax)) - 100).Select(Function(z) CDbl(z)), curve.Select(Function(c) c.VertexCoords(1).z).Distinct().OrderBy(Function(z) z))
+            Assert.All(curve, Sub(c) Assert.All(Enumerable.Range(1, c.Num), Sub(j) Assert.Equal(c.VertexCoords(1).z, c.VertexCoords(j).z, 6)))
+            Assert.True(curve.First(Function(c) c.VertexCoords(1).z = 105).Spessore > curve.First(Function(c) c.VertexCoords(1).z = 104).Spessore)
+        End Sub
+
+        ' Polyline -> contour line (rounding asked with its own prompt and set on OK) -> polyline -> B-spline.
+        <Fact>
+        Public Sub PolylineBecomesContourLineAndBackThenBSpline()
+            Dim pl = Polilinea(False, "30,0", "40,5", "50,0")
+            Esegui(F.Main.RibbonButtonPoliCurve, DialogResult.OK, Nothing, "35,2.5", MsgLoaderImp.GetMsg(601))
+            Assert.Equal(EntityTypeEnum.CurveGrafica, pl.Tipo)
+            Rito_ResettaComandi.ResettaComandi()
+            Esegui(F.Main.RibbonButtonArrotondamentoCurve, DialogResult.OK, Nothing)
+            Assert.Equal(MsgLoaderImp.GetMsg(1295), F.Main.LblIstruz.Text)
+            Esegui(F.Main.RibbonButtonArrotondamentoCurve, DialogResult.OK,
+                   Sub(fm)
+                       Const NP = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+                       CType(GetType(frm_RegCurve).GetField("txtValore", NP).GetValue(fm), TextBox).Text = "0.8"
+                       CType(GetType(B_Dialogo).GetField("BtnOK", NP).GetValue(fm), Button).PerformClick()
+                   End Sub, "35,2.5", MsgLoaderImp.GetMsg(601))
+            Assert.Equal(0.8, pl.VertexCoords(0).x, 6)
+            Rito_ResettaComandi.ResettaComandi()
+            Esegui(F.Main.RibbonButtonCurvePoli, DialogResult.OK, Nothing, "35,2.5", MsgLoaderImp.GetMsg(601))
+            Assert.Equal(EntityTypeEnum.PolilineaGrafica, pl.Tipo)
+            Rito_ResettaComandi.ResettaComandi()
+            Esegui(F.Main.RibbonButtonCurveSpline, DialogResult.OK, Nothing, "35,2.5", MsgLoaderImp.GetMsg(601))
+            Assert.True(pl.Num > 3)
+            Assert.Equal(30.0, pl.VertexCoords(1).x, 6)
+            Assert.Equal(50.0, pl.VertexCoords(pl.Num).x, 6)
+            Assert.Empty(Avvisi)
+        End Sub
+
+        ' Move, rotate (100 gon about its corner), resize to 50 % and delete a 100 x 50 px raster at scale 0.1.
+        <Fact>
+        Public Sub RasterMovedRotatedResizedAndDeleted()
+            Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "jmodras.png")
+            Using b As New Bitmap(100, 50) : b.Save(file, Imaging.ImageFormat.Png) : End Using
+            Dim img = Doc.GetEntRaster().AddNewEntRaster()
+            img.FileRaster = file : img.Bmp = New Bitmap(file) : img.Layer = Doc.GetActiveLayerIndex()
+            img.Origine = New co3d(60, 0, 0) : img.FattScalaX = 0.1 : img.FattScalaY = 0.1
+            Esegui(F.Main.RibbonButtonRasMove, DialogResult.OK, Nothing, "65,2.5", "0,0", "1,1")
+            Assert.Equal({61.0, 1.0}, {img.Origine.x, img.Origine.y})
+            Rito_ResettaComandi.ResettaComandi()
+            Esegui(F.Main.RibbonButtonRasRotate, DialogResult.OK, Nothing, "66,3.5", "61,1", "100")
+            Assert.Equal(100, img.Bmp.Height)
+            Assert.Equal({61.0, -9.0}, {img.Origine.x, img.Origine.y})
+            Rito_ResettaComandi.ResettaComandi()
+            Esegui(F.Main.RibbonButtonRasRidim, DialogResult.OK, Nothing, "64,-4", "50")
+            Assert.Equal(50, img.Bmp.Height)
+            Assert.Equal(0.2, img.FattScalaX, 6)
+            Rito_ResettaComandi.ResettaComandi()
+            Esegui(F.Main.RibbonButtonRasterCanc, DialogResult.Yes, Nothing, "64,-4")
+            Assert.Equal(0, CInt(img.Layer))
+        End Sub
+
+        ' A point made vertex point can't be made direction point; the cancel command clears it.
+        <Fact>
+        Public Sub VertexPointRefusesDirectionUntilCleared()
+            Dim p = Doc.GetPuntiTopo().AddNewPoint("V1")
+            F.Main.ValoriDefaultPuntiTopo(p)
+            p.Layer = Doc.GetActiveLayerIndex()
+            p.AddFixedCoords(False, 5, 5, 0)
+            Esegui(F.Main.RibbonButtonNuovoPV, DialogResult.OK, Nothing, "5,5")
+            Assert.True(p.IsPregeoVertexPt)
+            Rito_ResettaComandi.ResettaComandi()
+            Esegui(F.Main.RibbonButtonNuovoPD, DialogResult.OK, Nothing, "5,5")
+            Assert.Equal({MsgLoaderImp.GetMsg(1903)}, Avvisi)
+            Rito_ResettaComandi.ResettaComandi()
+            Esegui(F.Main.RibbonButtonCancPVPD, DialogResult.OK, Nothing, "5,5")
+            Assert.False(p.IsPregeoVertexPt Or p.IsPregeoDirectionPt())
+        End Sub
+    End Class
+End Namespace
