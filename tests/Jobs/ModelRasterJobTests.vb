@@ -51,7 +51,15 @@ Namespace Jobs
             t.Start()
             Try
                 GetType(RibbonItem).GetMethod("Premi", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(b, {True})
-                F.Digita(righe)
+                For Each r In righe
+                    ' "clic x,y" also puts the mouse there, for the commands that pick where it was clicked
+                    If r.StartsWith("clic ") Then
+                        r = r.Substring(5)
+                        Dim c = r.Split(","c), v = F.Main.mCAD2DWindow.R2S2D
+                        F.Main.ScrClick = New Point(CInt(v.RealToScreenX(Val(c(0)))), CInt(v.RealToScreenY(Val(c(1)))))
+                    End If
+                    F.Digita(r)
+                Next
             Finally
                 t.Dispose()
             End Try
@@ -97,6 +105,20 @@ Namespace Jobs
             Assert.Equal(Enumerable.Range(101, CInt(Math.Floor(zMax)) - 100).Select(Function(z) CDbl(z)), curve.Select(Function(c) c.VertexCoords(1).z).Distinct().OrderBy(Function(z) z))
             Assert.All(curve, Sub(c) Assert.All(Enumerable.Range(1, c.Num), Sub(j) Assert.Equal(c.VertexCoords(1).z, c.VertexCoords(j).z, 6)))
             Assert.True(curve.First(Function(c) c.VertexCoords(1).z = 105).Spessore > curve.First(Function(c) c.VertexCoords(1).z = 104).Spessore)
+            ' multiple profiles of two lines whose ends lie off the model: each drawn and named, on the active layer
+            Polilinea(False, "-5,10", "25,12")
+            Polilinea(False, "10,-5", "12,25")
+            n = Doc.GetEntDisPianta().GetCount()
+            Esegui(F.Main.RibbonButtonMultiProfili, DialogResult.OK,
+                   Sub(fm) CType(GetType(B_Dialogo).GetField("BtnOK", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(fm), Button).PerformClick(),
+                   "clic -3,10.1333", "clic 10.1333,-3", MsgLoaderImp.GetMsg(601))
+            Dim nuove = Enumerable.Range(n + 1, Doc.GetEntDisPianta().GetCount() - n).Select(Function(i) Doc.GetEntDisPianta().EntDisPiantaByIndex(i)).ToList()
+            Assert.Equal({"1", "2"}, nuove.Where(Function(e) e.Tipo = EntityTypeEnum.Testo).Select(Function(e) e.Stri.Substring(e.Stri.Length - 1)))
+            Assert.Equal(2, Enumerable.Count(nuove, Function(e) e.Tipo = EntityTypeEnum.Polilinea AndAlso e.Num > 2))
+            Assert.All(nuove, Sub(e) Assert.Equal(Doc.GetActiveLayerIndex(), CInt(e.Layer)))
+            Assert.Equal({MsgLoaderImp.GetMsg(1868)}, Avvisi)
+            Rito_ResettaComandi.ResettaComandi()
+            F.Main.ResetSelezione()
         End Sub
 
         ' Polyline -> contour line (rounding asked with its own prompt and set on OK) -> polyline -> B-spline.

@@ -5,7 +5,8 @@ Namespace CubeOfficeAppCore
 
     ''' <summary>
     ''' Ground profiles along a line or polyline over the visible 3D faces. The profile is drawn in the plan
-    ''' below the drawing, on the chosen layer: x = progressive distance, y = height, with its base line;
+    ''' below the drawing, on the active layer (the callers' "layer" is the picked segment): x = progressive
+    ''' distance, y = height, with its base line;
     ''' the profiles of a multiple run are stacked one under the other and named.
     ''' </summary>
     Public Class CalcProfilo
@@ -18,11 +19,11 @@ Namespace CubeOfficeAppCore
             err = Not Disegna(ents, idx, layer, chiuso, True, 1, "")
         End Sub
 
-        ''' <summary>Profile number n (named radice and n) of the entity idx; tutti puts a point at every crossing
-        ''' of a face side, otherwise only at the entity's vertices.</summary>
+        ''' <summary>Profile number n (named radice and n) of the entity idx, at its vertices and every crossing of a
+        ''' face side, as the single profile; tutti (the caller's "model and drawing entities") adds nothing here.</summary>
         Public Shared Sub FormazioneProfiloMultiplo(ByVal n As Integer, ByVal radice As String, ByVal ents As CubeEntDisPianta, ByVal layer As Integer,
                                                     ByRef err As Boolean, ByVal idx As Integer, ByVal tutti As Boolean)
-            If Not Disegna(ents, idx, layer, False, tutti, n, radice & n) Then err = True
+            If Not Disegna(ents, idx, layer, False, True, n, radice & n) Then err = True
         End Sub
 
         Private Shared Function Disegna(ents As CubeEntDisPianta, idx As Integer, layer As Integer, chiuso As Boolean, tutti As Boolean, n As Integer, nome As String) As Boolean
@@ -64,7 +65,6 @@ Namespace CubeOfficeAppCore
             base.VertexCoords(1) = New co3d(x0, y0, 0)
             base.VertexCoords(2) = New co3d(x0 + punti(punti.Count - 1).x, y0, 0)
             For Each d In {linea, base}
-                d.Layer = CShort(layer)
                 d.Colore = var_global.ImpostDis(1)
                 d.TipoLin = var_global.ImpostDis(2)
                 d.Spessore = var_global.ImpostDis(3)
@@ -72,7 +72,6 @@ Namespace CubeOfficeAppCore
             If nome <> "" Then
                 Dim t = ents.AddNewEntityOfType_AutoUID(EntityTypeEnum.Testo)
                 t.SetVertexCount(2, False)
-                t.Layer = CShort(layer)
                 t.StriNomi = "Arial"
                 t.Stri = nome
                 t.VertexCoords(1) = New co3d(x0, y0 - 3, 0)
