@@ -121,6 +121,34 @@ Namespace Jobs
             F.Main.ResetSelezione()
         End Sub
 
+        ' A breakline (named, then its points picked) stays as face sides; no face is left inside an exclusion outline.
+        <Fact>
+        Public Sub BreaklineAndExclusionOutlinesShapeTheDtm()
+            Dim xy = {(2, 2), (18, 2), (10, 10), (4, 14), (16, 15), (9, 18), (12, 5), (8, 6), (7, 9), (13, 12)}
+            For i = 0 To xy.Length - 1
+                Dim p = Doc.GetPuntiTopo().AddNewPoint("Q" & i)
+                F.Main.ValoriDefaultPuntiTopo(p)
+                p.Layer = Doc.GetActiveLayerIndex()
+                p.AddFixedCoords(False, xy(i).Item1, xy(i).Item2, 100 + i)
+            Next
+            Dim clic = Function(i As Integer) "clic " & xy(i).Item1 & "," & xy(i).Item2
+            Polilinea(True, "0,0,100", "20,0,100", "20,20,100", "0,20,100")
+            Esegui(F.Main.RibbonButtonDTMVinc1, DialogResult.OK, Nothing, "V1", clic(3), clic(2), clic(1), "f")
+            Rito_ResettaComandi.ResettaComandi()
+            Esegui(F.Main.RibbonButtonDTMEscl1, DialogResult.OK, Nothing, "E1", clic(6), clic(7), clic(8), clic(6), "f")
+            Rito_ResettaComandi.ResettaComandi()
+            Assert.Equal({"v1", "e1"}, Enumerable.Range(1, Doc.GetContorni().GetCount()).Select(Function(i) Doc.GetContorni().ContornoByIndex(i).Nome))
+            Esegui(F.Main.RibbonButtonElabDTM, DialogResult.OK, Nothing, "10,0")
+            Dim facce = Enumerable.Range(1, Doc.GetEntDisPianta().GetCount()).Select(Function(i) Doc.GetEntDisPianta().EntDisPiantaByIndex(i)).Where(Function(e) e.Tipo = EntityTypeEnum.FACCE3D).ToList()
+            Assert.NotEmpty(facce)
+            Dim lato = Function(a As Integer, b As Integer) facce.Any(Function(f) Enumerable.Range(1, 3).Count(Function(j) (f.VertexCoords(j).x = xy(a).Item1 AndAlso f.VertexCoords(j).y = xy(a).Item2) OrElse (f.VertexCoords(j).x = xy(b).Item1 AndAlso f.VertexCoords(j).y = xy(b).Item2)) = 2)
+            Assert.True(lato(3, 2) AndAlso lato(2, 1))
+            Dim buco = {New co2d(), New co2d(12, 5), New co2d(8, 6), New co2d(7, 9)}
+            Assert.DoesNotContain(facce, Function(f) CubeDoc.CubeGeomUtils.PtoInside(buco, 3, (f.VertexCoords(1).x + f.VertexCoords(2).x + f.VertexCoords(3).x) / 3,
+                                                                                 (f.VertexCoords(1).y + f.VertexCoords(2).y + f.VertexCoords(3).y) / 3, 0, False) = CubeDoc.CubeGeomUtils.OUTTEST.INSIDE)
+            Assert.Empty(Avvisi)
+        End Sub
+
         ' Polyline -> contour line (rounding asked with its own prompt and set on OK) -> polyline -> B-spline.
         <Fact>
         Public Sub PolylineBecomesContourLineAndBackThenBSpline()

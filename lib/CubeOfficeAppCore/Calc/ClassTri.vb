@@ -4,7 +4,8 @@ Namespace CubeOfficeAppCore
     ''' Delaunay triangulation of points inside an outline, with break lines kept as triangle sides.
     ''' Arrays are 1-based (slot 0 unused). pq lists indexes into X/Y/Z: first the outline ring
     ''' (nContorno entries), then the closed runs (lengths in lungChiuse(1..)), then the open runs
-    ''' (lengths in lungAperte(1..)). Face n of the result uses Tin slots 3n-2, 3n-1, 3n.
+    ''' (lengths in lungAperte(1..)). The closed runs (exclusion outlines, closed polylines inside) are
+    ''' holes: no face is kept inside them. Face n of the result uses Tin slots 3n-2, 3n-1, 3n.
     ''' </summary>
     Public Class ClassTri
 
@@ -55,9 +56,14 @@ Namespace CubeOfficeAppCore
                 lati.Add({unico(pq(k)), unico(pq(If(k = nContorno, 1, k + 1)))})
             Next
             Dim pos = nContorno + 1
+            Dim buchi As New List(Of CubeDoc.Types.co2d())
             For Each lunghezze In {lungChiuse, lungAperte}
                 If lunghezze Is Nothing Then Continue For
                 For r = 1 To lunghezze.GetUpperBound(0)
+                    If lunghezze Is lungChiuse AndAlso lunghezze(r) >= 3 AndAlso pos + lunghezze(r) - 1 <= pq.GetUpperBound(0) Then
+                        Dim da = pos
+                        buchi.Add({New CubeDoc.Types.co2d()}.Concat(Enumerable.Range(da, lunghezze(r)).Select(Function(k) New CubeDoc.Types.co2d(X(pq(k)), Y(pq(k))))).ToArray())
+                    End If
                     For k = pos To pos + lunghezze(r) - 2
                         If k + 1 <= pq.GetUpperBound(0) AndAlso pq(k) > 0 AndAlso pq(k + 1) > 0 Then lati.Add({unico(pq(k)), unico(pq(k + 1))})
                     Next
@@ -76,7 +82,8 @@ Namespace CubeOfficeAppCore
                 anello(k) = New CubeDoc.Types.co2d(X(pq(k)), Y(pq(k)))
             Next
             Dim tenuti = tri.Where(Function(t) t.All(Function(v) v > 0) AndAlso
-                CubeDoc.CubeGeomUtils.PtoInside(anello, nContorno, (X(t(0)) + X(t(1)) + X(t(2))) / 3, (Y(t(0)) + Y(t(1)) + Y(t(2))) / 3, 0, False) = CubeDoc.CubeGeomUtils.OUTTEST.INSIDE).ToList()
+                CubeDoc.CubeGeomUtils.PtoInside(anello, nContorno, (X(t(0)) + X(t(1)) + X(t(2))) / 3, (Y(t(0)) + Y(t(1)) + Y(t(2))) / 3, 0, False) = CubeDoc.CubeGeomUtils.OUTTEST.INSIDE AndAlso
+                Not buchi.Any(Function(b) CubeDoc.CubeGeomUtils.PtoInside(b, b.Length - 1, (X(t(0)) + X(t(1)) + X(t(2))) / 3, (Y(t(0)) + Y(t(1)) + Y(t(2))) / 3, 0, False) = CubeDoc.CubeGeomUtils.OUTTEST.INSIDE)).ToList()
             ReDim TinX(3 * tenuti.Count) : ReDim TinY(3 * tenuti.Count) : ReDim TinZ(3 * tenuti.Count)
             For f = 1 To tenuti.Count
                 For v = 0 To 2
