@@ -149,6 +149,23 @@ Namespace Jobs
             Assert.Empty(Avvisi)
         End Sub
 
+        ' Two flat DTMs 2 m apart on two layers, overlapping 10 x 20 m: 400 m3 above, over 200 m2.
+        <Fact>
+        Public Sub VolumeBetweenTheDtmsOfTwoLayers()
+            Polilinea(True, "0,0,100", "20,0,100", "20,20,100", "0,20,100")
+            Esegui(F.Main.RibbonButtonElabDTM, DialogResult.OK, Nothing, "5,0")
+            Rito_ResettaComandi.ResettaComandi()
+            Dim lay = Doc.GetLayers()
+            If Not lay.LayerExists("jvol") Then lay.AddNewLayer("jvol")
+            lay.SetActiveLayerIndex(lay.LayerIndexByName("jvol"))
+            Polilinea(True, "10,0,102", "30,0,102", "30,20,102", "10,20,102")
+            Esegui(F.Main.RibbonButtonElabDTM, DialogResult.OK, Nothing, "25,0")
+            Rito_ResettaComandi.ResettaComandi()
+            lay.SetActiveLayerIndex(1)
+            Esegui(F.Main.RibbonCalcoloVolumi, DialogResult.OK, Sub(fm) fm.AcceptButton.PerformClick())
+            Assert.Equal({MsgLoaderImp.GetMsg(1676) & " 400.000 / 0.000" & vbCrLf & MsgLoaderImp.GetMsg(647) & " 200.000"}, Avvisi)
+        End Sub
+
         ' Polyline -> contour line (rounding asked with its own prompt and set on OK) -> polyline -> B-spline.
         <Fact>
         Public Sub PolylineBecomesContourLineAndBackThenBSpline()

@@ -281,7 +281,7 @@ Namespace CubeDoc.Types
         [SOLIDO] = Leader
         [SymbolAnnotation] = Leader
         [imageBimEntType] = 100
-        [ModelloGrafica] = 101
+        [ModelloGrafica] = FACCE3D
         [NuvolaEntType] = 102
         [profiloNADirectX] = 103
         [CTRIANG] = FACCE3D
