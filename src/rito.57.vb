@@ -617,7 +617,7 @@ Partial Public Class rito
                     ' GDI+ keeps a file locked while a Bitmap made from it is alive. Loading from
                     ' a copy in the temp folder leaves the user's file free. The path length is
                     ' prefixed to the name, so "C:\a\map.tif" (12 characters) becomes "12map.tif".
-                    StrNewSfondo = mStrTempFolder & StrSfondo.Length.ToString.Trim & StrSfondo.Substring(StrSfondo.LastIndexOf("\") + 1)
+                    StrNewSfondo = mStrTempFolder & StrSfondo.Length.ToString.Trim & System.IO.Path.GetFileName(StrSfondo)
                     System.IO.File.Copy(StrSfondo, StrNewSfondo, True)
 
                     tempRaster.Bmp = New Bitmap(StrNewSfondo, True)

@@ -181,7 +181,7 @@ Partial Public Class rito
                             rImage.Bmp.Dispose()
                             '
                             ' cancella file temp
-                            Dim tempFile As String = mStrTempFolder & rImage.FileRaster.Length.ToString.Trim & rImage.FileRaster.Substring(rImage.FileRaster.LastIndexOf("\") + 1)
+                            Dim tempFile As String = mStrTempFolder & rImage.FileRaster.Length.ToString.Trim & System.IO.Path.GetFileName(rImage.FileRaster)
                             If FileUtils.FileReady(tempFile, True) Then
                                 System.IO.File.Delete(tempFile)
                             End If

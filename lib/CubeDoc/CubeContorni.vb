@@ -141,6 +141,8 @@ Namespace CubeDoc
     Public Class CubeEntRaster
         Inherits CubeList(Of RasterImage)
 
+        Friend Doc As CubeBaseDocument
+
         Protected Overrides ReadOnly Property Base1 As Boolean
             Get
                 Return True
@@ -151,8 +153,10 @@ Namespace CubeDoc
             Return ItemAt(i)
         End Function
 
+        ''' <summary>A new image on the active layer, as a new entity (layer 0 is a deleted image).</summary>
         Public Function AddNewEntRaster() As RasterImage
             Dim r As New RasterImage
+            If Doc IsNot Nothing Then r.Layer = Doc.GetActiveLayerIndex()
             Items.Add(r)
             Return r
         End Function

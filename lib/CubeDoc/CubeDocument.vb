@@ -30,6 +30,7 @@ Namespace CubeDoc
             Fieldbook.Doc = Me
             Contorni.Doc = Me
             PointClouds.Doc = Me
+            EntRaster.Doc = Me
         End Sub
 
         Public Function GetLayers() As CubeLayers

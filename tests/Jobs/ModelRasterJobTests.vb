@@ -193,13 +193,29 @@ Namespace Jobs
             Assert.Empty(Avvisi)
         End Sub
 
-        ' Move, rotate (100 gon about its corner), resize to 50 % and delete a 100 x 50 px raster at scale 0.1.
+        ' Import, then move, rotate (100 gon about its corner), resize to 50 % and delete a 100 x 50 px raster at scale 0.1.
         <Fact>
-        Public Sub RasterMovedRotatedResizedAndDeleted()
+        Public Sub RasterImportedMovedRotatedResizedAndDeleted()
             Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "jmodras.png")
             Using b As New Bitmap(100, 50) : b.Save(file, Imaging.ImageFormat.Png) : End Using
-            Dim img = Doc.GetEntRaster().AddNewEntRaster()
-            img.FileRaster = file : img.Bmp = New Bitmap(file) : img.Layer = Doc.GetActiveLayerIndex()
+            IO.File.Delete(IO.Path.ChangeExtension(file, "tfw"))
+            ' imported through the file dialog (Mono's: its file-name box and Open button), at the origin of the world file it writes
+            Esegui(F.Main.RibbonButtonRasOpen, DialogResult.OK,
+                   Sub(fm)
+                       Dim tutti As New List(Of Control)
+                       Dim giu As Action(Of Control) = Nothing
+                       giu = Sub(c)
+                                 tutti.Add(c)
+                                 c.Controls.Cast(Of Control)().ToList().ForEach(giu)
+                             End Sub
+                       giu(fm)
+                       tutti.OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.Text = "").Text = file
+                       tutti.OfType(Of Button)().First(Function(c) c.Text = "Open").PerformClick()
+                   End Sub)
+            Assert.Empty(Avvisi)
+            Dim img = Doc.GetEntRaster().EntRasterByIndex(Doc.GetEntRaster().GetCount())
+            Assert.Equal({file, "100", "0", "-50"}, {img.FileRaster, CStr(img.Bmp.Width), CStr(img.Origine.x), CStr(img.Origine.y)})
+            Rito_ResettaComandi.ResettaComandi()
             img.Origine = New co3d(60, 0, 0) : img.FattScalaX = 0.1 : img.FattScalaY = 0.1
             Esegui(F.Main.RibbonButtonRasMove, DialogResult.OK, Nothing, "65,2.5", "0,0", "1,1")
             Assert.Equal({61.0, 1.0}, {img.Origine.x, img.Origine.y})
