@@ -65,6 +65,19 @@ Namespace Jobs
             End Try
         End Sub
 
+        ' Opens file in the open-file dialog (Mono's: its file-name box and Open button).
+        Private Shared Sub Apri(fm As Form, file As String)
+            Dim tutti As New List(Of Control)
+            Dim giu As Action(Of Control) = Nothing
+            giu = Sub(c)
+                      tutti.Add(c)
+                      c.Controls.Cast(Of Control)().ToList().ForEach(giu)
+                  End Sub
+            giu(fm)
+            tutti.OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.Text = "").Text = file
+            tutti.OfType(Of Button)().First(Function(c) c.Text = "Open").PerformClick()
+        End Sub
+
         Private Function Polilinea(chiusa As Boolean, ParamArray punti() As String) As Disegno
             F.Digita("polilinea")
             F.Digita(punti)
@@ -199,19 +212,8 @@ Namespace Jobs
             Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "jmodras.png")
             Using b As New Bitmap(100, 50) : b.Save(file, Imaging.ImageFormat.Png) : End Using
             IO.File.Delete(IO.Path.ChangeExtension(file, "tfw"))
-            ' imported through the file dialog (Mono's: its file-name box and Open button), at the origin of the world file it writes
-            Esegui(F.Main.RibbonButtonRasOpen, DialogResult.OK,
-                   Sub(fm)
-                       Dim tutti As New List(Of Control)
-                       Dim giu As Action(Of Control) = Nothing
-                       giu = Sub(c)
-                                 tutti.Add(c)
-                                 c.Controls.Cast(Of Control)().ToList().ForEach(giu)
-                             End Sub
-                       giu(fm)
-                       tutti.OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.Text = "").Text = file
-                       tutti.OfType(Of Button)().First(Function(c) c.Text = "Open").PerformClick()
-                   End Sub)
+            ' imported through the file dialog, at the origin of the world file it writes
+            Esegui(F.Main.RibbonButtonRasOpen, DialogResult.OK, Sub(fm) Apri(fm, file))
             Assert.Empty(Avvisi)
             Dim img = Doc.GetEntRaster().EntRasterByIndex(Doc.GetEntRaster().GetCount())
             Assert.Equal({file, "100", "0", "-50"}, {img.FileRaster, CStr(img.Bmp.Width), CStr(img.Origine.x), CStr(img.Origine.y)})
@@ -232,13 +234,19 @@ Namespace Jobs
             Assert.Equal(0, CInt(img.Layer))
         End Sub
 
-        ' A point made vertex point can't be made direction point; the cancel command clears it.
+        ' A map extract (one parcel, two fiducial points) imported; a point made vertex point can't be made
+        ' direction point; the cancel command clears it.
         <Fact>
-        Public Sub VertexPointRefusesDirectionUntilCleared()
-            Dim p = Doc.GetPuntiTopo().AddNewPoint("V1")
-            F.Main.ValoriDefaultPuntiTopo(p)
-            p.Layer = Doc.GetActiveLayerIndex()
-            p.AddFixedCoords(False, 5, 5, 0)
+        Public Sub MapExtractImportedAndVertexPointRefusesDirectionUntilCleared()
+            Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "jmod.emp")
+            IO.File.WriteAllLines(file, {"MAPPA", "F1", "2000", "BORDO", "123", "2", "0", "5", "5", "5", "5", "0", "4", "0", "0", "10", "0", "10", "10", "0", "10",
+                                         "FIDUCIALE", "7", "1", "5", "5", "5", "5", "FIDUCIALE", "8", "1", "8", "2", "8", "2", "EOF"})
+            Esegui(F.Main.RibbonButtonImpEDM, DialogResult.OK, Sub(fm) Apri(fm, file))
+            Assert.Empty(Avvisi)
+            Assert.Equal("123", Doc.GetContorni().ContornoByIndex(1).Nome)
+            Dim p = Doc.GetPuntiTopo().PointByName("PF7")
+            Assert.Equal(5.0, p.Pos.x)
+            Rito_ResettaComandi.ResettaComandi()
             Esegui(F.Main.RibbonButtonNuovoPV, DialogResult.OK, Nothing, "5,5")
             Assert.True(p.IsPregeoVertexPt)
             Rito_ResettaComandi.ResettaComandi()
