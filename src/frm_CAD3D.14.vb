@@ -114,11 +114,11 @@ proxvertice:
 proxPoliline1:
                         If Intersez Then
                             ' Crossing is tested only on the closed triangle of vertices 1, 2 and
-                            ' 3. k wraps from 4 back to 1 so that the 3-1 edge is included. The
-                            ' window test above still uses all Num vertices.
-                            For i = 1 To 3
+                            ' 3 (of 1 and 2 for a two-vertex polyline). k wraps back to 1 so that the
+                            ' closing edge is included. The window test above still uses all Num vertices.
+                            For i = 1 To Math.Min(3, ent.Num)
                                 k = i + 1
-                                If k = 4 Then
+                                If k = Math.Min(3, ent.Num) + 1 Then
                                     k = 1
                                 End If
                                 P1.x = From3Dto2DX(R2S3D.DistPtoVis, sinAO, sinAV, cosAO, cosAV, ent.VertexCoords(i).x - R2S3D.OrigineVista3D.x, ent.VertexCoords(i).y - R2S3D.OrigineVista3D.y, ent.VertexCoords(i).z - R2S3D.OrigineVista3D.z)

@@ -179,6 +179,27 @@ Namespace Jobs
             Assert.Equal({MsgLoaderImp.GetMsg(1676) & " 400.000 / 0.000" & vbCrLf & MsgLoaderImp.GetMsg(647) & " 200.000"}, Avvisi)
         End Sub
 
+        ' A crossing window in the 3D view selects the two-vertex polyline it crosses, and not one it misses.
+        <Fact>
+        Public Sub CrossingWindowIn3DSelectsATwoVertexPolyline()
+            Dim lontana = Polilinea(False, "-50,-50", "-40,-45")
+            Dim pl = Polilinea(False, "-5,10", "25,12")
+            Dim v3 = F.Main.mCAD3DWindow
+            If v3.Visible Then v3.Activate() Else F.Digita("vista3d")
+            Application.DoEvents()
+            Dim r = v3.R2S3D, o = r.OrigineVista3D
+            Dim s1 = Math.Sin(r.AngOriz * Math.PI / 200), c1 = Math.Cos(r.AngOriz * Math.PI / 200)
+            Dim s2 = Math.Sin(r.AngVert * Math.PI / 200), c2 = Math.Cos(r.AngVert * Math.PI / 200)
+            Dim mx = frm_CAD3D.From3Dto2DX(r.DistPtoVis, s1, s2, c1, c2, 10 - o.x, 11 - o.y, -o.z)
+            Dim my = frm_CAD3D.From3Dto2DY(r.DistPtoVis, s1, s2, c1, c2, 10 - o.x, 11 - o.y, -o.z)
+            CmdExternalData.P1Click = New co3d(mx - 1, my - 1, 0)
+            CmdExternalData.P2Click = New co3d(mx + 1, my + 1, 0)
+            v3.SelezioneConFinestra3D(Doc.GetEntDisPianta(), True)
+            Assert.Equal({True, False}, {pl.Sel, lontana.Sel})
+            F.Main.ResetSelezione()
+            F.Main.mCAD2DWindow.Activate()
+        End Sub
+
         ' Polyline -> contour line (rounding asked with its own prompt and set on OK) -> polyline -> B-spline.
         <Fact>
         Public Sub PolylineBecomesContourLineAndBackThenBSpline()
