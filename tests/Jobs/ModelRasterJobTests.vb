@@ -179,6 +179,30 @@ Namespace Jobs
             Assert.Equal({MsgLoaderImp.GetMsg(1676) & " 400.000 / 0.000" & vbCrLf & MsgLoaderImp.GetMsg(647) & " 200.000"}, Avvisi)
         End Sub
 
+        ' Two faces of a convex quad swap their common side for the other diagonal.
+        <Fact>
+        Public Sub InvertFacesSwapsTheDiagonalOfTwoFaces()
+            Dim p = Doc.GetPuntiTopo().AddNewPoint("C1")
+            F.Main.ValoriDefaultPuntiTopo(p)
+            p.Layer = Doc.GetActiveLayerIndex()
+            p.AddFixedCoords(False, 8, 12, 105)
+            Dim lay = Doc.GetLayers()
+            If Not lay.LayerExists("jbordo") Then lay.AddNewLayer("jbordo")
+            lay.SetActiveLayerIndex(lay.LayerIndexByName("jbordo"))
+            Polilinea(True, "0,0,100", "20,0,100", "20,20,100", "0,20,100")
+            lay.SetActiveLayerIndex(1)
+            Esegui(F.Main.RibbonButtonElabDTM, DialogResult.OK, Nothing, "5,0")
+            Rito_ResettaComandi.ResettaComandi()
+            lay.LayerByIndex(lay.LayerIndexByName("jbordo")).Visibile = False
+            Esegui(F.Main.RibbonButtonDTMInvert, DialogResult.OK, Nothing, "10,0.3", "19.7,10")
+            Dim facce = Enumerable.Range(1, Doc.GetEntDisPianta().GetCount()).Select(Function(i) Doc.GetEntDisPianta().EntDisPiantaByIndex(i)).Where(Function(e) e.Tipo = EntityTypeEnum.FACCE3D).ToList()
+            Assert.Equal(4, facce.Count)
+            Dim vertici = Function(f As Disegno) String.Join(" ", Enumerable.Range(1, 3).Select(Function(j) f.VertexCoords(j).x & "," & f.VertexCoords(j).y).OrderBy(Function(v) v))
+            Assert.Contains("0,0 20,0 20,20", facce.Select(vertici))
+            Assert.Contains("0,0 20,20 8,12", facce.Select(vertici))
+            Assert.Empty(Avvisi)
+        End Sub
+
         ' A crossing window in the 3D view selects the two-vertex polyline it crosses, and not one it misses.
         <Fact>
         Public Sub CrossingWindowIn3DSelectsATwoVertexPolyline()
