@@ -251,7 +251,7 @@ Namespace Jobs
             Assert.Empty(Avvisi)
         End Sub
 
-        ' Import, then move, rotate (100 gon about its corner), resize to 50 % and delete a 100 x 50 px raster at scale 0.1.
+        ' Import, then move, rotate (100 gon about its corner), resize to 50 %, join and delete a 100 x 50 px raster at scale 0.1.
         <Fact>
         Public Sub RasterImportedMovedRotatedResizedAndDeleted()
             Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "jmodras.png")
@@ -274,6 +274,13 @@ Namespace Jobs
             Esegui(F.Main.RibbonButtonRasRidim, DialogResult.OK, Nothing, "64,-4", "50")
             Assert.Equal(50, img.Bmp.Height)
             Assert.Equal(0.2, img.FattScalaX, 6)
+            Rito_ResettaComandi.ResettaComandi()
+            ' joined with a second image beside it: one image over both, the second deleted
+            Dim img2 = Doc.GetEntRaster().AddNewEntRaster()
+            img2.FileRaster = file : img2.Bmp = New Bitmap(25, 50)
+            img2.Origine = New co3d(67, -9, 0) : img2.FattScalaX = 0.2 : img2.FattScalaY = 0.2
+            Esegui(F.Main.RibbonButtonUnisci, DialogResult.OK, Nothing, "64,-4", "68,-4")
+            Assert.Equal({55, 0}, {img.Bmp.Width, CInt(img2.Layer)})
             Rito_ResettaComandi.ResettaComandi()
             Esegui(F.Main.RibbonButtonRasterCanc, DialogResult.Yes, Nothing, "64,-4")
             Assert.Equal(0, CInt(img.Layer))
