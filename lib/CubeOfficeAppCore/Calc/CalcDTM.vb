@@ -80,7 +80,7 @@ Namespace CubeOfficeAppCore
         ''' <summary>A TIN of the closed outline idx and of the visible survey points inside it, as 3D faces.</summary>
         Public Shared Sub TriangolaPuntiInContorno(ByVal idx As Integer, ByVal barra As ToolStripProgressBar)
             If Not ContornoChiuso(idx) Then
-                MessageBox.Show(MsgLoaderImp.GetMsg(1687), MsgLoaderImp.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                MessageBox.Show(MsgLoaderImp.GetMsg(1868), MsgLoaderImp.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Return
             End If
             ElaboraContorno(idx)
@@ -93,7 +93,7 @@ Namespace CubeOfficeAppCore
             var_global.MemUndo.Close()
             CancellaTIN(c)
             If CreaTIN(c, barra) = 0 Then
-                MessageBox.Show(MsgLoaderImp.GetMsg(1868), MsgLoaderImp.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                MessageBox.Show(MsgLoaderImp.GetMsg(1687), MsgLoaderImp.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
             End If
             If AppReferences.RitoIntf IsNot Nothing Then AppReferences.RitoIntf.DoRigeneraGrafica(False)
         End Sub
