@@ -298,6 +298,11 @@ Namespace Jobs
             Assert.Equal("123", Doc.GetContorni().ContornoByIndex(1).Nome)
             Dim p = Doc.GetPuntiTopo().PointByName("PF7")
             Assert.Equal(5.0, p.Pos.x)
+            ' its parcel (the ring not back on its first vertex; the import zoomed on it) is refused as a DTM outline
+            F.Digita("zoomfi", "-5,-15", "75,25")
+            Esegui(F.Main.RibbonButtonElabDTM, DialogResult.OK, Nothing, "10,5")
+            Assert.Equal({MsgLoaderImp.GetMsg(1868)}, Avvisi)
+            Avvisi.Clear()
             Rito_ResettaComandi.ResettaComandi()
             Esegui(F.Main.RibbonButtonNuovoPV, DialogResult.OK, Nothing, "5,5")
             Assert.True(p.IsPregeoVertexPt)
