@@ -179,7 +179,7 @@ Partial Public Class rito
                     ' name; for example "C:\img\a.tif" (12 characters) becomes temp folder &
                     ' "12a.tif". Any code that creates these copies must build the name the same
                     ' way.
-                    myfile = mStrTempFolder & mImageRaster.FileRaster.Length.ToString.Trim & mImageRaster.FileRaster.Substring(mImageRaster.FileRaster.LastIndexOf("\") + 1)
+                    myfile = mStrTempFolder & mImageRaster.FileRaster.Length.ToString.Trim & System.IO.Path.GetFileName(mImageRaster.FileRaster)
                     If FileReady(myfile, True) Then System.IO.File.Delete(myfile)
                 End If          '**** Agg 1.3.02
             Next
