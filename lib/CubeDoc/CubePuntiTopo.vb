@@ -30,7 +30,7 @@ Namespace CubeDoc
         GPS_BaseStation = GpsStation
         GpsRoverPosition = 21
         FROMGPS_SURVEY = GpsRoverPosition
-        GPS_Station_coordinates_from_DirectPoint = 22
+        GPS_Station_coordinates_from_DirectPoint = GpsStation
         GPS_GroundMovingBase = 23
         GPSTrasfManualRover = 24
         SorgCoordImportatePregeo = 30

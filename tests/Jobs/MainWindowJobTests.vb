@@ -161,6 +161,35 @@ Namespace Jobs
             Assert.Equal(MsgLoaderImp.GetMsg(1221), F.Main.LblIstruz.Text)
         End Sub
 
+        ' Geodetic elements list the GPS base of an imported survey (looked up as a station) and its rovers.
+        <Fact>
+        Public Sub GeodeticElementsListTheImportedGpsBaseAndRover()
+            Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "jrito_geo.cba")
+            IO.File.WriteAllLines(file, {"CUBEA;4.2", "B;JGB;45.0;9.0;120;1.5;500000;4983000;70", "R;JGR;45.0001;9.0001;121;2;500008;4983011;71"})
+            CubeAImporter_v4_2.ImportaCubeA(file)
+            Dim righe As New List(Of String)
+            Using Guida(Of frm_ElementiGeodesia)(Sub(fo)
+                                                     For i = 0 To fo.DataGridViewGeografiche.Rows.Count - 1
+                                                         righe.Add(fo.DataGridViewGeografiche.Rows(i).Cells(1).Value & " " & fo.DataGridViewGeografiche.Rows(i).Cells(4).Value)
+                                                     Next
+                                                     fo.Close()
+                                                 End Sub)
+                Premi(F.Main.RibbonButtonGeo)
+            End Using
+            Assert.Contains("JGB 120.000", righe)
+            Assert.Contains("JGR 121.000", righe)
+        End Sub
+
+        ' The erase button's first prompt comes from the catalogue.
+        <Fact>
+        Public Sub EraseButtonAsksForTheEntitiesToDelete()
+            Premi(F.Main.RibbonButtonCanc)
+            Dim prompt = F.Main.LblIstruz.Text
+            Rito_ResettaComandi.ResettaComandi()
+            Assert.Equal(MsgLoaderImp.GetMsg(1149), prompt)
+            Assert.False(prompt.StartsWith("#"), prompt)
+        End Sub
+
         ' Fills the first open dialog of type T with fai, which also closes it.
         Private Shared Function Guida(Of T As Form)(fai As Action(Of T)) As Timer
             Dim tm As New Timer With {.Interval = 300}
