@@ -138,8 +138,8 @@ Namespace CubeDoc
             NonTrasf = nessuna
             Non_Georif = nessuna
             NoGPS = 20
-            GPS = 1
-            Assoluto_WGS84 = GPS
+            GPS = nessuna
+            Assoluto_WGS84 = 1
             GPS_3_param = 2
             CORRECTION_FROM_BASE_STATION = 3
             BaseGPS = CORRECTION_FROM_BASE_STATION

@@ -103,7 +103,7 @@ Namespace Jobs
                 End Sub)
         End Sub
 
-        ' From the field book (2032): the one GPS survey's total-station measures are computed again
+        ' From the field book (2032): the chosen book's total-station measures are computed again
         ' from its station, a job point, and their points put in the job; the survey itself is kept.
         <Fact>
         Public Sub FromFieldbookFormsTheBookAndItsPoints()
@@ -116,8 +116,19 @@ Namespace Jobs
             m.LOcalcolo = 100 : m.LVcalcolo = 100 : m.DTcalcolo = 10
             Dim libretti = fb.GetSurveyCount()
             Dim ok = Sub(frm As Form) CType(GetType(CubeOfficeAppCore.B_Dialogo).GetField("BtnOK", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm), Button).PerformClick()
+            ' With other books of the same type in the job (the other tests' GPS surveys), this one is chosen.
+            Dim sceglie As New Timer With {.Interval = 100}
+            AddHandler sceglie.Tick, Sub()
+                                         Dim s = Application.OpenForms.OfType(Of CubeOfficeAppCore.frm_selezionaLibretto)().FirstOrDefault()
+                                         If s Is Nothing OrElse Not s.Visible Then Return
+                                         sceglie.Stop()
+                                         s.ListBoxLibretti.SelectedIndex = s.ListBoxLibretti.Items.Count - 1
+                                         ok(s)
+                                     End Sub
+            sceglie.Start()
             Dim testi = Messaggi(Sub() ConDialogo(Of CubeOfficeAppCore.frm_TabellaPuntiComuni)(
                 Sub() ConDialogo(Of CubeOfficeAppCore.frm_leggeFileLibretto)(AppShared.MsgLoader.GetMsg(2032), ok), ok))
+            sceglie.Dispose()
             Assert.Empty(testi)
             Assert.Equal(libretti, fb.GetSurveyCount())
             Dim pts = d.GetPuntiTopo()

@@ -180,6 +180,27 @@ Namespace Jobs
             Assert.Contains("JGR 121.000", righe)
         End Sub
 
+        ' A total-station book (of the type the book import gives) is drawn by the book schema and opened
+        ' again by the job's book button.
+        <Fact>
+        Public Sub TotalStationBookDrawsItsSchemaAndOpensFromTheJob()
+            Dim d = var_global.getActiveDocument()
+            Dim sur = d.GetFieldbook().AddNewSurvey("jtps")
+            sur.TipoTrasfGPS = CubeDoc.CubeSurvey.TipoTrasfGPSEnum.nessuna
+            d.GetPuntiTopo().AddNewPoint("JS1").AddFixedCoords(True, New CubeDoc.Types.co3d(0, 0, 0))
+            d.GetPuntiTopo().AddNewPoint("JM1").AddFixedCoords(True, New CubeDoc.Types.co3d(10, 0, 0))
+            sur.AddNewTPStation("JS1").AddNewTPSMeasure("JM1")
+            F.Main.CostruisceLineeLibretto()
+            Assert.Contains(F.Main.mSchemaLibretto.LineeSchemaLibrettoTPS, Function(l) l.Punto1 = "JS1" AndAlso l.Punto2 = "JM1")
+            Letti.Clear()
+            frm_selezionaLibretto.lastSelectedSurveyName = ""
+            Using r = Rispondi(DialogResult.OK), g = Guida(Of frm_leggeFileLibretto)(Sub(fo) fo.DialogResult = DialogResult.Cancel)
+                Premi(F.Main.RibbonButtonVedilibretto)
+            End Using
+            Assert.Empty(Letti)
+            Assert.Equal("jtps", frm_selezionaLibretto.lastSelectedSurveyName)
+        End Sub
+
         ' The erase button's first prompt comes from the catalogue.
         <Fact>
         Public Sub EraseButtonAsksForTheEntitiesToDelete()
