@@ -2157,7 +2157,7 @@ Partial Public Class frm_CAD2D
                         End If
                     End If
                 Case CubeOfficeAppCore.ClsCmd.GetCmdName(1306), CubeOfficeAppCore.ClsCmd.GetCmdName(1307), CubeOfficeAppCore.ClsCmd.GetCmdName(1308), CubeOfficeAppCore.ClsCmd.GetCmdName(1309), _
-                         CubeOfficeAppCore.ClsCmd.GetCmdName(1310), CubeOfficeAppCore.ClsCmd.GetCmdName(1345), CubeOfficeAppCore.ClsCmd.GetCmdName(1346), CubeOfficeAppCore.ClsCmd.GetCmdName(1347), CubeOfficeAppCore.ClsCmd.GetCmdName(348), CubeOfficeAppCore.ClsCmd.GetCmdName(1349)  'Elementi da disegnare GPS e TOP
+                         CubeOfficeAppCore.ClsCmd.GetCmdName(1310), CubeOfficeAppCore.ClsCmd.GetCmdName(1345), CubeOfficeAppCore.ClsCmd.GetCmdName(1346), CubeOfficeAppCore.ClsCmd.GetCmdName(1347), CubeOfficeAppCore.ClsCmd.GetCmdName(1348), CubeOfficeAppCore.ClsCmd.GetCmdName(1349)  'Elementi da disegnare GPS e TOP
                     '----------------------------------------------------------------------------------------------------------
                     If rito.CmdIS.VarCmdS > 1 Then
                         For mipunty = 1 To rito.NumVC
