@@ -186,8 +186,20 @@ Namespace Forms
         End Sub
 
         <Fact>
-        Public Sub PregeoRowsEndEachFieldWithABar()
-            Assert.Equal("2|P 1|123.4568|1.500|", frmExpPregeo.RigaPregeo(2, "P|1", Tuple.Create(123.45678, 4), Tuple.Create(1.5, 3)))
+        Public Sub PregeoBookHasTheStationsMeasuresBasesAndBaselines()
+            Dim fb = Documento().GetFieldbook()
+            Dim m = fb.AddNewSurvey("tps").AddNewTPStation("S|1").AddNewTPSMeasure("P1")
+            m.LOmedia = 123.45678 : m.DTmedia = 10 : m.HpPunto = 1.5
+            Dim b = fb.AddNewSurvey("gps").AddNewGPSStation("B")
+            b.ECEFAtGround = New CubeDoc.Types.co3d(4000000, 600000, 4500000)
+            Dim r = b.AddNewGPSBaseline("R")
+            r.ECEFAtGround = New CubeDoc.Types.co3d(4000010, 599990, 4500001.5) : r.GpsErr = New CubeDoc.Types.co3d(0.01, 0.02, 0.03) : r.PDOP = 2
+            Dim file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".dat")
+            Dim f As New frmExpPregeo With {.NumTopo = 1, .indTopo = {1}, .NumGPS = 1, .indGPS = {2}}
+            f.Controls.OfType(Of TableLayoutPanel)().First().Controls.OfType(Of TextBox)().First().Text = file
+            Conferma(f)
+            Assert.Equal({"1|S 1|0.000||", "2|P1|123.4568|0.0000|10.000|1.500||", "1|B|4000000.000,600000.000,4500000.000|0.000|",
+                          "2|R|10.000,-10.000,1.500|0.000100000,0.000400000,0.000900000,0.000000000,0.000000000,0.000000000|PDOP=2|0.000||"}, IO.File.ReadAllLines(file))
         End Sub
 
         <Fact>

@@ -4,8 +4,10 @@ Namespace CubeOfficeAppCore
 
     ' Export of the chosen surveys as a PREGEO measurement book: for each total-station survey in
     ' indTopo, a row 1 per station (name, instrument height) and a row 2 per measure (point,
-    ' horizontal and vertical angle, slope distance, target height, description). The GPS surveys
-    ' in indGPS are not written: the user is told so.
+    ' horizontal and vertical angle, slope distance, target height, description); for each GPS
+    ' survey in indGPS, a row 1 per base (name, geocentric X,Y,Z at ground, height 0) and a row 2 per
+    ' baseline (point, its dX,dY,dZ from the base, the variances of its errors with no covariances,
+    ' PDOP, height 0, description).
     Public Class frmExpPregeo
         Inherits Form
 
@@ -61,13 +63,29 @@ Namespace CubeOfficeAppCore
                             Next
                         Next
                     Next
+                    Dim terna = Function(x As Double, y As Double, z As Double) String.Join(",", {x, y, z}.Select(Function(v) v.ToString("F3", CultureInfo.InvariantCulture)))
+                    For i = 0 To NumGPS - 1
+                        Dim s = fb.SurveyByIndex(indGPS(i))
+                        For j = 1 To s.GetGPSStationCount()
+                            Dim st = s.GPSStationByIndex(j)
+                            If st.Deleted Then Continue For
+                            Dim b = st.ECEFAtGround
+                            w.WriteLine(RigaPregeo(1, st.name, terna(b.x, b.y, b.z), n(0, 3)))
+                            For Each bl In st.Baselines
+                                If bl.Deleted Then Continue For
+                                Dim r = bl.ECEFAtGround, er = bl.GpsErr
+                                w.WriteLine(RigaPregeo(2, bl.name, terna(r.x - b.x, r.y - b.y, r.z - b.z),
+                                                       String.Join(",", {er.x * er.x, er.y * er.y, er.z * er.z, 0.0, 0.0, 0.0}.Select(Function(v) v.ToString("F9", CultureInfo.InvariantCulture))),
+                                                       "PDOP=" & Math.Round(bl.PDOP), n(0, 3), bl.info))
+                            Next
+                        Next
+                    Next
                 End Using
             Catch ex As Exception
                 MessageBox.Show(ex.Message, Text, MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 e.Cancel = True
                 Return
             End Try
-            If NumGPS > 0 Then MessageBox.Show("I rilievi GPS non sono stati esportati.", Text, MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Sub
 
     End Class
