@@ -83,10 +83,10 @@ Namespace CubeOfficeAppCore
                 .Antenna = g.antennaHeight, .Griglia = g.gridCoordsAtGround, .HasGrid = True}
         End Function
 
-        ''' <summary>Degrees as dd.mmssss (RW5 latitude and longitude).</summary>
+        ''' <summary>Degrees as dd.mmssss (RW5 latitude and longitude), from the seconds rounded to the millionth.</summary>
         Friend Function ToDMS(gradi As Double) As String
-            Dim a = Math.Abs(gradi)
-            Dim d = Math.Floor(a), m = Math.Floor((a - d) * 60), s = ((a - d) * 60 - m) * 60
+            Dim a = Math.Round(Math.Abs(gradi) * 3600, 6)
+            Dim d = Math.Floor(a / 3600), m = Math.Floor((a - d * 3600) / 60), s = a - d * 3600 - m * 60
             Return If(gradi < 0, "-", "") & (d + m / 100 + s / 10000).ToString("0.0000000000", Inv)
         End Function
 

@@ -1,0 +1,82 @@
+Imports Xunit
+Imports CubeOffice
+Imports CubeOfficeAppCore
+
+Namespace Jobs
+
+    ' The file jobs typed on the command line, driven through their file dialogs with real files.
+    <Collection("rito"), Trait("Category", "Rito")>
+    Public Class FileJobTests
+        Private ReadOnly F As RitoFixture
+
+        Public Sub New(f As RitoFixture)
+            Me.F = f
+        End Sub
+
+        Private Shared ReadOnly Property Doc As CubeDoc.CubeDocument
+            Get
+                Return var_global.getActiveDocument()
+            End Get
+        End Property
+
+        ' Answers the next dialogs in turn as a user would: a file dialog with the path typed in its name box,
+        ' a message box with the button reading the answer.
+        Private Shared Sub Rispondi(ParamArray risposte() As String)
+            Dim coda As New Queue(Of String)(risposte)
+            Dim t As New Timer With {.Interval = 100}
+            AddHandler t.Tick,
+                Sub()
+                    Dim fm = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(x) x.Modal)
+                    If fm Is Nothing Then Return
+                    Dim nome = fm.Controls.OfType(Of ComboBox)().FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
+                    Dim b = fm.Controls.OfType(Of Button)().FirstOrDefault(Function(x) (nome Is Nothing AndAlso x.Text.Replace("&", "") = coda.Peek()) OrElse (nome IsNot Nothing AndAlso (x.Text = "Open" OrElse x.Text = "Save")))
+                    If b Is Nothing Then Return
+                    If nome IsNot Nothing Then nome.Text = coda.Peek()
+                    coda.Dequeue()
+                    If coda.Count = 0 Then t.Dispose()
+                    fm.BeginInvoke(New Action(Sub() b.PerformClick()))
+                End Sub
+            t.Start()
+        End Sub
+
+        <Fact>
+        Public Sub SalvanomeThenApriBringsBackTheSavedJob()
+            Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "fjt.thp")
+            IO.File.Delete(file)
+            F.Digita("linea", "0,0", "10,5", "")
+            Dim ne = Doc.GetEntDisPianta().GetCount(), np = Doc.GetPuntiTopo().GetCount(), nl = Doc.GetLayers().GetCount(), ns = Doc.Fieldbook.GetSurveyCount
+            Rispondi(IO.Path.ChangeExtension(file, Nothing))
+            F.Digita("salvanome")
+            Assert.Equal(file, var_global.FileThpAperto)
+            ' A line drawn after saving is gone once the saved job is opened again (not saving it first).
+            F.Digita("linea", "0,0", "20,5", "")
+            Rispondi("No", file)
+            F.Digita("apri")
+            Assert.Equal(ne, Doc.GetEntDisPianta().GetCount())
+            Assert.Equal(np, Doc.GetPuntiTopo().GetCount())
+            Assert.Equal(nl, Doc.GetLayers().GetCount())
+            Assert.Equal(ns, Doc.Fieldbook.GetSurveyCount)
+            Assert.True(var_global.Salvato)
+        End Sub
+
+        <Fact>
+        Public Sub Rw5outWritesWholeMinutesAsTheyCameAndRw5inReadsThemBack()
+            Dim fin = IO.Path.Combine(IO.Path.GetTempPath(), "fjt.rw5"), fout = IO.Path.Combine(IO.Path.GetTempPath(), "fjto.rw5")
+            IO.File.Delete(fout)
+            IO.File.WriteAllLines(fin, {"BP,PNFJB,LA45.3000000000,LN9.1000000000,EL100.0,AG1.5,--base", "--GS,PNFJB,N 5000000.0,E 500000.0,EL 100,--base"})
+            Rispondi(fin)
+            F.Digita("rw5in")
+            Rispondi(fout)
+            F.Digita("rw5out")
+            ' 45 degrees 30 minutes, not 45 29' 60".
+            Assert.Contains("BP,PNFJB,LA45.3000000000,LN9.1000000000,", IO.File.ReadAllText(fout))
+            Rispondi(fout)
+            F.Digita("rw5in")
+            Dim st = Doc.Fieldbook.Surveys.Last().GPSStations.First(Function(g) g.name = "FJB")
+            Dim geo As CubeDoc.Types.co3g
+            st.GetGeogDegAtGround(geo)
+            Assert.Equal(45.5, geo.Lat, 9)
+            Assert.Equal(500000.0, st.gridCoordsAtGround.x, 3)
+        End Sub
+    End Class
+End Namespace
