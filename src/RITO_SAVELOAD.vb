@@ -686,11 +686,11 @@ EsisteSezione:
                                             If hasGPSSource Then
 
                                                 Dim gpsUid As Int64 = Epuntop.GetCoordSourceUID(cSourceSearchIdx)
-                                                ' Only a GPSTrasfManualRover source is looked up as
-                                                ' a station. Any other GPS source UID is looked up
-                                                ' as a baseline, and the station and ground
-                                                ' coordinates come from that baseline.
-                                                isGPS = (Epuntop.GetCoordSourceType(cSourceSearchIdx) = PointCoordSourceType.GPSTrasfManualRover)
+                                                ' A GPSTrasfManualRover or base station source is
+                                                ' looked up as a station. Any other GPS source UID
+                                                ' is looked up as a baseline, and the station and
+                                                ' ground coordinates come from that baseline.
+                                                isGPS = (Epuntop.GetCoordSourceType(cSourceSearchIdx) = PointCoordSourceType.GPSTrasfManualRover OrElse Epuntop.GetCoordSourceType(cSourceSearchIdx) = PointCoordSourceType.GPS_BaseStation)
 
                                                 If Not isGPS Then
 

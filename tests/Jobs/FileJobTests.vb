@@ -29,7 +29,7 @@ Namespace Jobs
                     Dim fm = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(x) x.Modal)
                     If fm Is Nothing Then Return
                     Dim nome = fm.Controls.OfType(Of ComboBox)().FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
-                    Dim b = fm.Controls.OfType(Of Button)().FirstOrDefault(Function(x) (nome Is Nothing AndAlso x.Text.Replace("&", "") = coda.Peek()) OrElse (nome IsNot Nothing AndAlso (x.Text = "Open" OrElse x.Text = "Save")))
+                    Dim b = Bottoni(fm).FirstOrDefault(Function(x) (nome Is Nothing AndAlso x.Text.Replace("&", "") = coda.Peek()) OrElse (nome IsNot Nothing AndAlso (x.Text = "Open" OrElse x.Text = "Save")))
                     If b Is Nothing Then Return
                     If nome IsNot Nothing Then nome.Text = coda.Peek()
                     coda.Dequeue()
@@ -38,6 +38,10 @@ Namespace Jobs
                 End Sub
             t.Start()
         End Sub
+
+        Private Shared Function Bottoni(c As Control) As IEnumerable(Of Button)
+            Return c.Controls.OfType(Of Button)().Concat(c.Controls.Cast(Of Control)().SelectMany(Function(x) Bottoni(x)))
+        End Function
 
         <Fact>
         Public Sub SalvanomeThenApriBringsBackTheSavedJob()
@@ -77,6 +81,36 @@ Namespace Jobs
             st.GetGeogDegAtGround(geo)
             Assert.Equal(45.5, geo.Lat, 9)
             Assert.Equal(500000.0, st.gridCoordsAtGround.x, 3)
+        End Sub
+
+        <Fact>
+        Public Sub AsciioutWritesAGpsBasePointAndStampaStartsFromThePlanView()
+            Dim fin = IO.Path.Combine(IO.Path.GetTempPath(), "fjta.rw5"), fout = IO.Path.Combine(IO.Path.GetTempPath(), "fjta.txt")
+            IO.File.Delete(fout)
+            IO.File.WriteAllLines(fin, {"BP,PNFJA,LA45.3000000000,LN9.1000000000,EL100.0,AG1.5,--base", "--GS,PNFJA,N 5000000.0,E 500000.0,EL 100,--base"})
+            Rispondi(fin)
+            F.Digita("rw5in")
+            Doc.GetPuntiTopo().PointByName("FJA").Sel = True
+            Rispondi("OK", fout, "OK")
+            F.Digita("asciiout")
+            Assert.Contains("FJA,500000.000,5000000.000,100.000,base", IO.File.ReadAllText(fout))
+
+            ' The typed print command opens the print form with the limits of the plan view (Mono then refuses to
+            ' preview without a printer).
+            Dim limiti = ""
+            Dim t As New Timer With {.Interval = 100}
+            AddHandler t.Tick,
+                Sub()
+                    Dim fs = Application.OpenForms.OfType(Of frm_stampa)().FirstOrDefault()
+                    If fs Is Nothing Then Return
+                    t.Dispose()
+                    limiti = fs.txt_minX.Text & ";" & fs.txt_maxY.Text
+                    fs.BeginInvoke(New Action(Sub() fs.DialogResult = DialogResult.Cancel))
+                End Sub
+            t.Start()
+            F.Digita("stampa")
+            Dim r = F.Main.mCAD2DWindow.R2S2D
+            Assert.Equal(r.vwpMinX.MyOutFormat(var_global.dec_coord) & ";" & r.vwpMaxY.MyOutFormat(var_global.dec_coord), limiti)
         End Sub
     End Class
 End Namespace

@@ -44,6 +44,12 @@ Namespace CubeOfficeAppCore
             Riga(p2, "X massima", txt_maxX)
             Riga(p2, "Y minima", txt_minY)
             Riga(p2, "Y massima", txt_maxY)
+            ' The limits start as the plan view's; a caller may set others.
+            If finestra = AppWindowIDs.ActiveWindowEnum.wndCAD2D Then
+                Dim r2s = AppReferences.RitoIntf.GetR2S2D()
+                txt_minX.Text = r2s.vwpMinX.MyOutFormat(var_global.dec_coord) : txt_maxX.Text = r2s.vwpMaxX.MyOutFormat(var_global.dec_coord)
+                txt_minY.Text = r2s.vwpMinY.MyOutFormat(var_global.dec_coord) : txt_maxY.Text = r2s.vwpMaxY.MyOutFormat(var_global.dec_coord)
+            End If
 
             Dim bottoni As New FlowLayoutPanel With {.AutoSize = True}
             Dim bFin As New Button With {.Text = "Finestra", .AutoSize = True}
