@@ -19,8 +19,8 @@ Namespace Jobs
             End Get
         End Property
 
-        ' Answers the next dialogs in turn as a user would: a file dialog with the path typed in its name box,
-        ' a message box with the button reading the answer.
+        ' Answers the next dialogs in turn as a user would: a file dialog with the path typed in its name box (or
+        ' "|N": its file type N chosen first), other forms with the button or option reading the answer.
         Private Shared Sub Rispondi(ParamArray risposte() As String)
             Dim coda As New Queue(Of String)(risposte)
             Dim t As New Timer With {.Interval = 100}
@@ -28,19 +28,24 @@ Namespace Jobs
                 Sub()
                     Dim fm = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(x) x.Modal)
                     If fm Is Nothing Then Return
-                    Dim nome = fm.Controls.OfType(Of ComboBox)().FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
+                    Dim caselle = fm.Controls.OfType(Of ComboBox)()
+                    Dim nome = caselle.FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
+                    If nome IsNot Nothing AndAlso coda.Peek().StartsWith("|") Then
+                        caselle.First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDownList).SelectedIndex = CInt(coda.Dequeue().Substring(1)) - 1
+                        Return
+                    End If
                     Dim b = Bottoni(fm).FirstOrDefault(Function(x) (nome Is Nothing AndAlso x.Text.Replace("&", "") = coda.Peek()) OrElse (nome IsNot Nothing AndAlso (x.Text = "Open" OrElse x.Text = "Save")))
                     If b Is Nothing Then Return
                     If nome IsNot Nothing Then nome.Text = coda.Peek()
                     coda.Dequeue()
                     If coda.Count = 0 Then t.Dispose()
-                    fm.BeginInvoke(New Action(Sub() b.PerformClick()))
+                    fm.BeginInvoke(New Action(Sub() If TypeOf b Is RadioButton Then CType(b, RadioButton).PerformClick() Else CType(b, Button).PerformClick()))
                 End Sub
             t.Start()
         End Sub
 
-        Private Shared Function Bottoni(c As Control) As IEnumerable(Of Button)
-            Return c.Controls.OfType(Of Button)().Concat(c.Controls.Cast(Of Control)().SelectMany(Function(x) Bottoni(x)))
+        Private Shared Function Bottoni(c As Control) As IEnumerable(Of ButtonBase)
+            Return c.Controls.OfType(Of ButtonBase)().Concat(c.Controls.Cast(Of Control)().SelectMany(Function(x) Bottoni(x)))
         End Function
 
         <Fact>
@@ -111,6 +116,38 @@ Namespace Jobs
             F.Digita("stampa")
             Dim r = F.Main.mCAD2DWindow.R2S2D
             Assert.Equal(r.vwpMinX.MyOutFormat(var_global.dec_coord) & ";" & r.vwpMaxY.MyOutFormat(var_global.dec_coord), limiti)
+        End Sub
+
+        <Fact>
+        Public Sub ShapeoutFilesAreReadBackByShapein()
+            Dim base = IO.Path.Combine(IO.Path.GetTempPath(), "fjts")
+            F.Digita("polilinea", "0,500", "10,500", "10,510", "f", "")
+            Dim ents = Doc.GetEntDisPianta(), n = ents.GetCount()
+            Rispondi("Sfoglia...", base, "OK")
+            F.Digita("shapeout")
+            Rispondi(base & "_linee.shp")
+            F.Digita("shapein")
+            Dim l = ents.EntDisPiantaByIndex(ents.GetCount())
+            Assert.Equal(Doc.GetLayers().LayerIndexByName("fjts_linee"), CInt(l.Layer))
+            Assert.Equal(ents.EntDisPiantaByIndex(n).GetVertexCount(), l.GetVertexCount())
+            Assert.Equal(510.0, l.VertexCoords(3).y, 6)
+        End Sub
+
+        <Fact>
+        Public Sub SalvanomeAsTemplateThenNuovoFromItTakesItsScale()
+            Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "fjt." & AppReferences.AppStartup.templateExtens)
+            IO.File.Delete(file)
+            Dim aperto = var_global.FileThpAperto
+            F.Main.ScalaPianta = 500
+            Rispondi("|2", IO.Path.ChangeExtension(file, Nothing))
+            F.Digita("salvanome")
+            Assert.True(IO.File.Exists(file))
+            Assert.Equal(aperto, var_global.FileThpAperto)
+            F.Main.ScalaPianta = 200
+            Rispondi("Yes", "Lavoro da modello", "OK", file)
+            F.Digita("nuovo")
+            Assert.Equal(500.0F, F.Main.ScalaPianta)
+            Assert.Equal(0, Doc.GetEntDisPianta().GetCount())
         End Sub
     End Class
 End Namespace
