@@ -1,0 +1,153 @@
+Imports Xunit
+Imports CubeOffice
+Imports CubeOfficeAppCore
+
+Namespace Jobs
+
+    ' The file jobs typed on the command line, driven through their file dialogs with real files.
+    <Collection("rito"), Trait("Category", "Rito")>
+    Public Class FileJobTests
+        Private ReadOnly F As RitoFixture
+
+        Public Sub New(f As RitoFixture)
+            Me.F = f
+        End Sub
+
+        Private Shared ReadOnly Property Doc As CubeDoc.CubeDocument
+            Get
+                Return var_global.getActiveDocument()
+            End Get
+        End Property
+
+        ' Answers the next dialogs in turn as a user would: a file dialog with the path typed in its name box (or
+        ' "|N": its file type N chosen first), other forms with the button or option reading the answer.
+        Private Shared Sub Rispondi(ParamArray risposte() As String)
+            Dim coda As New Queue(Of String)(risposte)
+            Dim t As New Timer With {.Interval = 100}
+            AddHandler t.Tick,
+                Sub()
+                    Dim fm = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(x) x.Modal)
+                    If fm Is Nothing Then Return
+                    Dim caselle = fm.Controls.OfType(Of ComboBox)()
+                    Dim nome = caselle.FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
+                    If nome IsNot Nothing AndAlso coda.Peek().StartsWith("|") Then
+                        caselle.First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDownList).SelectedIndex = CInt(coda.Dequeue().Substring(1)) - 1
+                        Return
+                    End If
+                    Dim b = Bottoni(fm).FirstOrDefault(Function(x) (nome Is Nothing AndAlso x.Text.Replace("&", "") = coda.Peek()) OrElse (nome IsNot Nothing AndAlso (x.Text = "Open" OrElse x.Text = "Save")))
+                    If b Is Nothing Then Return
+                    If nome IsNot Nothing Then nome.Text = coda.Peek()
+                    coda.Dequeue()
+                    If coda.Count = 0 Then t.Dispose()
+                    fm.BeginInvoke(New Action(Sub() If TypeOf b Is RadioButton Then CType(b, RadioButton).PerformClick() Else CType(b, Button).PerformClick()))
+                End Sub
+            t.Start()
+        End Sub
+
+        Private Shared Function Bottoni(c As Control) As IEnumerable(Of ButtonBase)
+            Return c.Controls.OfType(Of ButtonBase)().Concat(c.Controls.Cast(Of Control)().SelectMany(Function(x) Bottoni(x)))
+        End Function
+
+        <Fact>
+        Public Sub SalvanomeThenApriBringsBackTheSavedJob()
+            Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "fjt.thp")
+            IO.File.Delete(file)
+            F.Digita("linea", "0,0", "10,5", "")
+            Dim ne = Doc.GetEntDisPianta().GetCount(), np = Doc.GetPuntiTopo().GetCount(), nl = Doc.GetLayers().GetCount(), ns = Doc.Fieldbook.GetSurveyCount
+            Rispondi(IO.Path.ChangeExtension(file, Nothing))
+            F.Digita("salvanome")
+            Assert.Equal(file, var_global.FileThpAperto)
+            ' A line drawn after saving is gone once the saved job is opened again (not saving it first).
+            F.Digita("linea", "0,0", "20,5", "")
+            Rispondi("No", file)
+            F.Digita("apri")
+            Assert.Equal(ne, Doc.GetEntDisPianta().GetCount())
+            Assert.Equal(np, Doc.GetPuntiTopo().GetCount())
+            Assert.Equal(nl, Doc.GetLayers().GetCount())
+            Assert.Equal(ns, Doc.Fieldbook.GetSurveyCount)
+            Assert.True(var_global.Salvato)
+        End Sub
+
+        <Fact>
+        Public Sub Rw5outWritesWholeMinutesAsTheyCameAndRw5inReadsThemBack()
+            Dim fin = IO.Path.Combine(IO.Path.GetTempPath(), "fjt.rw5"), fout = IO.Path.Combine(IO.Path.GetTempPath(), "fjto.rw5")
+            IO.File.Delete(fout)
+            IO.File.WriteAllLines(fin, {"BP,PNFJB,LA45.3000000000,LN9.1000000000,EL100.0,AG1.5,--base", "--GS,PNFJB,N 5000000.0,E 500000.0,EL 100,--base"})
+            Rispondi(fin)
+            F.Digita("rw5in")
+            Rispondi(fout)
+            F.Digita("rw5out")
+            ' 45 degrees 30 minutes, not 45 29' 60".
+            Assert.Contains("BP,PNFJB,LA45.3000000000,LN9.1000000000,", IO.File.ReadAllText(fout))
+            Rispondi(fout)
+            F.Digita("rw5in")
+            Dim st = Doc.Fieldbook.Surveys.Last().GPSStations.First(Function(g) g.name = "FJB")
+            Dim geo As CubeDoc.Types.co3g
+            st.GetGeogDegAtGround(geo)
+            Assert.Equal(45.5, geo.Lat, 9)
+            Assert.Equal(500000.0, st.gridCoordsAtGround.x, 3)
+        End Sub
+
+        <Fact>
+        Public Sub AsciioutWritesAGpsBasePointAndStampaStartsFromThePlanView()
+            Dim fin = IO.Path.Combine(IO.Path.GetTempPath(), "fjta.rw5"), fout = IO.Path.Combine(IO.Path.GetTempPath(), "fjta.txt")
+            IO.File.Delete(fout)
+            IO.File.WriteAllLines(fin, {"BP,PNFJA,LA45.3000000000,LN9.1000000000,EL100.0,AG1.5,--base", "--GS,PNFJA,N 5000000.0,E 500000.0,EL 100,--base"})
+            Rispondi(fin)
+            F.Digita("rw5in")
+            Doc.GetPuntiTopo().PointByName("FJA").Sel = True
+            Rispondi("OK", fout, "OK")
+            F.Digita("asciiout")
+            Assert.Contains("FJA,500000.000,5000000.000,100.000,base", IO.File.ReadAllText(fout))
+
+            ' The typed print command opens the print form with the limits of the plan view (Mono then refuses to
+            ' preview without a printer).
+            Dim limiti = ""
+            Dim t As New Timer With {.Interval = 100}
+            AddHandler t.Tick,
+                Sub()
+                    Dim fs = Application.OpenForms.OfType(Of frm_stampa)().FirstOrDefault()
+                    If fs Is Nothing Then Return
+                    t.Dispose()
+                    limiti = fs.txt_minX.Text & ";" & fs.txt_maxY.Text
+                    fs.BeginInvoke(New Action(Sub() fs.DialogResult = DialogResult.Cancel))
+                End Sub
+            t.Start()
+            F.Digita("stampa")
+            Dim r = F.Main.mCAD2DWindow.R2S2D
+            Assert.Equal(r.vwpMinX.MyOutFormat(var_global.dec_coord) & ";" & r.vwpMaxY.MyOutFormat(var_global.dec_coord), limiti)
+        End Sub
+
+        <Fact>
+        Public Sub ShapeoutFilesAreReadBackByShapein()
+            Dim base = IO.Path.Combine(IO.Path.GetTempPath(), "fjts")
+            F.Digita("polilinea", "0,500", "10,500", "10,510", "f", "")
+            Dim ents = Doc.GetEntDisPianta(), n = ents.GetCount()
+            Rispondi("Sfoglia...", base, "OK")
+            F.Digita("shapeout")
+            Rispondi(base & "_linee.shp")
+            F.Digita("shapein")
+            Dim l = ents.EntDisPiantaByIndex(ents.GetCount())
+            Assert.Equal(Doc.GetLayers().LayerIndexByName("fjts_linee"), CInt(l.Layer))
+            Assert.Equal(ents.EntDisPiantaByIndex(n).GetVertexCount(), l.GetVertexCount())
+            Assert.Equal(510.0, l.VertexCoords(3).y, 6)
+        End Sub
+
+        <Fact>
+        Public Sub SalvanomeAsTemplateThenNuovoFromItTakesItsScale()
+            Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "fjt." & AppReferences.AppStartup.templateExtens)
+            IO.File.Delete(file)
+            Dim aperto = var_global.FileThpAperto
+            F.Main.ScalaPianta = 500
+            Rispondi("|2", IO.Path.ChangeExtension(file, Nothing))
+            F.Digita("salvanome")
+            Assert.True(IO.File.Exists(file))
+            Assert.Equal(aperto, var_global.FileThpAperto)
+            F.Main.ScalaPianta = 200
+            Rispondi("Yes", "Lavoro da modello", "OK", file)
+            F.Digita("nuovo")
+            Assert.Equal(500.0F, F.Main.ScalaPianta)
+            Assert.Equal(0, Doc.GetEntDisPianta().GetCount())
+        End Sub
+    End Class
+End Namespace
