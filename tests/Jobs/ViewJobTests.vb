@@ -203,6 +203,33 @@ Namespace Jobs
             v3.btnOrbita3D.Checked = False
             Assert.NotEqual(0.0, r.AngOriz)
         End Sub
+        ' Grips with no command running: a click selects the line, a click on its end grip (on the line: the
+        ' pick box must cross it) then on a place moves
+        ' that end, its middle grip moves it whole, Esc drops a picked grip; a survey point's grip moves the point.
+        <Fact>
+        Public Sub GripsMoveAnEndTheWholeLineOrAPoint()
+            F.Digita("linea", "450,300", "460,304", "")
+            Rito_ResettaComandi.ResettaComandi()
+            F.Digita("zoomfi", "440,290", "480,320")
+            Dim l = Doc.GetEntDisPianta().EntDisPiantaByIndex(Doc.GetEntDisPianta().GetCount())
+            Dim tol = 1 / V.R2S2D.FattScreen
+            Clicca(455, 302)
+            Assert.True(l.Sel)
+            Clicca(459.9, 303.96) : Clicca(462, 308)
+            Assert.Equal(462.0, l.VertexCoords(2).x, tol) : Assert.Equal(308.0, l.VertexCoords(2).y, tol)
+            Clicca(456, 304) : Clicca(456, 314)
+            Assert.Equal(450.0, l.VertexCoords(1).x, tol) : Assert.Equal(310.0, l.VertexCoords(1).y, tol)
+            Clicca(461.9, 317.96)
+            Assert.NotEqual(0, CInt(F.Main.TipoGrips))
+            V.PicCADPianta.GetType().GetMethod("OnPreviewKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(V.PicCADPianta, {New PreviewKeyDownEventArgs(Keys.Escape)})
+            Assert.Equal(0, CInt(F.Main.TipoGrips))
+            Assert.False(l.Sel)
+            Dim p = NuovoPunto("PG1", 470, 295, 0)
+            Clicca(470, 295) : Clicca(470, 295) : Clicca(475, 300)
+            Assert.Equal(475.0, p.Pos.x, tol) : Assert.Equal(300.0, p.Pos.y, tol)
+            F.Main.ResetSelezione()
+        End Sub
+
         ' The plan's right-click menu: the item captioned "cancel selection" clears it, the other one inverts it.
         <Fact>
         Public Sub ContextMenuCancelSelectionClearsIt()
