@@ -256,6 +256,8 @@ Namespace Jobs
             Dim chiama = Sub(nome As String, args() As Object) F.Main.GetType().GetMethod(nome, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(F.Main, args)
             Dim aperto = var_global.FileThpAperto
             st.LavRec1 = "A" : st.LavRec2 = "B" : st.LavRec3 = "C"
+            ' The other slots are cleared: the settings saved by earlier runs may hold "D" in one of them.
+            For i = 4 To 15 : st("LavRec" & i) = "" : Next
             var_global.FileThpAperto = "C"
             chiama("AggiornaLavoriRecenti", Nothing)
             Assert.Equal({"C", "B", "A"}, {st.LavRec1, st.LavRec2, st.LavRec3})
