@@ -296,7 +296,7 @@ Namespace FilesTests
         <Fact>
         Public Sub RasterIsPlacedByItsWorldFile()
             NewActiveDoc()
-            Dim f = TempFile("png")
+            Dim f = IO.Path.Combine(IO.Path.GetTempPath(), "ftworld.png")
             Using b As New Bitmap(20, 10)
                 b.Save(f, Imaging.ImageFormat.Png)
             End Using

@@ -75,6 +75,9 @@ Namespace Jobs
                   End Sub
             giu(fm)
             tutti.OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.Text = "").Text = file
+            ' Mono's dialog makes its image previews on a thread of its own: let it finish before closing the dialog.
+            Dim fine = Date.Now.AddSeconds(1)
+            Do While Date.Now < fine : Application.DoEvents() : Threading.Thread.Sleep(20) : Loop
             tutti.OfType(Of Button)().First(Function(c) c.Text = "Open").PerformClick()
         End Sub
 
