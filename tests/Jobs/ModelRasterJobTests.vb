@@ -316,5 +316,25 @@ Namespace Jobs
             Esegui(F.Main.RibbonButtonCancPVPD, DialogResult.OK, Nothing, "5,5")
             Assert.False(p.IsPregeoVertexPt Or p.IsPregeoDirectionPt())
         End Sub
+
+        ' The DTM of a hill (20 x 20 m, its top 10 m up in the middle): volume over z = 0 of its four faces 20 * 20 * 10 / 3.
+        <Fact>
+        Public Sub VolumeOfTheDtmFacesOfAHillOverItsBase()
+            Dim p = Doc.GetPuntiTopo().AddNewPoint("H1")
+            F.Main.ValoriDefaultPuntiTopo(p)
+            p.Layer = Doc.GetActiveLayerIndex()
+            p.AddFixedCoords(False, 10, 10, 10)
+            Dim lay = Doc.GetLayers()
+            If Not lay.LayerExists("jbordo") Then lay.AddNewLayer("jbordo")
+            lay.SetActiveLayerIndex(lay.LayerIndexByName("jbordo"))
+            Polilinea(True, "0,0,0", "20,0,0", "20,20,0", "0,20,0")
+            lay.SetActiveLayerIndex(1)
+            Esegui(F.Main.RibbonButtonElabDTM, DialogResult.OK, Nothing, "5,0")
+            Rito_ResettaComandi.ResettaComandi()
+            lay.LayerByIndex(lay.LayerIndexByName("jbordo")).Visibile = False
+            Esegui(F.Main.RibbonButtonMisVol, DialogResult.OK, Nothing, "10,0.3", "19.7,10", "10,19.7", "0.3,10", MsgLoaderImp.GetMsg(601), "0,0,0")
+            Assert.Equal(1, Avvisi.Count)
+            Assert.Equal({"400.000", "0.000", "1333.333"}, Avvisi(0).Split({vbCrLf}, StringSplitOptions.None).Select(Function(r) r.Split(" "c).Last()))
+        End Sub
     End Class
 End Namespace

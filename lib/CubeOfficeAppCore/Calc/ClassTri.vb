@@ -5,7 +5,7 @@ Namespace CubeOfficeAppCore
     ''' Arrays are 1-based (slot 0 unused). pq lists indexes into X/Y/Z: first the outline ring
     ''' (nContorno entries), then the closed runs (lengths in lungChiuse(1..)), then the open runs
     ''' (lengths in lungAperte(1..)). The closed runs (exclusion outlines, closed polylines inside) are
-    ''' holes: no face is kept inside them. Face n of the result uses Tin slots 3n-2, 3n-1, 3n.
+    ''' holes: no face is kept inside them. Face n of the result uses Tin slots 3n-2, 3n-1, 3n, clockwise.
     ''' </summary>
     Public Class ClassTri
 
@@ -83,7 +83,7 @@ Namespace CubeOfficeAppCore
             Next
             Dim tenuti = tri.Where(Function(t) t.All(Function(v) v > 0) AndAlso
                 CubeDoc.CubeGeomUtils.PtoInside(anello, nContorno, (X(t(0)) + X(t(1)) + X(t(2))) / 3, (Y(t(0)) + Y(t(1)) + Y(t(2))) / 3, 0, False) = CubeDoc.CubeGeomUtils.OUTTEST.INSIDE AndAlso
-                Not buchi.Any(Function(b) CubeDoc.CubeGeomUtils.PtoInside(b, b.Length - 1, (X(t(0)) + X(t(1)) + X(t(2))) / 3, (Y(t(0)) + Y(t(1)) + Y(t(2))) / 3, 0, False) = CubeDoc.CubeGeomUtils.OUTTEST.INSIDE)).ToList()
+                Not buchi.Any(Function(b) CubeDoc.CubeGeomUtils.PtoInside(b, b.Length - 1, (X(t(0)) + X(t(1)) + X(t(2))) / 3, (Y(t(0)) + Y(t(1)) + Y(t(2))) / 3, 0, False) = CubeDoc.CubeGeomUtils.OUTTEST.INSIDE)).Select(Function(t) {t(0), t(2), t(1)}).ToList()
             ReDim TinX(3 * tenuti.Count) : ReDim TinY(3 * tenuti.Count) : ReDim TinZ(3 * tenuti.Count)
             For f = 1 To tenuti.Count
                 For v = 0 To 2
