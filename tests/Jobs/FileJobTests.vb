@@ -72,9 +72,15 @@ Namespace Jobs
         Public Sub Rw5outWritesWholeMinutesAsTheyCameAndRw5inReadsThemBack()
             Dim fin = IO.Path.Combine(IO.Path.GetTempPath(), "fjt.rw5"), fout = IO.Path.Combine(IO.Path.GetTempPath(), "fjto.rw5")
             IO.File.Delete(fout)
-            IO.File.WriteAllLines(fin, {"BP,PNFJB,LA45.3000000000,LN9.1000000000,EL100.0,AG1.5,--base", "--GS,PNFJB,N 5000000.0,E 500000.0,EL 100,--base"})
+            IO.File.WriteAllLines(fin, {"BP,PNFJB,LA45.3000000000,LN9.1000000000,EL100.0,AG1.5,--base", "--GS,PNFJB,N 5000000.0,E 500000.0,EL 100,--base",
+                                        "GPS,PNFJR1,LA45.3001000000,LN9.1000000000,EL101.0,AG2.0", "GPS,PNFJR2,LA45.3000000000,LN9.1001000000,EL102.0,AG2.0"})
             Rispondi(fin)
             F.Digita("rw5in")
+            ' the field book lists the base station and, under it, its two rovers
+            F.Digita("vistalib")
+            Dim righe = F.Main.mFieldbookWindow.Controls.OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow)().Where(Function(r) CStr(r.Cells(0).Value) = Doc.Fieldbook.Surveys.Last().Titolo)
+            Assert.Equal({"FJB|", "FJB|FJR1", "FJB|FJR2"}, righe.Select(Function(r) r.Cells(1).Value & "|" & r.Cells(2).Value))
+            F.Digita("vistalib")
             Rispondi(fout)
             F.Digita("rw5out")
             ' 45 degrees 30 minutes, not 45 29' 60".

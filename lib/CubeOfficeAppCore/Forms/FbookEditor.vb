@@ -54,6 +54,9 @@ Namespace CubeOfficeAppCore
                     Dim g = s.GPSStationByIndex(j)
                     If g.Deleted Then Continue For
                     Griglia.Rows.Add(s.Titolo, g.name, "", Misura(g.antennaHeight), "", "", "", g.info, "")
+                    For Each b In g.Baselines.Where(Function(x) Not x.Deleted)
+                        Griglia.Rows.Add(s.Titolo, g.name, b.name, Misura(b.antennaHeight), "", "", "", b.info, "")
+                    Next
                 Next
             Next
         End Sub
