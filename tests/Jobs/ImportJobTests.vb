@@ -4,7 +4,7 @@ Imports CubeOfficeAppCore
 
 Namespace Jobs
 
-    ' Copy and paste through the clipboard, and the DXF and point-cloud imports, typed on the command line.
+    ' Copy and paste through the clipboard, the DXF and point-cloud imports and the DXF export, typed on the command line.
     <Collection("rito"), Trait("Category", "Rito")>
     Public Class ImportJobTests
         Implements IDisposable
@@ -142,7 +142,8 @@ Namespace Jobs
                 "0", "TEXT", "8", "IJTMURI", "10", "6", "20", "7", "30", "0", "40", "2.5", "1", "Ciao", "50", "90",
                 "0", "ENDSEC", "0", "EOF")
             Dim ents = Doc.GetEntDisPianta(), layers = Doc.GetLayers()
-            Dim n = ents.GetCount(), nl = layers.GetCount()
+            Dim n = ents.GetCount(), nl = layers.GetCount(), scala = F.Main.ScalaPianta
+            F.Digita("scalagr", "200")
             ScegliFile(file)
             F.Digita("dxfin")
             Assert.Equal(n + 3, ents.GetCount())
@@ -156,9 +157,25 @@ Namespace Jobs
             Assert.Equal(CubeDoc.Types.EntityTypeEnum.Punto, p.EntityType)
             Assert.Equal(5.0, p.VertexCoords(1).z, 6)
             Assert.Equal("Ciao", t.Stri)
-            Assert.Equal(2.5, t.VertexCoords(2).x, 6)
+            Assert.Equal(0.0125, t.VertexCoords(2).x, 6) ' its height on paper at 1:200
             Assert.Equal(-Math.PI / 2, t.VertexCoords(2).y, 6)
-            F.Digita("annulla")
+
+            ' dxfout writes it back 2.5 drawing units high.
+            Dim uscita = IO.Path.Combine(IO.Path.GetTempPath(), "ijto.dxf")
+            Dim tm As New Timer With {.Interval = 100}
+            AddHandler tm.Tick,
+                Sub()
+                    Dim fm = Application.OpenForms.OfType(Of frm_dxf)().FirstOrDefault(Function(x) x.Modal)
+                    If fm Is Nothing Then Return
+                    tm.Dispose()
+                    fm.Controls.OfType(Of TextBox)().First().Text = uscita
+                    CType(fm.AcceptButton, Button).PerformClick()
+                End Sub
+            tm.Start()
+            F.Digita("dxfout")
+            Dim righe = IO.File.ReadAllLines(uscita)
+            Assert.Equal("2.5", righe(Array.IndexOf(righe, "Ciao") - 4))
+            F.Digita("annulla", "scalagr", CStr(scala))
             Assert.Equal(n, ents.GetCount())
             Assert.Equal(nl, layers.GetCount())
         End Sub

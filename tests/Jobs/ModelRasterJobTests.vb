@@ -299,6 +299,10 @@ Namespace Jobs
             Esegui(F.Main.RibbonButtonImpEDM, DialogResult.OK, Sub(fm) Apri(fm, file))
             Assert.Empty(Avvisi)
             Assert.Equal("123", Doc.GetContorni().ContornoByIndex(1).Nome)
+            ' its code as a text 2 map units high, kept as its height on paper
+            Dim t = Doc.GetEntDisPianta().EntDisPiantaByIndex(1)
+            Assert.Equal("123", t.Stri)
+            Assert.Equal(2 / F.Main.ScalaPianta, t.VertexCoords(2).x, 9)
             Dim p = Doc.GetPuntiTopo().PointByName("PF7")
             Assert.Equal(5.0, p.Pos.x)
             ' its parcel (the ring not back on its first vertex; the import zoomed on it) is refused as a DTM outline
@@ -315,6 +319,17 @@ Namespace Jobs
             Rito_ResettaComandi.ResettaComandi()
             Esegui(F.Main.RibbonButtonCancPVPD, DialogResult.OK, Nothing, "5,5")
             Assert.False(p.IsPregeoVertexPt Or p.IsPregeoDirectionPt())
+        End Sub
+
+        ' A map extract cut off inside a parcel's vertex list is refused, with nothing added.
+        <Fact>
+        Public Sub CutOffMapExtractIsRefusedWithNothingAdded()
+            Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "jmodx.emp")
+            IO.File.WriteAllLines(file, {"MAPPA", "F1", "2000", "BORDO", "123", "2", "0", "5", "5", "5", "5", "0", "4", "0", "0", "10"})
+            Esegui(F.Main.RibbonButtonImpEDM, DialogResult.OK, Sub(fm) Apri(fm, file))
+            Assert.Equal({MsgLoaderImp.GetMsg(63159)}, Avvisi)
+            Assert.Equal(0, Doc.GetContorni().GetCount())
+            Assert.Equal(0, Doc.GetEntDisPianta().GetCount())
         End Sub
     End Class
 End Namespace

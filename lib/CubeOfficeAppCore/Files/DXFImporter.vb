@@ -55,12 +55,15 @@ Namespace CubeOfficeAppCore
         End Structure
 
         Private mDoc As CubeBaseDocument
+        Private mScala As Single
         Private ReadOnly mBlocchi As New Dictionary(Of String, List(Of EntDxf))(StringComparer.OrdinalIgnoreCase)
 
-        ''' <summary>Adds the DXF's layers and entities to the active document. scala and cartella are not needed by this reader.</summary>
+        ''' <summary>Adds the DXF's layers and entities to the active document. Text heights are divided by scala, the plan scale: the
+        ''' program keeps a text's height on paper. cartella is not needed by this reader.</summary>
         Public Function LoadDXF(file As String, scala As Single, cartella As String) As ResultOfLoadDXF
             Try
                 mDoc = var_global.getActiveDocument()
+                mScala = scala
                 Dim gruppi = LeggiGruppi(file)
                 Dim sezione = ""
                 Dim i = 0
@@ -195,7 +198,7 @@ Namespace CubeOfficeAppCore
                 Case "TEXT", "MTEXT"
                     Dim d = Nuova(EntityTypeEnum.Testo, e, layerPadre, colorePadre, 2)
                     d.VertexCoords(1) = t.Applica(e.D(10), e.D(20), e.D(30))
-                    d.VertexCoords(2) = New co3d(e.D(40) * Math.Abs(t.Sy), -(e.D(50) * Math.PI / 180 + t.Rot), 0)
+                    d.VertexCoords(2) = New co3d(e.D(40) * Math.Abs(t.Sy) / mScala, -(e.D(50) * Math.PI / 180 + t.Rot), 0)
                     Dim testo = String.Concat(e.Codici.Where(Function(g) g.Codice = 3).Select(Function(g) g.Valore)) & e.S(1)
                     If e.Tipo = "MTEXT" Then testo = testo.Replace("\P", vbCrLf)
                     d.Stri = testo

@@ -70,10 +70,15 @@ Namespace CubeOfficeAppCore
             Dim doc = var_global.getActiveDocument()
             Dim r = IO.File.ReadAllLines(file, Text.Encoding.Default).Select(Function(l) l.Trim()).ToList()
             Dim i = 0
+            ' A file that ends inside a record is refused there.
+            Dim testo = Function() As String
+                            If i >= r.Count Then Throw New IO.InvalidDataException(MsgLoaderImp.GetMsg(63159))
+                            i += 1
+                            Return r(i - 1)
+                        End Function
             Dim num = Function() As Double
                           Dim v As Double
-                          NumeroTesto(r(i), v)
-                          i += 1
+                          NumeroTesto(testo(), v)
                           Return v
                       End Function
             Dim layerPF = LayerByName("Punti Fiduciali", True, False)
@@ -82,7 +87,7 @@ Namespace CubeOfficeAppCore
                 i += 1
                 Select Case k
                     Case "BORDO"
-                        Dim codice = r(i) : i += 1
+                        Dim codice = testo()
                         Dim h = num(), ang = num(), tx = num(), ty = num()
                         num() : num()
                         Dim isole = CInt(num()), nv = CInt(num())
@@ -91,6 +96,11 @@ Namespace CubeOfficeAppCore
                             anelli.Add(CInt(num()))
                         Next
                         anelli.Insert(0, nv - anelli.Sum())
+                        Dim vertici As New Queue(Of co3d)
+                        For v = 1 To nv
+                            Dim x = num()
+                            vertici.Enqueue(New co3d(x, num(), 0))
+                        Next
                         Dim nomi As New List(Of String)
                         Dim esterno As Contorno = Nothing
                         For j = 0 To anelli.Count - 1
@@ -99,19 +109,18 @@ Namespace CubeOfficeAppCore
                             c.Nome = If(j = 0, codice, codice & "_" & j)
                             ReDim c.vertex(c.NumV) : ReDim c.ColTl(c.NumV)
                             For v = 1 To c.NumV
-                                Dim x = num()
-                                c.vertex(v) = New co3d(x, num(), 0)
+                                c.vertex(v) = vertici.Dequeue()
                             Next
                             If j = 0 Then esterno = c Else nomi.Add(c.Nome)
                         Next
                         esterno.AreeInterne = String.Join("|", nomi)
                         If codice <> "" Then AggiungiTesto(doc, layerTesti, codice, h, ang, tx, ty)
                     Case "TESTO"
-                        Dim t = r(i) : i += 1
+                        Dim t = testo()
                         Dim h = num(), ang = num(), x = num()
                         AggiungiTesto(doc, layerTesti, t, h, ang, x, num())
                     Case "FIDUCIALE"
-                        Dim codice = r(i) : i += 1
+                        Dim codice = testo()
                         num()
                         Dim x = num(), y = num()
                         num() : num()
@@ -122,34 +131,35 @@ Namespace CubeOfficeAppCore
                     Case "SIMBOLO"
                         i += 1
                         num()
-                        Dim x = num()
+                        Dim x = num(), y = num()
                         Dim d = doc.EntDisPianta.AddNewEntityOfType_AutoUID(EntityTypeEnum.Punto)
                         d.Layer = layerParticelle
                         d.SetVertexCount(1, False)
-                        d.VertexCoords(1) = New co3d(x, num(), 0)
+                        d.VertexCoords(1) = New co3d(x, y, 0)
                     Case "LINEA"
                         i += 1
-                        Dim nv = CInt(num())
+                        Dim vertici As New List(Of co3d)
+                        For v = 1 To CInt(num())
+                            Dim x = num()
+                            vertici.Add(New co3d(x, num(), 0))
+                        Next
                         Dim d = doc.EntDisPianta.AddNewEntityOfType_AutoUID(EntityTypeEnum.Polilinea)
                         d.Layer = layerParticelle
-                        d.SetVertexCount(nv, False)
-                        For v = 1 To nv
-                            Dim x = num()
-                            d.VertexCoords(v) = New co3d(x, num(), 0)
-                        Next
+                        d.SetVertexCount(vertici.Count, False)
+                        vertici.CopyTo(d.VertexCoords, 1)
                     Case "EOF"
                         Exit While
                 End Select
             End While
         End Sub
 
-        ''' <summary>A text entity; the CXF angle is in centesimal degrees, counter-clockwise from east.</summary>
+        ''' <summary>A text entity, h map units high kept as its height on paper (over the plan scale); the CXF angle is in centesimal degrees, counter-clockwise from east.</summary>
         Private Sub AggiungiTesto(doc As CubeBaseDocument, layer As Short, testo As String, h As Double, angGon As Double, x As Double, y As Double)
             Dim d = doc.EntDisPianta.AddNewEntityOfType_AutoUID(EntityTypeEnum.Testo)
             d.Layer = layer
             d.SetVertexCount(2, False)
             d.VertexCoords(1) = New co3d(x, y, 0)
-            d.VertexCoords(2) = New co3d(h, -angGon * Math.PI / 200, 0)
+            d.VertexCoords(2) = New co3d(h / var_global.CharFact, -angGon * Math.PI / 200, 0)
             d.Stri = testo
         End Sub
 

@@ -93,7 +93,7 @@ Namespace CubeOfficeAppCore
                             Dim fine = (90 - v(2).y * 180 / Math.PI) Mod 360
                             testa("ARC", d.Layer, d.Colore) : xyz(10, v(1)) : g(40, v(2).x) : g(50, fine - v(2).z * 180 / Math.PI) : g(51, fine)
                         Case EntityTypeEnum.Testo
-                            testa("TEXT", d.Layer, d.Colore) : xyz(10, v(1)) : g(40, v(2).x) : g(50, -v(2).y * 180 / Math.PI) : g(1, d.Stri.Replace(vbCrLf, " "))
+                            testa("TEXT", d.Layer, d.Colore) : xyz(10, v(1)) : g(40, v(2).x * var_global.CharFact) : g(50, -v(2).y * 180 / Math.PI) : g(1, d.Stri.Replace(vbCrLf, " "))
                         Case EntityTypeEnum.FACCE3D
                             testa("3DFACE", d.Layer, d.Colore)
                             For i = 0 To 3
@@ -104,7 +104,7 @@ Namespace CubeOfficeAppCore
                 If punti Then
                     For Each p In doc.PuntiTopo.Items.Where(Function(x) Not x.IsDeleted())
                         testa("POINT", p.Layer, -1) : xyz(10, p.Pos)
-                        testa("TEXT", p.Layer, -1) : xyz(10, p.Pos) : g(40, If(p.HFont > 0, p.HFont, 1.0)) : g(1, p.Nome)
+                        testa("TEXT", p.Layer, -1) : xyz(10, p.Pos) : g(40, If(p.HFont > 0, p.HFont / 1000 * var_global.CharFact, 1.0)) : g(1, p.Nome)
                     Next
                 End If
                 g(0, "ENDSEC") : g(0, "EOF")
