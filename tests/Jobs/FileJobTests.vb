@@ -149,5 +149,19 @@ Namespace Jobs
             Assert.Equal(500.0F, F.Main.ScalaPianta)
             Assert.Equal(0, Doc.GetEntDisPianta().GetCount())
         End Sub
+
+        <Fact>
+        Public Sub AsciiinPointsShowOnThePlanWhereTheyAre()
+            Dim fin = IO.Path.Combine(IO.Path.GetTempPath(), "fjti.txt")
+            IO.File.WriteAllLines(fin, {"FJI1,-800000,-800000,0", "FJI2,-800000,800000,0"})
+            Rispondi("...", fin, "OK")
+            F.Digita("asciiin")
+            F.Digita("zoomli")
+            Dim v = F.Main.mCAD2DWindow, bg = v.PicCADPianta.BackColor.ToArgb()
+            For Each y In {-800000.0, 800000.0}
+                Dim sx = CInt(v.R2S2D.RealToScreenX(-800000.0)), sy = CInt(v.R2S2D.RealToScreenY(y))
+                Assert.True(Enumerable.Range(0, 9).Any(Function(k) v.GBuffers.BufferBitmapPianta.GetPixel(sx + k Mod 3 - 1, sy + k \ 3 - 1).ToArgb() <> bg))
+            Next
+        End Sub
     End Class
 End Namespace

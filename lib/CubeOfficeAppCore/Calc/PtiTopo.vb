@@ -28,14 +28,7 @@ Namespace CubeOfficeAppCore
         Public Function MemorizzaNuovoPuntoEForzaNomeUnivoco(ByVal layer As Short, ByVal simbolo As Short, ByVal pos As co3d, ByVal nome As String,
                                                              ByVal descrizione As String, ByVal codice As String, ByVal tipo As Short) As Integer
             Dim doc = var_global.getActiveDocument()
-            Dim p = Punti().AddNewPointWithUniqueName(nome, True)
-            p.ColoreSimb = 1
-            p.ColoreTxt = var_global.ImpostDis(1)
-            p.DimSimb = 2
-            p.HFont = 4
-            p.OffsetX = p.DimSimb / 2 * 1.1F
-            p.OffsetY = p.HFont / 6
-            p.Etichetta = "[nome]"
+            Dim p = ValoriDefaultPuntiTopo(Punti().AddNewPointWithUniqueName(nome, True))
             p.Simbolo = If(simbolo = 0, 1S, simbolo)
             p.Layer = If(layer = 0, doc.GetActiveLayerIndex(), layer)
             p.Tipo = tipo
@@ -43,6 +36,20 @@ Namespace CubeOfficeAppCore
             p.Code = codice
             p.AddFixedCoords(False, pos)
             Return Punti().GetCount()
+        End Function
+
+        ''' <summary>The program's style of a new point p (as rito's ValoriDefaultPuntiTopo): symbol 1 of size 2,
+        ''' text height 4, labelled with its name, the offsets from those sizes. Returns p.</summary>
+        Public Shared Function ValoriDefaultPuntiTopo(p As CubePuntoTopo) As CubePuntoTopo
+            p.ColoreSimb = 1
+            p.ColoreTxt = var_global.ImpostDis(1)
+            p.DimSimb = 2
+            p.HFont = 4
+            p.OffsetX = p.DimSimb / 2 * 1.1F
+            p.OffsetY = p.HFont / 6
+            p.Etichetta = "[nome]"
+            p.Simbolo = 1
+            Return p
         End Function
 
         Public Sub LoadSimboli()

@@ -152,7 +152,7 @@ Namespace CubeOfficeAppCore
                     If tipo = "--GS" AndAlso r IsNot Nothing Then
                         r.Griglia = g : r.HasGrid = True
                     ElseIf tipo = "SP" Then
-                        Dim p = var_global.getActiveDocument().PuntiTopo.AddNewPointWithUniqueName(nome, True)
+                        Dim p = PtiTopo.ValoriDefaultPuntiTopo(var_global.getActiveDocument().PuntiTopo.AddNewPointWithUniqueName(nome, True))
                         p.AddFixedCoords(False, g)
                         p.Descrizione = info
                     End If

@@ -36,7 +36,7 @@ Namespace CubeOfficeAppCore
                 Dim x, y, z As Double
                 If Not NumeroTesto(c(1), x) OrElse Not NumeroTesto(c(2), y) Then Continue For
                 If c.Length > 3 Then NumeroTesto(c(3), z)
-                Dim p = punti.AddNewPointWithUniqueName(c(0).Trim(), True)
+                Dim p = PtiTopo.ValoriDefaultPuntiTopo(punti.AddNewPointWithUniqueName(c(0).Trim(), True))
                 p.Tipo = PuntoTopoTypeEnum.PuntoRilevato
                 p.AddFixedCoords(False, New co3d(x, y, z))
                 If c.Length > 4 Then p.Descrizione = c(4).Trim()
@@ -116,7 +116,7 @@ Namespace CubeOfficeAppCore
                         Dim x = num(), y = num()
                         num() : num()
                         If Not conFiduciali Then Continue While
-                        Dim p = doc.PuntiTopo.AddNewPointWithUniqueName(prefisso & "PF" & codice, True)
+                        Dim p = PtiTopo.ValoriDefaultPuntiTopo(doc.PuntiTopo.AddNewPointWithUniqueName(prefisso & "PF" & codice, True))
                         p.AddFixedCoords(False, New co3d(x, y, 0))
                         p.Layer = layerPF
                     Case "SIMBOLO"

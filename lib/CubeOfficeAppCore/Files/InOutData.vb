@@ -70,8 +70,8 @@ Namespace CubeOfficeAppCore
 
         ''' <summary>
         ''' The GPS stations and rover points of survey s as topo points: each one moves the point of the same
-        ''' name (created when missing, on the station's layer and style) to its grid coordinates at
-        ''' ground. soloBasi: only the stations; conBaselines: the rover points too; seleziona: select the
+        ''' name (created when missing, on the station's layer and style, the default style when it has none)
+        ''' to its grid coordinates at ground. soloBasi: only the stations; conBaselines: the rover points too; seleziona: select the
         ''' points touched; soloAttivi: skip elements whose gpsAttivo is 0.
         ''' </summary>
         Public Sub importaGpsComePuntiTopo(s As CubeSurvey, nSurvey As Integer, soloBasi As Boolean, conBaselines As Boolean, seleziona As Boolean, soloAttivi As Boolean)
@@ -98,6 +98,7 @@ Namespace CubeOfficeAppCore
                 p.HFont = g.gpsHFont : p.ColoreSimb = g.gpsColoreSimb : p.ColoreTxt = g.gpsColoreTxt
                 If g.gpsNomeFont <> "" Then p.NomeFont = g.gpsNomeFont
                 p.OffsetX = g.gpsOffset.x : p.OffsetY = g.gpsOffset.y
+                If g.gpsDimSimb = 0 AndAlso g.gpsHFont = 0 Then PtiTopo.ValoriDefaultPuntiTopo(p)
                 p.Descrizione = g.info
             End If
             For i = p.GetCoordSourcesCount - 1 To 0 Step -1

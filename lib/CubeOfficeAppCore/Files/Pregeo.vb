@@ -65,7 +65,7 @@ Namespace CubeOfficeAppCore
                         If c.Length > 6 Then m.InfoPunto = c(6).Trim()
                     Case "5"
                         Dim nome = c(1).Trim()
-                        Dim p = If(doc.PuntiTopo.PointByName(nome), doc.PuntiTopo.AddNewPoint(nome))
+                        Dim p = If(doc.PuntiTopo.PointByName(nome), PtiTopo.ValoriDefaultPuntiTopo(doc.PuntiTopo.AddNewPoint(nome)))
                         p.AddFixedCoords(False, New co3d(n(2), n(3), n(4)))
                         nPiano += 1
                     Case "7"

@@ -71,14 +71,7 @@ Namespace CubeOfficeAppCore
                 p.Descrizione = Convert.ToString(r.Cells(4).Value)
                 p.Code = Convert.ToString(r.Cells(5).Value)
                 p.Layer = doc.GetLayers().GetActiveLayerIndex()
-                p.ColoreSimb = 1
-                p.ColoreTxt = var_global.ImpostDis(1)
-                p.DimSimb = 2
-                p.HFont = 4
-                p.OffsetX = p.DimSimb / 2 * 1.1
-                p.OffsetY = p.HFont / 6
-                p.Simbolo = 1
-                p.Etichetta = "[nome]"
+                PtiTopo.ValoriDefaultPuntiTopo(p)
             Next
             If AppReferences.RitoIntf IsNot Nothing Then
                 AppReferences.RitoIntf.doaggiornaautogestioneprogetto()
