@@ -188,7 +188,7 @@ Partial Public Class rito
 
                         AggiornaAutoGestioneProgetto()
 
-                        LblIstruz.Text = MsgLoaderImp.GetMsg(2554) '"Specificare vertice contorno di inserimento (ESC per terminare)..."
+                        LblIstruz.Text = MsgLoaderImp.GetMsg(2554) '"Selezionare punto topografico da inserire nel contorno (ESC per terminare)..."
 
                         CmdIS.VarCmdS = 1
                         CmdIS.VarCmdOpDef = MsgLoaderImp.GetMsg(1070)

@@ -546,8 +546,9 @@ Module Rito_InviaComando
 
                     'Nuovo comando zoom completo dalla barra del ribbon
                 Case ClsCmd.GetCmdName(1095)
-                    ' In views 1 and 2 a two-point window zoom starts. Here it is refused while
-                    ' any transparent command is active, with no exception for 2626, and the hand
+                    ' In views 1 and 2 a dynamic pan starts: the view follows the mouse dragged
+                    ' with the left button until x is typed. Here it is refused while any
+                    ' transparent command is active, with no exception for 2626, and the hand
                     ' cursor is set only in view 1. In view 3 the toolbar switches to dynamic pan,
                     ' with selection and orbit unchecked.
                     If ActWnd = 1 Or ActWnd = 2 Then
@@ -557,7 +558,7 @@ Module Rito_InviaComando
                         Else
                             L_CmdIS.IstruzMem = rito.LblIstruz.Text
                             L_CmdIS.StdToMem()
-                            rito.LblIstruz.Text = MsgLoaderImp.GetMsg(440) 'Prima Estremo Finestra di zoom
+                            rito.LblIstruz.Text = MsgLoaderImp.GetMsg(440) 'Pan dinamico (X=Fine)
                             L_CmdIS.VarCmdP = StriCmd : L_CmdIS.VarCmdS = 1 : L_CmdIS.VarCmdOpDef = MsgLoaderImp.GetMsg(1380)
                             L_CmdIS.CmdTrasp = True
                             If ActWnd = 1 Then

@@ -110,7 +110,7 @@ Partial Public Class rito
                     ' This restores state 1, the state checked on entry, so the next input adds
                     ' another point.
                     CmdIS.VarCmdS = 1
-                    LblIstruz.Text = CubeOfficeAppCore.MsgLoaderImp.GetMsg(1247)
+                    LblIstruz.Text = CubeOfficeAppCore.MsgLoaderImp.GetMsg(1218)
                     ' The next proposed name is built from .Nome, the name the point ended up
                     ' with, not the name that was requested.
                     NomeProposto = New PointStdName(.Nome)

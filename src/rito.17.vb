@@ -224,7 +224,7 @@ Partial Public Class rito
                 NumVC = 2
                 CmdIS.VarCmdS = 3
                 CmdIS.VarCmdOpDef = ""
-                LblIstruz.Text = MsgLoaderImp.GetMsg(1929)  '  secondo vertice
+                LblIstruz.Text = MsgLoaderImp.GetMsg(1929)  '  centro della curva
             End If
         ElseIf CmdIS.VarCmdS = 3 Then
             If EstraiCoordinate(StriCmd, WCoord, i_attr, 0, "") Then
@@ -233,7 +233,7 @@ Partial Public Class rito
                 NumVC = 3
                 CmdIS.VarCmdS = 4
                 CmdIS.VarCmdOpDef = ""
-                LblIstruz.Text = MsgLoaderImp.GetMsg(1930)  '  compimento dell'arco
+                LblIstruz.Text = MsgLoaderImp.GetMsg(1930)  '  numero di picchetti
             End If
         ElseIf CmdIS.VarCmdS = 4 Then
             If EstraiCoordinate(StriCmd, WCoord, i_attr, LocalVarDouble(0), "") Then
@@ -542,7 +542,7 @@ Partial Public Class rito
             ' and 2 to shoot more points from them. Any other command restarts at step 1 with the
             ' coordinates cleared.
             If CmdIS.VarCmdP = MsgLoaderImp.GetMsg(1308) Then
-                LblIstruz.Text = MsgLoaderImp.GetMsg(1918)  'Inserire secondo vertice cambiamento direzione
+                LblIstruz.Text = MsgLoaderImp.GetMsg(1918)  'Inserire il punto da proiettare
                 CmdIS.VarCmdS = 3
                 CmdIS.VarCmdOpDef = ""
                 NumVC = 2

@@ -548,7 +548,7 @@ RestartLoop:
                     MessageBox.Show(MsgLoaderImp.GetMsg(1842), MsgLoaderImp.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 End If
                 CmdIS.VarCmdS = 1
-                LblIstruz.Text = MsgLoaderImp.GetMsg(1193)
+                LblIstruz.Text = MsgLoaderImp.GetMsg(1825)
                 CmdIS.VarCmdOpDef = ""
             End If
         End If

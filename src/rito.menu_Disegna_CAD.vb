@@ -347,7 +347,7 @@ Partial Public Class rito
                 CmdIS.VarCmdOpDef = ""
             End If
 
-        ElseIf Me.CmdIS.VarCmdS = 5 Then 'acquisizione della distanza tra le righe
+        ElseIf Me.CmdIS.VarCmdS = 5 Then 'acquisizione della distanza tra le colonne (passo in X)
             If EstraiCoordinate(StriCmd, ptTmp3D, noz, CmdExternalData.LocalVarDouble(0), "") Then
                 CmdExternalData.LocalVarSingle(0) = CmdExternalData.LocalVarDouble(0)
                 LblIstruz.Text = MsgLoaderImp.GetMsg(1818)
@@ -355,7 +355,7 @@ Partial Public Class rito
                 CmdIS.VarCmdOpDef = ""
             End If
 
-        ElseIf Me.CmdIS.VarCmdS = 6 Then 'acquisizione della distanza tra le colonne
+        ElseIf Me.CmdIS.VarCmdS = 6 Then 'acquisizione della distanza tra le righe (passo in Y)
             If EstraiCoordinate(StriCmd, ptTmp3D, noz, CmdExternalData.LocalVarDouble(0), "") Then
                 CmdExternalData.LocalVarSingle(1) = CmdExternalData.LocalVarDouble(0)
                 LblIstruz.Text = MsgLoaderImp.GetMsg(1819)

@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Text.RegularExpressions
 Imports Xunit
 Imports AppShared
 Imports AppShared.LanguageIDs
@@ -28,7 +29,7 @@ Namespace Catalogue
             109000}
         Private Shared ReadOnly OptionIds() As Integer = {
             828, 1064, 1070, 1138, 1618, 1619, 1622, 1623, 1624, 1625, 1626, 1731, 1733, 1738, 1769, 2585, 2586, 2627, 2628, 2790, _
-            2791}
+            2791, 10265, 10266, 10267, 10268}
         ' Command words the dispatchers test as literals.
         Private Shared ReadOnly LiteralCmds() As String = {
             "archmisurate", "archpunti", "cancpvpd", "collegagps", "collegastaz", "contornonc", "contornonp", "contornont", "contornorc", "contornorp", _
@@ -76,6 +77,33 @@ Namespace Catalogue
             Dim prompt As String = "", isc As Short, inizia, aspetta As Boolean, numVC As Integer
             Assert.True(New ClsCmd().EseguiComandoInviato(AppWindowIDs.ActiveWindowEnum.wndCAD2D, ClsCmd.GetCmdName(803), cmd.VarCmdP, prompt, cmd.VarCmdS, cmd.VarCmdOpDef, cmd.CmdTrasp, isc, inizia, aspetta, numVC))
             Assert.Equal(MsgLoaderImp.GetMsg(2811), prompt)
+        End Sub
+
+        <Fact>
+        Public Sub PromptOptionsAreTheAnswersTheirStepReads()
+            ' Prompt, then the answers its step reads ("#n": the catalogue's word n). The prompt offers them as
+            ' "X=..." and as {..} / [..] option buttons, whose text is sent as typed: just those, in each language.
+            Dim opzioni As New Dictionary(Of Integer, String) From {
+                {437, "#2363 #496 #497 #498 #1228"}, {440, "#1380"}, {450, "0 1 2 3"}, {452, "0 1 2 3"}, {507, "0 1 2"},
+                {512, "1 2 3 4"}, {516, "0 255"}, {520, "#1618 #1619"}, {600, "#601"}, {824, "#825"}, {827, "#825 #828"},
+                {1065, "#825 #1064"}, {1066, "#1067 #825"}, {1069, "#825"}, {1072, "#825 #1067"}, {1073, "#825"},
+                {1137, "#1138"}, {1179, "#1070"}, {1527, "#1380"}, {1621, "#1622 #1623 #1624 #1625 #1626"}, {1686, "#1380"},
+                {1732, "#1733"}, {1737, "#1738"}, {1764, "#601"}, {1768, "#1769"}, {1809, "#1810"}, {1950, "#1070"},
+                {2554, "#1070"}, {2561, "#825 #1067"}, {2805, "#2585 #2586"}, {2807, "#825"}}
+            For Each id In {444, 514, 515, 523, 525, 527, 529, 530, 1620, 2413}
+                opzioni.Add(id, "#2627 #2628")
+            Next
+            For Each lang In {LanguageID.ita, LanguageID.eng, LanguageID.por}
+                MsgLoaderImp.SelectLanguage(lang)
+                For Each o In opzioni
+                    Dim testo As String = MsgLoaderImp.GetMsg(o.Key)
+                    Dim offerte = Regex.Matches(testo, "(\w+)=|[{\[]([^}\]]*)[}\]]").Cast(Of Match)().
+                        Select(Function(m) (m.Groups(1).Value & m.Groups(2).Value).ToLower()).Distinct().OrderBy(Function(w) w)
+                    Dim lette = o.Value.Split(" "c).Select(Function(w) If(w.StartsWith("#"), MsgLoaderImp.GetMsg(CInt(w.Substring(1))), w)).OrderBy(Function(w) w)
+                    Assert.True(lette.SequenceEqual(offerte), $"{lang} {o.Key} '{testo}'")
+                Next
+            Next
+            MsgLoaderImp.SelectLanguage(LanguageID.ita)
         End Sub
 
         <Fact>

@@ -340,6 +340,24 @@ Namespace Jobs
             AssertVertice(l, 2, 10, 180)
             F.Digita("")
         End Sub
+
+        <Fact>
+        Public Sub CopiaserieTakesRowsAndColumnsAsItsPromptsAskThem()
+            Linea(30, 10, 40, 10)
+            Dim n = Ents.GetCount()
+            Seleziona("copiaserie", 35, 10)
+            F.Digita("0,0", "0,20")
+            ' Each answer as its prompt reads: 2 rows 10 apart, 3 columns 5 apart.
+            For i = 1 To 4
+                Dim p = F.Main.LblIstruz.Text
+                F.Digita(If(p.Contains("Numero"), If(p.Contains("righe"), "2", "3"), If(p.Contains("righe"), "10", "5")))
+            Next
+            Assert.Equal(n + 6, Ents.GetCount())
+            AssertVertice(Ents.EntDisPiantaByIndex(n + 3), 1, 40, 30)
+            AssertVertice(Ents.EntDisPiantaByIndex(n + 4), 1, 30, 40)
+            Annulla()
+            Assert.Equal(n, Ents.GetCount())
+        End Sub
     End Class
 
 End Namespace
