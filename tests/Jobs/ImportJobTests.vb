@@ -251,6 +251,19 @@ Namespace Jobs
             Assert.False(r.Enabled)
             Assert.Equal(n, pcs.GetCount())
         End Sub
+
+        <Fact>
+        Public Sub CxfinRefusesAFileCutOffInsideAParcelWithNothingAdded()
+            Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "ijtx.cxf")
+            Scrivi(file, "MAPPA", "F1", "2000", "BORDO", "123", "2", "0", "5", "5", "5", "5", "0", "4", "0", "0", "10")
+            Dim n = Doc.GetContorni().GetCount(), ne = Doc.GetEntDisPianta().GetCount()
+            ScegliFile(file)
+            Dim r = Rispondi("OK")
+            F.Digita("cxfin")
+            Assert.False(r.Enabled)
+            Assert.Equal(n, Doc.GetContorni().GetCount())
+            Assert.Equal(ne, Doc.GetEntDisPianta().GetCount())
+        End Sub
     End Class
 
 End Namespace

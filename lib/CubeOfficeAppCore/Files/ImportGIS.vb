@@ -62,7 +62,11 @@ Namespace CubeOfficeAppCore
         ''' </summary>
         Public Sub ImportaFileCXF(file As String)
             Dim layer = LayerByName(IO.Path.GetFileNameWithoutExtension(file), True, False)
-            LeggiMappaCXF(file, layer, layer, layer, "", True)
+            Try
+                LeggiMappaCXF(file, layer, layer, layer, "", True)
+            Catch ex As Exception
+                MessageBox.Show(ex.Message, MsgLoaderImp.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Try
         End Sub
 
         ''' <summary>The CXF reader: parcels, buildings (codes ending in "+") and texts on their layers; fiducial points named prefisso + "PF" + code, only with conFiduciali.</summary>
