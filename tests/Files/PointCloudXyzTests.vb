@@ -1,7 +1,7 @@
 Imports Xunit
 Imports CubePCLCoreInterop
 
-Namespace Stubs
+Namespace FilesTests
     Public Class PointCloudXyzTests
 
         Private Shared Function Carica(ByVal estensione As String, ByVal testo As String, ByRef nuvola As StxPointCloud) As Integer
