@@ -39,25 +39,6 @@ Namespace Jobs
             If errore IsNot Nothing Then Throw New Exception(errore.Message, errore)
         End Sub
 
-        ' Closes every message box the job shows while it runs and returns their texts.
-        Private Function Messaggi(azione As Action) As List(Of String)
-            Dim testi As New List(Of String)
-            Dim tm As New Timer With {.Interval = 100}
-            AddHandler tm.Tick, Sub()
-                                    For Each mb In Application.OpenForms.Cast(Of Form).Where(Function(x) x.GetType().Name = "MessageBoxForm").ToList()
-                                        testi.Add(CStr(mb.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(mb)))
-                                        mb.Close()
-                                    Next
-                                End Sub
-            tm.Start()
-            Try
-                azione()
-            Finally
-                tm.Dispose()
-            End Try
-            Return testi
-        End Function
-
         ' The link variant only says it needs a dedicated key. The manager variant opens the activation
         ' dialog: OK with the fields empty names the licensee as invalid; with the fields filled, the
         ' purchase code is refused by the licence library, and the dialog stays open.

@@ -6,21 +6,13 @@ Namespace Jobs
     ' The draw commands typed on the command line, each ending with its entity in the drawing.
     <Collection("rito"), Trait("Category", "Rito")>
     Public Class DrawJobTests
-        Private ReadOnly F As RitoFixture
+        Inherits SenzaSnap
 
         Public Sub New(f As RitoFixture)
-            Me.F = f
-            ' Object snap off: it pulls a typed point onto a drawn one nearby at the window's scale.
-            F.Main.SnapOggetto = False
+            MyBase.New(f)
             ' Picks by typed point find only what the window shows.
             F.Digita("zoomfi", "-10,-10", "40,20")
         End Sub
-
-        Private Shared ReadOnly Property Ents As CubeDoc.CubeEntDisPianta
-            Get
-                Return CubeOfficeAppCore.var_global.getActiveDocument().GetEntDisPianta()
-            End Get
-        End Property
 
         ' Types the lines, closing any message box the command shows; returns the new entities and the boxes' texts.
         ' Answers the text dialog with this text.
@@ -28,20 +20,13 @@ Namespace Jobs
 
         Private Function Disegna(avvisi As List(Of String), ParamArray righe() As String) As List(Of CubeDoc.Types.Disegno)
             Dim prima = Ents.GetCount()
-            Dim t As New Timer With {.Interval = 100}
-            AddHandler t.Tick, Sub()
-                                   For Each fm As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                       If fm.GetType().Name = "MessageBoxForm" Then
-                                           If avvisi IsNot Nothing Then avvisi.Add(fm.Text)
-                                           fm.Close()
-                                       ElseIf TypeOf fm Is CubeOfficeAppCore.frm_txt AndAlso fm.Visible Then
-                                           fm.GetType().GetField("TxtTesto", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(fm).Text = TestoDaDare
-                                           fm.DialogResult = DialogResult.OK
-                                       End If
-                                   Next
-                               End Sub
-            t.Start()
-            Try
+            Using Rispondi(DialogResult.Cancel, avvisi,
+                           Sub(fm)
+                               If TypeOf fm Is CubeOfficeAppCore.frm_txt AndAlso fm.Visible Then
+                                   fm.GetType().GetField("TxtTesto", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(fm).Text = TestoDaDare
+                                   fm.DialogResult = DialogResult.OK
+                               End If
+                           End Sub)
                 For Each r In righe
                     ' "clic x,y": a click on the drawing at that point (selection reads the clicked pixel).
                     If r.StartsWith("clic ") Then
@@ -51,9 +36,7 @@ Namespace Jobs
                     End If
                     F.Digita(r)
                 Next
-            Finally
-                t.Stop()
-            End Try
+            End Using
             Dim nuove As New List(Of CubeDoc.Types.Disegno)
             For i = prima + 1 To Ents.GetCount()
                 nuove.Add(Ents.EntDisPiantaByIndex(i))

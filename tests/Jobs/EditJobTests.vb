@@ -7,27 +7,11 @@ Namespace Jobs
     ' The edit commands typed on the command line, each followed by undo.
     <Collection("rito"), Trait("Category", "Rito")>
     Public Class EditJobTests
-        Implements IDisposable
-        Private ReadOnly F As RitoFixture
-        Private ReadOnly Snap As Boolean
+        Inherits SenzaSnap
 
-        ' Object snap off: with the view zoomed out to the whole drawing it would pull typed points onto
-        ' nearby ends.
         Public Sub New(f As RitoFixture)
-            Me.F = f
-            Snap = f.Main.SnapOggetto
-            f.Main.SnapOggetto = False
+            MyBase.New(f)
         End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            F.Main.SnapOggetto = Snap
-        End Sub
-
-        Private Shared ReadOnly Property Ents As CubeDoc.CubeEntDisPianta
-            Get
-                Return var_global.getActiveDocument().GetEntDisPianta()
-            End Get
-        End Property
 
         ' A left click on the drawing at x,y as the 2D view sends it (zoomed to the limits so it is on screen).
         Private Sub Clic(x As Double, y As Double)
@@ -51,34 +35,6 @@ Namespace Jobs
 
         Private Sub Annulla()
             F.Digita("", "annulla")
-        End Sub
-
-        ' Answers the next message box with the button reading testo, as a user would.
-        Private Shared Sub Rispondi(testo As String)
-            Dim t As New Timer With {.Interval = 100}
-            AddHandler t.Tick,
-                Sub()
-                    For Each fm As Form In Application.OpenForms
-                        For Each b In fm.Controls.OfType(Of Button)()
-                            If b.Text.Replace("&", "") = testo AndAlso fm.Modal Then t.Dispose() : b.PerformClick() : Return
-                        Next
-                    Next
-                End Sub
-            t.Start()
-        End Sub
-
-        ' Fills the next dialog of type T as a user would, then confirms it with OK.
-        Private Shared Sub Compila(Of T As Form)(azione As Action(Of T))
-            Dim tm As New Timer With {.Interval = 100}
-            AddHandler tm.Tick,
-                Sub()
-                    Dim fm = Application.OpenForms.OfType(Of T)().FirstOrDefault()
-                    If fm Is Nothing OrElse Not fm.Visible Then Return
-                    tm.Dispose()
-                    azione(fm)
-                    fm.DialogResult = DialogResult.OK
-                End Sub
-            tm.Start()
         End Sub
 
         Private Shared Function Campi(c As Control) As IEnumerable(Of TextBox)

@@ -13,41 +13,6 @@ Namespace Jobs
             Me.F = f
         End Sub
 
-        Private Shared ReadOnly Property Doc As CubeDoc.CubeDocument
-            Get
-                Return var_global.getActiveDocument()
-            End Get
-        End Property
-
-        ' Answers the next dialogs in turn as a user would: a file dialog with the path typed in its name box (or
-        ' "|N": its file type N chosen first), other forms with the button or option reading the answer.
-        Private Shared Sub Rispondi(ParamArray risposte() As String)
-            Dim coda As New Queue(Of String)(risposte)
-            Dim t As New Timer With {.Interval = 100}
-            AddHandler t.Tick,
-                Sub()
-                    Dim fm = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(x) x.Modal)
-                    If fm Is Nothing Then Return
-                    Dim caselle = fm.Controls.OfType(Of ComboBox)()
-                    Dim nome = caselle.FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
-                    If nome IsNot Nothing AndAlso coda.Peek().StartsWith("|") Then
-                        caselle.First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDownList).SelectedIndex = CInt(coda.Dequeue().Substring(1)) - 1
-                        Return
-                    End If
-                    Dim b = Bottoni(fm).FirstOrDefault(Function(x) (nome Is Nothing AndAlso x.Text.Replace("&", "") = coda.Peek()) OrElse (nome IsNot Nothing AndAlso (x.Text = "Open" OrElse x.Text = "Save")))
-                    If b Is Nothing Then Return
-                    If nome IsNot Nothing Then nome.Text = coda.Peek()
-                    coda.Dequeue()
-                    If coda.Count = 0 Then t.Dispose()
-                    fm.BeginInvoke(New Action(Sub() If TypeOf b Is RadioButton Then CType(b, RadioButton).PerformClick() Else CType(b, Button).PerformClick()))
-                End Sub
-            t.Start()
-        End Sub
-
-        Private Shared Function Bottoni(c As Control) As IEnumerable(Of ButtonBase)
-            Return c.Controls.OfType(Of ButtonBase)().Concat(c.Controls.Cast(Of Control)().SelectMany(Function(x) Bottoni(x)))
-        End Function
-
         <Fact>
         Public Sub SalvanomeThenApriBringsBackTheSavedJob()
             Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "fjt.thp")

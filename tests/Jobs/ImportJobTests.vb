@@ -7,25 +7,11 @@ Namespace Jobs
     ' Copy and paste through the clipboard, and the DXF and point-cloud imports, typed on the command line.
     <Collection("rito"), Trait("Category", "Rito")>
     Public Class ImportJobTests
-        Implements IDisposable
-        Private ReadOnly F As RitoFixture
-        Private ReadOnly Snap As Boolean
+        Inherits SenzaSnap
 
         Public Sub New(f As RitoFixture)
-            Me.F = f
-            Snap = f.Main.SnapOggetto
-            f.Main.SnapOggetto = False
+            MyBase.New(f)
         End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            F.Main.SnapOggetto = Snap
-        End Sub
-
-        Private Shared ReadOnly Property Doc As CubeDoc.CubeDocument
-            Get
-                Return var_global.getActiveDocument()
-            End Get
-        End Property
 
         ' A left click on the drawing at x,y as the 2D view sends it.
         Private Sub Clic(x As Double, y As Double)
@@ -33,38 +19,6 @@ Namespace Jobs
             Dim r = F.Main.mCAD2DWindow.R2S2D
             F.Main.ScrClick = New Point(CInt(r.RealToScreenX(x)), CInt(r.RealToScreenY(y)))
             F.Digita(x & "," & y)
-        End Sub
-
-        ' Answers the next message box with the button reading testo, as a user would; the timer stops once it has.
-        Private Shared Function Rispondi(testo As String) As Timer
-            Dim t As New Timer With {.Interval = 100}
-            AddHandler t.Tick,
-                Sub()
-                    For Each fm As Form In Application.OpenForms
-                        For Each b In fm.Controls.OfType(Of Button)()
-                            If b.Text.Replace("&", "") = testo AndAlso fm.Modal Then t.Dispose() : b.PerformClick() : Return
-                        Next
-                    Next
-                End Sub
-            t.Start()
-            Return t
-        End Function
-
-        ' Answers the next file dialog with the path, as a user typing it and pressing Open.
-        Private Shared Sub ScegliFile(path As String)
-            Dim t As New Timer With {.Interval = 100}
-            AddHandler t.Tick,
-                Sub()
-                    For Each fm As Form In Application.OpenForms
-                        Dim nome = fm.Controls.OfType(Of ComboBox)().FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
-                        If Not fm.Modal OrElse nome Is Nothing Then Continue For
-                        t.Dispose()
-                        nome.Text = path
-                        fm.Controls.OfType(Of Button)().First(Function(b) b.Text = "Open").PerformClick()
-                        Return
-                    Next
-                End Sub
-            t.Start()
         End Sub
 
         Private Shared Sub Scrivi(file As String, ParamArray righe() As String)
@@ -143,7 +97,7 @@ Namespace Jobs
                 "0", "ENDSEC", "0", "EOF")
             Dim ents = Doc.GetEntDisPianta(), layers = Doc.GetLayers()
             Dim n = ents.GetCount(), nl = layers.GetCount()
-            ScegliFile(file)
+            Rispondi(file)
             F.Digita("dxfin")
             Assert.Equal(n + 3, ents.GetCount())
             Dim muri = layers.LayerByIndex(layers.LayerIndexByName("IJTMURI"))
@@ -175,7 +129,7 @@ Namespace Jobs
                 "41", "2", "42", "2", "50", "90", "0", "ENDSEC", "0", "EOF")
             Dim ents = Doc.GetEntDisPianta()
             Dim n = ents.GetCount()
-            ScegliFile(file)
+            Rispondi(file)
             F.Digita("dxfin")
             Assert.Equal(n + 2, ents.GetCount())
             Dim l = ents.EntDisPiantaByIndex(n + 1), a = ents.EntDisPiantaByIndex(n + 2)
@@ -192,8 +146,7 @@ Namespace Jobs
             For Each nome In {"ijtx.dxf", "ijtx.dwg"}
                 file = IO.Path.Combine(IO.Path.GetTempPath(), nome)
                 Scrivi(file, "not", "a", "drawing")
-                ScegliFile(file)
-                Dim r = Rispondi("OK")
+                Dim r = Rispondi(file, "OK")
                 F.Digita("dxfin")
                 Assert.False(r.Enabled)
             Next
@@ -206,7 +159,7 @@ Namespace Jobs
             Scrivi(file, "# x y z", "1 2 3", "4.5,6,7", "-1;8;9 255 0 0", "")
             Dim pcs = Doc.GetPointClouds()
             Dim n = pcs.GetCount()
-            ScegliFile(file)
+            Rispondi(file)
             F.Digita("pclin")
             Assert.Equal(n + 1, pcs.GetCount())
             Dim c As CubeDoc.CubePointCloudBase = pcs.PointCloudByIndex_Base0(n)
@@ -228,8 +181,7 @@ Namespace Jobs
             Scrivi(file, "1 2 3", "4 5")
             Dim pcs = Doc.GetPointClouds()
             Dim n = pcs.GetCount()
-            ScegliFile(file)
-            Dim r = Rispondi("OK")
+            Dim r = Rispondi(file, "OK")
             F.Digita("pclin")
             Assert.False(r.Enabled)
             Assert.Equal(n, pcs.GetCount())

@@ -18,23 +18,8 @@ Namespace Jobs
             Application.DoEvents()
         End Sub
 
-        ' Texts of the message boxes answered by Rispondi (Mono's box keeps its text in msgbox_text).
+        ' Texts of the message boxes the job opens (e.g. "set the predefined reference system?"), answered by Rispondi.
         Private Shared ReadOnly Letti As New List(Of String)
-
-        ' Answers every message box the job opens (e.g. "set the predefined reference system?") with r.
-        Private Shared Function Rispondi(r As DialogResult) As Timer
-            Dim t As New Timer With {.Interval = 300}
-            AddHandler t.Tick, Sub()
-                                   For Each fo In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList()
-                                       Dim c = fo.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                                       If c Is Nothing Then Continue For
-                                       Letti.Add(CStr(c.GetValue(fo)))
-                                       fo.DialogResult = r
-                                   Next
-                               End Sub
-            t.Start()
-            Return t
-        End Function
 
         <Fact>
         Public Sub StartLeavesViewsDocumentAndAWideCommandLine()
@@ -61,7 +46,7 @@ Namespace Jobs
 
         <Fact>
         Public Sub SavedJobOpensAgainWithTheSameDocumentAndJoinsTheRecentList()
-            Dim t = Rispondi(DialogResult.No)
+            Dim t = Rispondi(DialogResult.No, Letti)
             Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "jrito_job." & AppReferences.AppStartup.fileExtens)
             IO.File.Delete(file)
             F.Digita("linea", "0,0", "10,5", "")
@@ -94,7 +79,7 @@ Namespace Jobs
 
         <Fact>
         Public Sub LanguageButtonsChangeTheCaptionsAndBack()
-            Dim t = Rispondi(DialogResult.OK)
+            Dim t = Rispondi(DialogResult.OK, Letti)
             Dim lingue = F.Main.RibbonButtonLingua.DropDownItems.Cast(Of RibbonItem)().ToList()
             Assert.True(lingue.Count >= 2)
             Dim testi As New List(Of String)
@@ -133,7 +118,7 @@ Namespace Jobs
             Assert.Equal({False, True}, {lay.LayerByIndex(i).Visibile, lay.LayerByIndex(i).Bloccato})
             ' with nothing selected the command says so and stays at its selection step
             Letti.Clear()
-            Using Rispondi(DialogResult.OK)
+            Using Rispondi(DialogResult.OK, Letti)
                 Premi(F.Main.RibbonButtonLayerBlocca)
                 F.Digita(MsgLoaderImp.GetMsg(601))
             End Using
@@ -146,7 +131,7 @@ Namespace Jobs
 
         <Fact>
         Public Sub MeasureButtonsShowDistanceAndArea()
-            Dim t = Rispondi(DialogResult.OK)
+            Dim t = Rispondi(DialogResult.OK, Letti)
             Letti.Clear()
             Premi(F.Main.RibbonButtonMisDist)
             F.Digita("0,0,0", "3,4,12")
@@ -194,7 +179,7 @@ Namespace Jobs
             Assert.Contains(F.Main.mSchemaLibretto.LineeSchemaLibrettoTPS, Function(l) l.Punto1 = "JS1" AndAlso l.Punto2 = "JM1")
             Letti.Clear()
             frm_selezionaLibretto.lastSelectedSurveyName = ""
-            Using r = Rispondi(DialogResult.OK), g = Guida(Of frm_leggeFileLibretto)(Sub(fo) fo.DialogResult = DialogResult.Cancel)
+            Using r = Rispondi(DialogResult.OK, Letti), g = Guida(Of frm_leggeFileLibretto)(Sub(fo) fo.DialogResult = DialogResult.Cancel)
                 Premi(F.Main.RibbonButtonVedilibretto)
             End Using
             Assert.Empty(Letti)
@@ -267,7 +252,7 @@ Namespace Jobs
             var_global.FileThpAperto = aperto
             Dim n = var_global.getActiveDocument().GetEntDisPianta().GetCount()
             Letti.Clear()
-            Using Rispondi(DialogResult.OK)
+            Using Rispondi(DialogResult.OK, Letti)
                 chiama("ApriFileRecente", {"/nonexistent/x.job"})
             End Using
             Assert.Equal({MsgLoaderImp.GetMsg(1992)}, Letti)
@@ -278,7 +263,7 @@ Namespace Jobs
         Public Sub ClosingAnUnsavedJobAsksAndNoKeepsTheWindow()
             F.Digita("linea", "0,0", "1,1", "")
             Assert.False(var_global.Salvato)
-            Dim t = Rispondi(DialogResult.No)
+            Dim t = Rispondi(DialogResult.No, Letti)
             F.Main.Close()
             Application.DoEvents()
             t.Dispose()

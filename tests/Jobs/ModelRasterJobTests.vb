@@ -10,46 +10,24 @@ Namespace Jobs
     ' vertex and direction points.
     <Collection("rito"), Trait("Category", "Rito")>
     Public Class ModelRasterJobTests
-        Private ReadOnly F As RitoFixture
+        Inherits SenzaSnap
         Private ReadOnly Avvisi As New List(Of String)
         Private Shared ReadOnly IC As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
 
         Public Sub New(f As RitoFixture)
-            Me.F = f
+            MyBase.New(f)
             ' a new job asks whether to set the predefined reference system: no
-            Dim t As New Timer With {.Interval = 100}
-            AddHandler t.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList().ForEach(Sub(x) x.DialogResult = DialogResult.No)
-            t.Start()
-            F.Main.NuovoLavoroSub(True)
-            t.Dispose()
+            Using Rispondi(DialogResult.No)
+                F.Main.NuovoLavoroSub(True)
+            End Using
             Rito_ResettaComandi.ResettaComandi()
-            F.Main.SnapOggetto = False
             F.Digita("zoomfi", "-5,-15", "75,25")
         End Sub
-
-        Private Shared ReadOnly Property Doc As CubeDoc.CubeDocument
-            Get
-                Return var_global.getActiveDocument()
-            End Get
-        End Property
 
         ' Presses the button, then types the lines; message boxes are answered with risposta (their texts go
         ' to Avvisi), other dialogs are handed to dialogo.
         Private Sub Esegui(b As RibbonItem, risposta As DialogResult, dialogo As Action(Of Form), ParamArray righe() As String)
-            Dim t As New Timer With {.Interval = 100}
-            AddHandler t.Tick, Sub()
-                                   For Each fm In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList()
-                                       Dim c = fm.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                                       If c IsNot Nothing Then
-                                           Avvisi.Add(CStr(c.GetValue(fm)))
-                                           fm.DialogResult = risposta
-                                       ElseIf dialogo IsNot Nothing Then
-                                           dialogo(fm)
-                                       End If
-                                   Next
-                               End Sub
-            t.Start()
-            Try
+            Using Rispondi(risposta, Avvisi, dialogo)
                 GetType(RibbonItem).GetMethod("Premi", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(b, {True})
                 For Each r In righe
                     ' "clic x,y" also puts the mouse there, for the commands that pick where it was clicked
@@ -60,25 +38,7 @@ Namespace Jobs
                     End If
                     F.Digita(r)
                 Next
-            Finally
-                t.Dispose()
-            End Try
-        End Sub
-
-        ' Opens file in the open-file dialog (Mono's: its file-name box and Open button).
-        Private Shared Sub Apri(fm As Form, file As String)
-            Dim tutti As New List(Of Control)
-            Dim giu As Action(Of Control) = Nothing
-            giu = Sub(c)
-                      tutti.Add(c)
-                      c.Controls.Cast(Of Control)().ToList().ForEach(giu)
-                  End Sub
-            giu(fm)
-            tutti.OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.Text = "").Text = file
-            ' Mono's dialog makes its image previews on a thread of its own: let it finish before closing the dialog.
-            Dim fine = Date.Now.AddSeconds(1)
-            Do While Date.Now < fine : Application.DoEvents() : Threading.Thread.Sleep(20) : Loop
-            tutti.OfType(Of Button)().First(Function(c) c.Text = "Open").PerformClick()
+            End Using
         End Sub
 
         Private Function Polilinea(chiusa As Boolean, ParamArray punti() As String) As Disegno
@@ -261,7 +221,7 @@ Namespace Jobs
             Using b As New Bitmap(100, 50) : b.Save(file, Imaging.ImageFormat.Png) : End Using
             IO.File.Delete(IO.Path.ChangeExtension(file, "tfw"))
             ' imported through the file dialog, at the origin of the world file it writes
-            Esegui(F.Main.RibbonButtonRasOpen, DialogResult.OK, Sub(fm) Apri(fm, file))
+            Esegui(F.Main.RibbonButtonRasOpen, DialogResult.OK, Sub(fm) ScegliFile(fm, file))
             Assert.Empty(Avvisi)
             Dim img = Doc.GetEntRaster().EntRasterByIndex(Doc.GetEntRaster().GetCount())
             Assert.Equal({file, "100", "0", "-50"}, {img.FileRaster, CStr(img.Bmp.Width), CStr(img.Origine.x), CStr(img.Origine.y)})
@@ -296,7 +256,7 @@ Namespace Jobs
             Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "jmod.emp")
             IO.File.WriteAllLines(file, {"MAPPA", "F1", "2000", "BORDO", "123", "2", "0", "5", "5", "5", "5", "0", "4", "0", "0", "10", "0", "10", "10", "0", "10",
                                          "FIDUCIALE", "7", "1", "5", "5", "5", "5", "FIDUCIALE", "8", "1", "8", "2", "8", "2", "EOF"})
-            Esegui(F.Main.RibbonButtonImpEDM, DialogResult.OK, Sub(fm) Apri(fm, file))
+            Esegui(F.Main.RibbonButtonImpEDM, DialogResult.OK, Sub(fm) ScegliFile(fm, file))
             Assert.Empty(Avvisi)
             Assert.Equal("123", Doc.GetContorni().ContornoByIndex(1).Nome)
             Dim p = Doc.GetPuntiTopo().PointByName("PF7")

@@ -8,20 +8,13 @@ Namespace Jobs
     ' points inside a boundary; the snap and dimension-style settings.
     <Collection("rito"), Trait("Category", "Rito")>
     Public Class SurveyJobTests
-        Private ReadOnly F As RitoFixture
+        Inherits SenzaSnap
 
         Public Sub New(f As RitoFixture)
-            Me.F = f
+            MyBase.New(f)
             Rito_ResettaComandi.ResettaComandi()
-            F.Main.SnapOggetto = False
             F.Digita("zoomfi", "395,395", "425,415")
         End Sub
-
-        Private Shared ReadOnly Property Doc As CubeDoc.CubeDocument
-            Get
-                Return var_global.getActiveDocument()
-            End Get
-        End Property
 
         Private Function NuovoPunto(nome As String, x As Double, y As Double) As CubeDoc.CubePuntoTopo
             Dim p = Doc.GetPuntiTopo().AddNewPoint(nome)
@@ -31,20 +24,15 @@ Namespace Jobs
             Return p
         End Function
 
-        ' Types the lines ("clic x,y" clicks the plan there), closing the message boxes (their titles go to
+        ' Types the lines ("clic x,y" clicks the plan there), closing the message boxes (their texts go to
         ' avvisi); each stake-out dialog shown adds whether it was told of a selected CAD point.
         Private Sub Esegui(avvisi As List(Of String), dialoghi As List(Of String), ParamArray righe() As String)
-            Dim t As New Timer With {.Interval = 100}
-            AddHandler t.Tick, Sub()
-                                   For Each fm As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                       If fm.GetType().Name = "MessageBoxForm" Then avvisi.Add(fm.Text) : fm.Close()
-                                       Dim g = TryCast(fm, frm_StakeOut), s = TryCast(fm, frm_StakeOutTopo)
-                                       If g IsNot Nothing AndAlso Not dialoghi.Contains("gps " & g.pointCADselected) Then dialoghi.Add("gps " & g.pointCADselected)
-                                       If s IsNot Nothing AndAlso Not dialoghi.Contains("topo " & s.pointCADselected) Then dialoghi.Add("topo " & s.pointCADselected)
-                                   Next
-                               End Sub
-            t.Start()
-            Try
+            Using Rispondi(DialogResult.Cancel, avvisi,
+                           Sub(fm)
+                               Dim g = TryCast(fm, frm_StakeOut), s = TryCast(fm, frm_StakeOutTopo)
+                               If g IsNot Nothing AndAlso Not dialoghi.Contains("gps " & g.pointCADselected) Then dialoghi.Add("gps " & g.pointCADselected)
+                               If s IsNot Nothing AndAlso Not dialoghi.Contains("topo " & s.pointCADselected) Then dialoghi.Add("topo " & s.pointCADselected)
+                           End Sub)
                 For Each r In righe
                     If r.StartsWith("clic ") Then
                         r = r.Substring(5)
@@ -53,24 +41,8 @@ Namespace Jobs
                     End If
                     F.Digita(r)
                 Next
-            Finally
-                t.Stop()
-            End Try
+            End Using
         End Sub
-
-        ' Confirms the first open dialog of type T with OK after fai has filled it.
-        Private Shared Function Conferma(Of T As Form)(fai As Action(Of T)) As Timer
-            Dim tm As New Timer With {.Interval = 100}
-            AddHandler tm.Tick, Sub()
-                                    Dim fo = Application.OpenForms.OfType(Of T)().FirstOrDefault()
-                                    If fo Is Nothing Then Return
-                                    tm.Stop()
-                                    fai(fo)
-                                    fo.DialogResult = DialogResult.OK
-                                End Sub
-            tm.Start()
-            Return tm
-        End Function
 
         <Fact>
         Public Sub PicchettamentoDeiPuntiScelti()
@@ -133,18 +105,18 @@ Namespace Jobs
         Public Sub ImpostazioniSnap13EStileQuotePrefisso()
             F.Main.Osnap(13) = True : F.Main.Osnap(14) = False
             Dim letti As New List(Of Boolean)
-            Using Conferma(Of frmImpostazioni)(Sub(fo)
-                                                   letti.AddRange({fo.opOsnap13.Checked, fo.opOsnap14.Checked})
-                                                   fo.opOsnap13.Checked = False : fo.opOsnap14.Checked = True
-                                               End Sub)
+            Using Compila(Of frmImpostazioni)(Sub(fo)
+                                                  letti.AddRange({fo.opOsnap13.Checked, fo.opOsnap14.Checked})
+                                                  fo.opOsnap13.Checked = False : fo.opOsnap14.Checked = True
+                                              End Sub)
                 F.Digita("impostazioni")
             End Using
             Assert.Equal({True, False}, letti)
             Assert.Equal({False, True}, {F.Main.Osnap(13), F.Main.Osnap(14)})
             F.Main.Osnap(14) = False
             F.Main.DMPrefix = "L=" : F.Main.DMSuffix = " m"
-            Using Conferma(Of frm_StileQt)(Sub(fo)
-                                           End Sub)
+            Using Compila(Of frm_StileQt)(Sub(fo)
+                                          End Sub)
                 F.Digita(MsgLoaderImp.GetMsg(10))
             End Using
             Assert.Equal({"L=", " m"}, {F.Main.DMPrefix, F.Main.DMSuffix})

@@ -23,12 +23,6 @@ Namespace Jobs
             End Get
         End Property
 
-        Private ReadOnly Property Doc As CubeDoc.CubeDocument
-            Get
-                Return CubeOfficeAppCore.var_global.getActiveDocument()
-            End Get
-        End Property
-
         ' Raises the panel's mouse event as the window does (OnMouseDown/OnMouseUp/OnMouseWheel).
         Private Shared Sub Mouse(c As Control, evento As String, x As Integer, y As Integer, Optional delta As Integer = 0)
             Dim e As New MouseEventArgs(If(delta = 0, MouseButtons.Left, MouseButtons.None), 1, x, y, delta)
