@@ -50,6 +50,24 @@ Namespace Jobs
             Return ents.EntDisPiantaByIndex(ents.GetCount())
         End Function
 
+        ' The DTM of the 20 x 20 m square at height zBordo (its outline on layer jbordo, then hidden) and of one survey
+        ' point inside it: four faces. Returns the point.
+        Private Function ModelloDTM(nome As String, x As Double, y As Double, z As Double, zBordo As Double) As CubeDoc.CubePuntoTopo
+            Dim p = Doc.GetPuntiTopo().AddNewPoint(nome)
+            F.Main.ValoriDefaultPuntiTopo(p)
+            p.Layer = Doc.GetActiveLayerIndex()
+            p.AddFixedCoords(False, x, y, z)
+            Dim lay = Doc.GetLayers()
+            If Not lay.LayerExists("jbordo") Then lay.AddNewLayer("jbordo")
+            lay.SetActiveLayerIndex(lay.LayerIndexByName("jbordo"))
+            Polilinea(True, {"0,0", "20,0", "20,20", "0,20"}.Select(Function(v) v & "," & zBordo).ToArray())
+            lay.SetActiveLayerIndex(1)
+            Esegui(F.Main.RibbonButtonElabDTM, DialogResult.OK, Nothing, "5,0")
+            Rito_ResettaComandi.ResettaComandi()
+            lay.LayerByIndex(lay.LayerIndexByName("jbordo")).Visibile = False
+            Return p
+        End Function
+
         Private Function Conta(tipo As EntityTypeEnum) As Integer
             Dim ents = Doc.GetEntDisPianta()
             Return Enumerable.Range(1, ents.GetCount()).Count(Function(i) ents.EntDisPiantaByIndex(i).Tipo = tipo)
@@ -145,18 +163,7 @@ Namespace Jobs
         ' Two faces of a convex quad swap their common side for the other diagonal.
         <Fact>
         Public Sub InvertFacesSwapsTheDiagonalOfTwoFaces()
-            Dim p = Doc.GetPuntiTopo().AddNewPoint("C1")
-            F.Main.ValoriDefaultPuntiTopo(p)
-            p.Layer = Doc.GetActiveLayerIndex()
-            p.AddFixedCoords(False, 8, 12, 105)
-            Dim lay = Doc.GetLayers()
-            If Not lay.LayerExists("jbordo") Then lay.AddNewLayer("jbordo")
-            lay.SetActiveLayerIndex(lay.LayerIndexByName("jbordo"))
-            Polilinea(True, "0,0,100", "20,0,100", "20,20,100", "0,20,100")
-            lay.SetActiveLayerIndex(1)
-            Esegui(F.Main.RibbonButtonElabDTM, DialogResult.OK, Nothing, "5,0")
-            Rito_ResettaComandi.ResettaComandi()
-            lay.LayerByIndex(lay.LayerIndexByName("jbordo")).Visibile = False
+            Dim p = ModelloDTM("C1", 8, 12, 105, 100)
             Esegui(F.Main.RibbonButtonDTMInvert, DialogResult.OK, Nothing, "10,0.3", "19.7,10")
             Dim facce = Enumerable.Range(1, Doc.GetEntDisPianta().GetCount()).Select(Function(i) Doc.GetEntDisPianta().EntDisPiantaByIndex(i)).Where(Function(e) e.Tipo = EntityTypeEnum.FACCE3D).ToList()
             Assert.Equal(4, facce.Count)
@@ -284,18 +291,7 @@ Namespace Jobs
         ' The DTM of a hill (20 x 20 m, its top 10 m up in the middle): volume over z = 0 of its four faces 20 * 20 * 10 / 3.
         <Fact>
         Public Sub VolumeOfTheDtmFacesOfAHillOverItsBase()
-            Dim p = Doc.GetPuntiTopo().AddNewPoint("H1")
-            F.Main.ValoriDefaultPuntiTopo(p)
-            p.Layer = Doc.GetActiveLayerIndex()
-            p.AddFixedCoords(False, 10, 10, 10)
-            Dim lay = Doc.GetLayers()
-            If Not lay.LayerExists("jbordo") Then lay.AddNewLayer("jbordo")
-            lay.SetActiveLayerIndex(lay.LayerIndexByName("jbordo"))
-            Polilinea(True, "0,0,0", "20,0,0", "20,20,0", "0,20,0")
-            lay.SetActiveLayerIndex(1)
-            Esegui(F.Main.RibbonButtonElabDTM, DialogResult.OK, Nothing, "5,0")
-            Rito_ResettaComandi.ResettaComandi()
-            lay.LayerByIndex(lay.LayerIndexByName("jbordo")).Visibile = False
+            ModelloDTM("H1", 10, 10, 10, 0)
             Esegui(F.Main.RibbonButtonMisVol, DialogResult.OK, Nothing, "10,0.3", "19.7,10", "10,19.7", "0.3,10", MsgLoaderImp.GetMsg(601), "0,0,0")
             Assert.Equal(1, Avvisi.Count)
             Assert.Equal({"400.000", "0.000", "1333.333"}, Avvisi(0).Split({vbCrLf}, StringSplitOptions.None).Select(Function(r) r.Split(" "c).Last()))
