@@ -123,15 +123,20 @@ Namespace Jobs
 
         <Fact>
         Public Sub AsciiinPointsShowOnThePlanWhereTheyAre()
+            ' a new job, so that zoomli frames these points alone (it asks whether to set the reference system: no)
+            Using Rispondi(DialogResult.No)
+                F.Main.NuovoLavoroSub(True)
+            End Using
             Dim fin = IO.Path.Combine(IO.Path.GetTempPath(), "fjti.txt")
-            IO.File.WriteAllLines(fin, {"FJI1,-800000,-800000,0", "FJI2,-800000,800000,0"})
+            IO.File.WriteAllLines(fin, {"FJI1,100,200,0", "FJI2,100,220,0"})
             Rispondi("...", fin, "OK")
             F.Digita("asciiin")
             F.Digita("zoomli")
-            Dim v = F.Main.mCAD2DWindow, bg = v.PicCADPianta.BackColor.ToArgb()
-            For Each y In {-800000.0, 800000.0}
-                Dim sx = CInt(v.R2S2D.RealToScreenX(-800000.0)), sy = CInt(v.R2S2D.RealToScreenY(y))
-                Assert.True(Enumerable.Range(0, 9).Any(Function(k) v.GBuffers.BufferBitmapPianta.GetPixel(sx + k Mod 3 - 1, sy + k \ 3 - 1).ToArgb() <> bg))
+            ' each point's symbol is drawn there in the default style's colour (ColoreSimb 1)
+            Dim v = F.Main.mCAD2DWindow, rosso = AppShared.GlobalColorTable.GlobalColorTable.ColorTable(1).ToArgb()
+            For Each y In {200.0, 220.0}
+                Dim sx = CInt(v.R2S2D.RealToScreenX(100.0)), sy = CInt(v.R2S2D.RealToScreenY(y))
+                Assert.True(Enumerable.Range(0, 9).Any(Function(k) v.GBuffers.BufferBitmapPianta.GetPixel(sx + k Mod 3 - 1, sy + k \ 3 - 1).ToArgb() = rosso))
             Next
         End Sub
     End Class
