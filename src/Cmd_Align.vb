@@ -194,8 +194,8 @@ Friend Class Cmd_align
                 MemUndo.Write(KK)
                 MemUndo.Close()
                 ' If the user answers Yes, the survey points go into a separate undo record with
-                ' tag 33. Every point in the collection is recorded, moved and deselected, whether
-                ' it was selected or not.
+                ' tag 33. Every selected point in the collection is recorded, moved and deselected;
+                ' unselected points are skipped.
                 If SelezioneAttiva(2) Then
                     If System.Windows.Forms.MessageBox.Show(MsgLoader.GetMsg(1795), MsgLoader.GetMsg(1796), MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                         ReindirFileUndo()
@@ -208,6 +208,10 @@ Friend Class Cmd_align
 
                         For j = 1 To _PuntiTopo.GetCount
                             Dim _puntoTopo As CubePuntoTopo = _PuntiTopo.PointByIndex(j)
+                            If Not _puntoTopo.Sel Then
+                                NonSelPtiTopo = True
+                                Continue For
+                            End If
                             rito.MemorizzaDatiUndoPuntiTopo(KK, _puntoTopo, j)
 
                             vc.x = PDx1 + _puntoTopo.Pos.x * Math.Cos(rotaz) + _puntoTopo.Pos.y * Math.Sin(rotaz)
