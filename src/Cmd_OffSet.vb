@@ -46,7 +46,7 @@ Friend Class Cmd_offset
 				CmdIS.VarCmdS = 3
 				Call SetLblIstruz(MsgLoader.GetMsg(1822) & " (" & NumFormat.MyOutFormat(LocalVarDouble(0), dec_mis, 0) & ")")
 			Else
-				If TipoCop = 0 Then Call ControlloDirezione(P2Click.x, P2Click.y, P2Click.z, _
+				If TipoCop = 0 Then Call ControlloDirezione(P1Click.x, P1Click.y, P1Click.z, _
 					Cop.x, Cop.y, Cop.z, 0)
 				P2Click = Cop
 				' The distance is measured in plan only, so z is ignored. For example, (0,0) to
@@ -165,8 +165,8 @@ Friend Class Cmd_offset
 					va = Cop.x - pSimp.VertexCoords(LocalVarInteger(1)).x
 					vb = Cop.y - pSimp.VertexCoords(LocalVarInteger(1)).y
 					Call ThpCAD.Azimut(va, vb, AzSimp)
-					If (vc < PIGRECO / 4) And Cop.x < pSimp.VertexCoords(LocalVarInteger(1)).x And Cop.x < pSimp.VertexCoords(LocalVarInteger(1) + 1).x Then AzSimpOld = AzSimpOld - PIGRECO
-					If (vc > PIGRECO * 1.75) And Cop.x > pSimp.VertexCoords(LocalVarInteger(1)).x And Cop.x > pSimp.VertexCoords(LocalVarInteger(1) + 1).x Then AzSimpOld = AzSimpOld + PIGRECO
+					If (vc < PIGRECO / 4) And Cop.x < pSimp.VertexCoords(LocalVarInteger(1)).x And Cop.x < pSimp.VertexCoords(LocalVarInteger(1) + 1).x Then AzSimpOld = AzSimpOld + 2 * PIGRECO
+					If (vc > PIGRECO * 1.75) And Cop.x > pSimp.VertexCoords(LocalVarInteger(1)).x And Cop.x > pSimp.VertexCoords(LocalVarInteger(1) + 1).x Then AzSimpOld = AzSimpOld - 2 * PIGRECO
 
 					' tgg is the turn sign applied to every segment, so all vertices move to the
 					' same side.
@@ -203,10 +203,9 @@ Friend Class Cmd_offset
 						vtx(2).y = pSimp.VertexCoords(CodVrt).y + (LocalVarDouble(0) * Math.Cos(AzSimp))
 						vtx(3).x = pSimp.VertexCoords(CodVrt + 1).x + (LocalVarDouble(0) * Math.Sin(AzSimp))
 						vtx(3).y = pSimp.VertexCoords(CodVrt + 1).y + (LocalVarDouble(0) * Math.Cos(AzSimp))
-						Call ThpCAD.intersection(vtx(0).x, vtx(0).y, vtx(1).x, vtx(1).y, vtx(2).x, vtx(2).y, vtx(3).x, vtx(3).y, vtx(4).x, vtx(4).y)
-						' A (0,0) intersection result is taken as none, and the offset end of the
+						' Parallel offset segments have no intersection, and the offset end of the
 						' incoming segment is used instead.
-						If vtx(4).x = 0 And vtx(4).y = 0 Then vtx(4).x = vtx(1).x : vtx(4).y = vtx(1).y
+						If Not ThpCAD.intersection(vtx(0).x, vtx(0).y, vtx(1).x, vtx(1).y, vtx(2).x, vtx(2).y, vtx(3).x, vtx(3).y, vtx(4).x, vtx(4).y) Then vtx(4).x = vtx(1).x : vtx(4).y = vtx(1).y
 						pCopy.SetVertexX(CodVrt, vtx(4).x)
 						pCopy.SetVertexY(CodVrt, vtx(4).y)
 					Next
@@ -239,8 +238,7 @@ Friend Class Cmd_offset
 					' Flags = 1 marks a closed polyline whose first and last vertices coincide.
 					' Both take the intersection of the offset first and last segments.
 					If pSimp.Tipo = CubeDoc.Types.EntityTypeEnum.TypePolyline And pSimp.Flags = 1 Then
-						Call ThpCAD.intersection(vtx(0).x, vtx(0).y, vtx(1).x, vtx(1).y, vtx(2).x, vtx(2).y, vtx(3).x, vtx(3).y, vtx(4).x, vtx(4).y)
-						If vtx(4).x = 0 And vtx(4).y = 0 Then vtx(4).x = vtx(1).x : vtx(4).y = vtx(1).y
+						If Not ThpCAD.intersection(vtx(0).x, vtx(0).y, vtx(1).x, vtx(1).y, vtx(2).x, vtx(2).y, vtx(3).x, vtx(3).y, vtx(4).x, vtx(4).y) Then vtx(4).x = vtx(1).x : vtx(4).y = vtx(1).y
 						pCopy.SetVertexX(1, vtx(4).x)
 						pCopy.SetVertexY(1, vtx(4).y)
 						pCopy.SetVertexX(pSimp.Num, vtx(4).x)
