@@ -16,7 +16,7 @@ Friend Class Cmd_arc3p
     Dim UnPuntoC As New CubeDoc.Types.co2d
     Dim UnDisegno As CubeDoc.Types.Disegno
 
-    Dim Raggio, ang1, ang2, ang3 As Double
+    Dim Raggio, ang1, ang2, ang3, angMed As Double
     Dim direz As Short
 
     If CmdExternalData.CmdIS.VarCmdS = 1 Then
@@ -66,8 +66,8 @@ Friend Class Cmd_arc3p
         ' the third point.
         If Raggio > 0.0 Then
 
-          ' Start angle ang1 runs from the centre to the first point. The second point only fixes
-          ' the circle.
+          ' Start angle ang1 runs from the centre to the first point. If the second point lies
+          ' outside that sweep, the arc starts at the third point and takes the other side.
           ang3 = CmdExternalData.P1Click.y - UnPuntoC.y
 
           '***determino l'azimut
@@ -87,6 +87,17 @@ Friend Class Cmd_arc3p
           ang2 -= ang1
 
           If ang2 < 0.0 Then ang2 = (2 * System.Math.PI) + ang2
+
+          ang3 = CmdExternalData.P2Click.y - UnPuntoC.y
+          CubeOfficeAppCore.ThpCAD.Azimut(CmdExternalData.P2Click.x - UnPuntoC.x, ang3, angMed)
+          CubeOfficeAppCore.ThpCAD.AzimutToDirez(angMed)
+          angMed -= ang1
+          If angMed < 0.0 Then angMed = (2 * System.Math.PI) + angMed
+          If angMed > ang2 Then
+            ang1 += ang2
+            If ang1 >= 2 * System.Math.PI Then ang1 -= 2 * System.Math.PI
+            ang2 = (2 * System.Math.PI) - ang2
+          End If
 
           ' The undo record stores the entity count taken before the arc is added, so this must
           ' precede AddNewEntityOfType_AutoUID.
