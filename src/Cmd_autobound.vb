@@ -227,10 +227,12 @@ Friend Class Cmd_autobound
                         End If
                     End If
                 End If
+                penTMP.Dispose()
 
             Next
             If Not IsNothing(CmdExternalData.GBuffers2D.BufferBitmapPianta) Then AppReferences.RitoIntf.DrawImageOnPicCADPianta(CmdExternalData.GBuffers2D.BufferBitmapPianta, 0, 0)
         End With
+        myPen.Dispose()
     End Sub
     ''' <summary>
     ''' True when value lies between the two bounds inclusive, whichever bound is larger; for
@@ -344,7 +346,7 @@ Friend Class Cmd_autobound
                                                     TrovatoIntersez = True
                                                 End If
                                                 conteggio_intersezioni += 1 'inizia dunque la verifica della pari/dispari
-                                                If conteggio_intersezioni = 1 Then
+                                                If conteggio_intersezioni = 1 AndAlso i_entità_valida = 0 Then
                                                     i_entità_valida = I_ent
                                                     i_vertice_valido = I_vertex
                                                     distanza_intersezione = DistanzaInters
