@@ -101,10 +101,9 @@ Class Cmd_copyprop
                                     Case 10
                                         e.Layer = appEnt.Layer
                                         e.Colore = appEnt.Colore
-                                    ' With a type 1 source, targets of type 0 and 14 get layer,
-                                    ' colour and thickness. Type 12 targets do not appear in this
-                                    ' list and are left as they are.
-                                    Case 0, 14
+                                    ' With a type 1 source, targets of type 0, 12 and 14 get
+                                    ' layer, colour and thickness.
+                                    Case 0, 12, 14
                                         e.Layer = appEnt.Layer
                                         e.Colore = appEnt.Colore
                                         e.Spessore = appEnt.Spessore
@@ -166,11 +165,11 @@ Class Cmd_copyprop
                                         e.Colore = appEnt.Colore
                                         e.Spessore = appEnt.Spessore
                                 End Select
-                            ' With a hatch source, the first list of targets leaves out type 5,
-                            ' and none of them receive the line type.
+                            ' With a hatch source, none of the targets in the first list
+                            ' receive the line type.
                             Case 7 ' HatchEntity
                                 Select Case e.EntityType
-                                    Case 1, 3, 4, 8, 9, 11, 13, 15
+                                    Case 1, 3, 4, 5, 8, 9, 11, 13, 15
                                         e.Layer = appEnt.Layer
                                         e.Colore = appEnt.Colore
                                         e.Spessore = appEnt.Spessore
@@ -373,10 +372,9 @@ Class Cmd_copyprop
                                         e.Colore = appEnt.Colore
                                         e.Spessore = appEnt.Spessore
                                         e.TipoLin = appEnt.TipoLin
-                                        ' The same index, taken from the target's Num, is used
-                                        ' both to read the source vertex and to write the target
-                                        ' vertex.
-                                        e.SetVertexX(e.Num + 1, appEnt.VertexCoords(e.Num + 1).x)
+                                        ' The source vertex is read at the source's Num + 1 and
+                                        ' written to the target vertex at the target's Num + 1.
+                                        e.SetVertexX(e.Num + 1, appEnt.VertexCoords(appEnt.Num + 1).x)
                                         e.SetVertexCoords(0, appEnt.VertexCoords(0))
                                         e.StriNomi = appEnt.StriNomi
                                 End Select
