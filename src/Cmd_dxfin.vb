@@ -46,6 +46,7 @@ Public Class Cmd_dxfin
                             ' Overwrite is allowed, so a copy left by an earlier import is
                             ' replaced.
                             System.IO.File.Copy(NomeFileInput, DirUserTmp + "dwgtemp.dwg", True)
+                            If System.IO.File.Exists(DirUserTmp + "dwgtemp.dxf") Then System.IO.File.Delete(DirUserTmp + "dwgtemp.dxf")
                             Dim psInfo As New ProcessStartInfo 'GESTIONE DelLA lentezza USANDO ANZICHE A9CONVERT IL PROCESSO COME DA http://www.computing.co.uk/computing/tutorials/1820814/executing-external-programs-net-applications 2010
                             psInfo.FileName = Application.StartupPath + "\a9convert.exe"
                             ' Each path is wrapped in double quotes (char 34) so folders with
@@ -53,7 +54,7 @@ Public Class Cmd_dxfin
                             psInfo.Arguments = " " + Convert.ToChar(34) + DirUserTmp + "dwgtemp.dwg" + Convert.ToChar(34) + " " + Convert.ToChar(34) + DirUserTmp + "dwgtemp.dxf" + Convert.ToChar(34) + " DXF R2000"
 
                             psInfo.WindowStyle = ProcessWindowStyle.Hidden
-                            Dim proc As Process = Process.Start(psInfo)
+                            Using proc As Process = Process.Start(psInfo)
                             ' This blocks the UI thread until the conversion ends. If no output
                             ' file exists afterwards, the conversion is treated as failed.
                             proc.WaitForExit()
@@ -65,6 +66,7 @@ Public Class Cmd_dxfin
                                     Exit Sub
                                 End If
                             End If
+                            End Using
                         Else
                             MessageBox.Show(MsgLoader.GetMsg(20075), MsgLoader.GetMsg(20051), MessageBoxButtons.OK, MessageBoxIcon.Error)
                             FD.Dispose()
