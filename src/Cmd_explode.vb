@@ -184,7 +184,7 @@ Inherits CmdBaseClass
                         Case EntityTypeEnum.rettangolo
                             For y = 1 To 3
                                 n += 1
-                                z = 1 + ((y + 1) Mod 4)
+                                z = 1 + (y Mod 3)
                                 Dim th As Disegno = entGrafiche.AddNewEntityOfType_AutoUID(EntityTypeEnum.linea)
                                 th.Colore = ent.Colore
                                 th.TipoLin = ent.TipoLin
