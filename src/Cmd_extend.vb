@@ -136,11 +136,9 @@ Inherits CmdBaseClass
                             i(3).x = th.get_VertexCoords(2).x
                             i(3).y = th.get_VertexCoords(2).y
 
-                            ' The two segments are intersected as lines. A result of exactly (0,0)
-                            ' is taken as no intersection, and the line is left unchanged.
-                            CubeOfficeAppCore.ThpCAD.intersection(i(0).x, i(0).y, i(1).x, i(1).y, i(2).x, i(2).y, i(3).x, i(3).y, i(4).x, i(4).y)
-
-                            If (i(4).x <> 0) Or (i(4).y <> 0) Then
+                            ' The two segments are intersected as lines. Parallel lines have no
+                            ' intersection, and the line is left unchanged.
+                            If CubeOfficeAppCore.ThpCAD.intersection(i(0).x, i(0).y, i(1).x, i(1).y, i(2).x, i(2).y, i(3).x, i(3).y, i(4).x, i(4).y) Then
                                 ' The end distances are computed before the sort below, because
                                 ' the sort mixes the coordinates of the two ends.
                                 dp = Math.Sqrt((i(2).x - i(4).x) ^ 2 + (i(2).y - i(4).y) ^ 2)
@@ -261,7 +259,10 @@ Inherits CmdBaseClass
 
                                 ' The first segment (1,2) gives i(4), and the last segment (Num-1,
                                 ' Num) gives i(5). Only the end vertices ever move.
-                                ThpCAD.intersection(i(0).x, i(0).y, i(1).x, i(1).y, i(2).x, i(2).y, i(3).x, i(3).y, i(4).x, i(4).y)
+                                If Not ThpCAD.intersection(i(0).x, i(0).y, i(1).x, i(1).y, i(2).x, i(2).y, i(3).x, i(3).y, i(4).x, i(4).y) Then
+                                    i(4).x = th.get_VertexCoords(1).x
+                                    i(4).y = th.get_VertexCoords(1).y
+                                End If
 
 
                                 i(2).x = th.get_VertexCoords(th.Num - 1).x
@@ -269,7 +270,10 @@ Inherits CmdBaseClass
                                 i(3).x = th.get_VertexCoords(th.Num).x
                                 i(3).y = th.get_VertexCoords(th.Num).y
 
-                                ThpCAD.intersection(i(0).x, i(0).y, i(1).x, i(1).y, i(2).x, i(2).y, i(3).x, i(3).y, i(5).x, i(5).y)
+                                If Not ThpCAD.intersection(i(0).x, i(0).y, i(1).x, i(1).y, i(2).x, i(2).y, i(3).x, i(3).y, i(5).x, i(5).y) Then
+                                    i(5).x = th.get_VertexCoords(th.Num).x
+                                    i(5).y = th.get_VertexCoords(th.Num).y
+                                End If
 
 
                                 ' The end whose intersection is nearer moves. If that distance is
@@ -317,10 +321,10 @@ Inherits CmdBaseClass
                                         i(4) = i(3)
                                     End If
                                 Else
-                                    ' With no crossing, 1E+30 makes this end lose the nearer-end
-                                    ' comparison below.
-                                    i(4).x = 1.0E+30
-                                    i(4).y = 1.0E+30
+                                    ' With no crossing, the end itself is used, so moving it
+                                    ' changes nothing and the Teta test below moves the other end.
+                                    i(4).x = th.get_VertexCoords(1).x
+                                    i(4).y = th.get_VertexCoords(1).y
                                 End If
 
                                 i(0).x = th.get_VertexCoords(th.Num - 1).x
@@ -337,8 +341,8 @@ Inherits CmdBaseClass
                                         i(5) = i(3)
                                     End If
                                 Else
-                                    i(5).x = 1.0E+30
-                                    i(5).y = 1.0E+30
+                                    i(5).x = th.get_VertexCoords(th.Num).x
+                                    i(5).y = th.get_VertexCoords(th.Num).y
                                 End If
 
                                 If (Math.Sqrt((th.get_VertexCoords(1).x - i(4).x) ^ 2 + (th.get_VertexCoords(1).y - i(4).y) ^ 2) <= Math.Sqrt((th.get_VertexCoords(th.Num).x - i(5).x) ^ 2 + (th.get_VertexCoords(th.Num).y - i(5).y) ^ 2)) Then
