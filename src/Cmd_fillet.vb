@@ -79,9 +79,8 @@ Inherits CmdBaseClass
                 Exit Sub
             End If
 
-            ThpCAD.intersection(Segm(0).x, Segm(0).y, Segm(1).x, Segm(1).y, Segm(2).x, Segm(2).y, Segm(3).x, Segm(3).y, Segm(4).x, Segm(4).y)
-            ' An intersection result of (0,0) is taken to mean the lines do not cross.
-            If Segm(4).x = 0 And Segm(4).y = 0 Then
+            ' Parallel lines do not cross, and intersection then returns False.
+            If Not ThpCAD.intersection(Segm(0).x, Segm(0).y, Segm(1).x, Segm(1).y, Segm(2).x, Segm(2).y, Segm(3).x, Segm(3).y, Segm(4).x, Segm(4).y) Then
                 System.Windows.Forms.MessageBox.Show(MsgLoader.GetMsg(1780), MsgLoader.GetMsg(458), System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Warning)
                 CmdIS.VarCmdS = 1
                 SetLblIstruz(MsgLoader.GetMsg(1234))
