@@ -78,7 +78,7 @@ Friend Class Cmd_impblock
                                     ' Renaming is chosen once, when the point section starts. If
                                     ' the dialog is cancelled, points keep the names from the
                                     ' file.
-                                    Dim Form As New frm_OpCalc
+                                    Using Form As New frm_OpCalc
                                     If OpzioniDiCalcolo.OpzioniDiCalcolo(Form, 6, MsgLoader.GetMsg(596) & " " & AppReferences.AppStartup.NomeProdotto, MsgLoader.GetMsg(597) & vbCrLf & MsgLoader.GetMsg(598), 0, Nothing) Then
                                         If Form.OpRinomNessuna.Checked Then
                                             Codifica = 0
@@ -106,6 +106,7 @@ Friend Class Cmd_impblock
                                     Else
                                         Codifica = 0
                                     End If
+                                    End Using
                                 End If
                             ElseIf NumDato > 1 Then
                                 Select Case NumDatoCorr
