@@ -123,9 +123,10 @@ Friend Class Cmd_join
                         ' and dist and r1 non-zero. A zero r1 is always refused, since dist ≥ r2
                         ' or dist ≤ r2 always holds.
                         anglecentre = (2 * AreaTri) / (dist * Entita1.VertexCoords(2).x)
-                        ' Math.Asin returns a value from 0 to π/2, so anglecentre is always in
-                        ' that range.
+                        ' Math.Asin returns a value from 0 to π/2, so an obtuse angle is taken as
+                        ' the supplement of that value.
                         anglecentre = Math.Asin(anglecentre)
+                        If Entita2.VertexCoords(2).x ^ 2 > dist ^ 2 + Entita1.VertexCoords(2).x ^ 2 Then anglecentre = Math.PI - anglecentre
                         'trovo l'azimut del segmento che unisce i centri
                         dist = Entita2.VertexCoords(1).x - Entita1.VertexCoords(1).x
                         appSeno = Entita2.VertexCoords(1).y - Entita1.VertexCoords(1).y
@@ -218,10 +219,8 @@ Friend Class Cmd_join
                             Exit Sub
                         End If
                         'trovo il punto di intersezione tra le 2 rette
-                        Call intersection(VerticesInter(0).x, VerticesInter(0).y, VerticesInter(1).x, VerticesInter(1).y, VerticesInter(2).x, VerticesInter(2).y, VerticesInter(3).x, VerticesInter(3).y, VerticesInter(4).x, VerticesInter(4).y)
-                        ' A result of exactly (0,0) is read as no crossing point, and the pair is
-                        ' refused.
-                        If VerticesInter(4).x = 0 And VerticesInter(4).y = 0 Then
+                        ' Parallel lines have no crossing point, and the pair is refused.
+                        If Not intersection(VerticesInter(0).x, VerticesInter(0).y, VerticesInter(1).x, VerticesInter(1).y, VerticesInter(2).x, VerticesInter(2).y, VerticesInter(3).x, VerticesInter(3).y, VerticesInter(4).x, VerticesInter(4).y) Then
                             MessageBox.Show(MsgLoader.GetMsg(1780), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                             CmdIS.VarCmdS = 1
                             SetLblIstruz(MsgLoader.GetMsg(1234))
@@ -290,7 +289,7 @@ Friend Class Cmd_join
                                 dist = P1Click.x - VerticesInter(4).x
                                 appSeno = P1Click.y - VerticesInter(4).y
                                 Call Azimut(dist, appSeno, AzimAref1)
-                                If AzimAref1 >= direz - Math.PI / 12 And AzimAref1 < direz + Math.PI / 12 Then
+                                If Math.Abs(Math.IEEERemainder(AzimAref1 - direz, 2 * Math.PI)) < Math.PI / 12 Then
                                     'qua il secondo
                                     Entita1.SetVertexX(2, VerticesInter(4).x)
                                     Entita1.SetVertexY(2, VerticesInter(4).y)
@@ -343,7 +342,7 @@ Friend Class Cmd_join
                                 dist = P2Click.x - VerticesInter(4).x
                                 appSeno = P2Click.y - VerticesInter(4).y
                                 Call Azimut(dist, appSeno, AzimAref1)
-                                If AzimAref1 >= direz - Math.PI / 12 And AzimAref1 < direz + Math.PI / 12 Then
+                                If Math.Abs(Math.IEEERemainder(AzimAref1 - direz, 2 * Math.PI)) < Math.PI / 12 Then
                                     'qua il secondo
                                     Entita2.SetVertexX(2, VerticesInter(4).x)
                                     Entita2.SetVertexY(2, VerticesInter(4).y)
@@ -423,8 +422,7 @@ Friend Class Cmd_join
                             Exit Sub
                         End If
                         'punto 4 e'il punto di intersezione
-                        Call intersection(VerticesInter(0).x, VerticesInter(0).y, VerticesInter(1).x, VerticesInter(1).y, VerticesInter(2).x, VerticesInter(2).y, VerticesInter(3).x, VerticesInter(3).y, VerticesInter(4).x, VerticesInter(4).y)
-                        If VerticesInter(4).x = 0 And VerticesInter(4).y = 0 Then
+                        If Not intersection(VerticesInter(0).x, VerticesInter(0).y, VerticesInter(1).x, VerticesInter(1).y, VerticesInter(2).x, VerticesInter(2).y, VerticesInter(3).x, VerticesInter(3).y, VerticesInter(4).x, VerticesInter(4).y) Then
                             MessageBox.Show(MsgLoader.GetMsg(1786), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                             CmdIS.VarCmdS = 1
                             SetLblIstruz(MsgLoader.GetMsg(1234))
@@ -519,8 +517,7 @@ Friend Class Cmd_join
                             Entita2.Sel = False
                             Exit Sub
                         End If
-                        Call intersection(VerticesInter(0).x, VerticesInter(0).y, VerticesInter(1).x, VerticesInter(1).y, VerticesInter(2).x, VerticesInter(2).y, VerticesInter(3).x, VerticesInter(3).y, VerticesInter(4).x, VerticesInter(4).y)
-                        If VerticesInter(4).x = 0 And VerticesInter(4).y = 0 Then
+                        If Not intersection(VerticesInter(0).x, VerticesInter(0).y, VerticesInter(1).x, VerticesInter(1).y, VerticesInter(2).x, VerticesInter(2).y, VerticesInter(3).x, VerticesInter(3).y, VerticesInter(4).x, VerticesInter(4).y) Then
                             MessageBox.Show(MsgLoader.GetMsg(1787), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                             CmdIS.VarCmdS = 1
                             SetLblIstruz(MsgLoader.GetMsg(1234))
