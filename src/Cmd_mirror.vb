@@ -51,7 +51,10 @@ Friend Class Cmd_mirror
                 Dim Copia As Types.Disegno
 
                 Cursor.Current = Cursors.WaitCursor
-                EstraiCoordinate(StriCmd, TmpPunto, TmpDirez, Scostamento, "")
+                If Not EstraiCoordinate(StriCmd, TmpPunto, TmpDirez, Scostamento, "") Then
+                    Cursor.Current = Cursors.Default
+                    Exit Sub
+                End If
                 If TmpDirez = 0 Then
                     ControlloDirezione(P1Click.x, P1Click.y, P1Click.z, TmpPunto.x, TmpPunto.y, TmpPunto.z, 0)
                 End If
