@@ -43,6 +43,8 @@ Module Cmd_properties
 				Exit Sub
 			End If
 
+			FrmProp.Dispose()
+
 			If rito.SelezioneAttiva(2) = True Then
 				'termina selezione
 				PuntTopo.UnselectAll()
