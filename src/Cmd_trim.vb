@@ -270,15 +270,15 @@ Friend Class Cmd_trim
                                         ' crossed on segment 2-3 into 4. Slot 1 takes the crossing
                                         ' with the z of vertex i, and vertices from i+1 fill the
                                         ' slots from 2.
-                                        ThisEntity.SetVertexCount(ThisEntity.Num - i + 1, True)
-                                        Dim AppVertici(0 To (ThisEntity.Num)) As CubeDoc.Types.co3d
+                                        Dim AppVertici(0 To (ThisEntity.Num - i + 1)) As CubeDoc.Types.co3d
 
-                                        ThisEntity.CopyVerticesTo(i + 1, AppVertici, 2, (ThisEntity.Num - 1))
+                                        ThisEntity.CopyVerticesTo(i + 1, AppVertici, 2, (ThisEntity.Num - i))
 
                                         AppVertici(1).x = InteseczioneJo(4).x
                                         AppVertici(1).y = InteseczioneJo(4).y
                                         AppVertici(1).z = ThisEntity.get_VertexCoords(i).z
 
+                                        ThisEntity.SetVertexCount(ThisEntity.Num - i + 1, True)
                                         ThisEntity.CopyVerticesFrom(AppVertici, ThisEntity.Num + 1)
 
                                         If ThisEntity.Num = 2 AndAlso ThpCAD.PuntiCoincidenti(ThisEntity.get_VertexCoords(1).x, ThisEntity.get_VertexCoords(1).y, ThisEntity.get_VertexCoords(2).x, ThisEntity.get_VertexCoords(2).y) Then
