@@ -38,6 +38,7 @@ Module DisParametratura
         NumFont = New System.Drawing.Font(var_global.ParamNomeFont, NumFontSz, Drawing.FontStyle.Regular)
         BrushParam = New System.Drawing.SolidBrush(AppShared.GlobalColorTable.GlobalColorTable.ColorTable(ColParam))
         PenParam = New System.Drawing.Pen(AppShared.GlobalColorTable.GlobalColorTable.ColorTable(ColParam))
+        Try
 
         ' An empty or inverted extent draws nothing.
         If (var_global.ParamMinX >= var_global.ParamMaxX) Or (var_global.ParamMinY >= var_global.ParamMaxY) Then
@@ -87,9 +88,9 @@ Module DisParametratura
                             GrafParam.CloseFigure()
                         End If
                         If (var_global.Parametratura = 3) Then
-                            ' The outer ring is the set of nodes whose value equals the loop start
-                            ' or end bound.
-                            If (DimX = FiniX) Or (DimX = CoAsseX) Or (DimY = FiniY) Or (DimY = CoAsseY) Then
+                            ' The outer ring is the set of nodes whose value lies within half a step
+                            ' of the loop start or end bound.
+                            If (Math.Abs(DimX - FiniX) < Math.Abs(var_global.ParamPassoX) / 2) Or (Math.Abs(DimX - CoAsseX) < Math.Abs(var_global.ParamPassoX) / 2) Or (Math.Abs(DimY - FiniY) < Math.Abs(var_global.ParamPassoY) / 2) Or (Math.Abs(DimY - CoAsseY) < Math.Abs(var_global.ParamPassoY) / 2) Then
                                 GrafParam.AddLine(CSng(CoordScrX - (var_global.ParamDmCroce / 2) * R2S.FattScreen), CoordScrY, CSng(CoordScrX + (var_global.ParamDmCroce / 2) * R2S.FattScreen), CoordScrY)
                                 GrafParam.CloseFigure()
                                 GrafParam.AddLine(CoordScrX, CSng(CoordScrY - (var_global.ParamDmCroce / 2) * R2S.FattScreen), CoordScrX, CSng(CoordScrY + (var_global.ParamDmCroce / 2) * R2S.FattScreen))
@@ -102,7 +103,7 @@ Module DisParametratura
                             If (var_global.Parametratura = 2) Or (var_global.Parametratura = 3) Then
                                 NumeroY = AppSharedCS.NumFormat.MyOutFormat(DimY, var_global.dec_coord, 0)
                                 NumeroX = AppSharedCS.NumFormat.MyOutFormat(DimX, var_global.dec_coord, 0)
-                                If (DimX = FiniX) Or (DimX = CoAsseX) Or (DimY = FiniY) Or (DimY = CoAsseY) Then
+                                If (Math.Abs(DimX - FiniX) < Math.Abs(var_global.ParamPassoX) / 2) Or (Math.Abs(DimX - CoAsseX) < Math.Abs(var_global.ParamPassoX) / 2) Or (Math.Abs(DimY - FiniY) < Math.Abs(var_global.ParamPassoY) / 2) Or (Math.Abs(DimY - CoAsseY) < Math.Abs(var_global.ParamPassoY) / 2) Then
                                     ' The Y label is drawn right of the node and raised by
                                     ' NumFontSz/1.2. After the 270 rotation the X label uses the
                                     ' same offsets and reads vertically. ResetTransform clears
@@ -320,10 +321,13 @@ Module DisParametratura
             End If
         End If
 
+        Finally
         'Rilascio memoria
         NumFont.Dispose()
         BrushParam.Dispose()
         PenParam.Dispose()
+        GrafParam.Dispose()
+        End Try
     End Sub
 
 End Module
