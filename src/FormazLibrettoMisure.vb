@@ -580,6 +580,8 @@ Module FormazLibrettoMisure
                     points.DeleteAllPointsAfterIndex(inizio)
                     frm_conunpt.Close()
                     frm_conunpt.Dispose()
+                    myform.Close()
+                    myform.Dispose()
                     Exit Sub
                 End If
                 frm_conunpt.Close()
