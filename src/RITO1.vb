@@ -289,16 +289,16 @@ Partial Public Class rito
 
             Else
                 'raster
-                Snap_i = mCAD2DWindow.IndiceImmagine(r2s2d, yp)
+                Dim indRaster As Integer = mCAD2DWindow.IndiceImmagine(r2s2d, yp)
 
-                ' Raster corners are only searched when no entity was picked. From here on, Snap_i
-                ' holds the raster index, and that index is also stored with the candidate.
-                If Snap_i > 0 Then
+                ' Raster corners are only searched when no entity was picked. indRaster holds the
+                ' raster index, and that index is also stored with the candidate.
+                If indRaster > 0 Then
                     ' The corners are the origin, origin plus width, origin plus width and height,
                     ' and origin plus height, scaled to drawing units. Origin (100,200), a 50 by
                     ' 20 pixel bitmap and scale 2 give (100,200), (200,200), (200,240) and
                     ' (100,240).
-                    With rast.EntRasterByIndex(Snap_i)
+                    With rast.EntRasterByIndex(indRaster)
                         coord(2).x = .Origine.x
                         coord(2).y = .Origine.y
                         coord(3).x = .Origine.x + .Bmp.Width * .FattScalaX
@@ -332,7 +332,7 @@ Partial Public Class rito
                     coordListSnap(cont_ListSnap).y = coord(indPuti).y
                     ' A raster corner has no height of its own and takes Elevazione.
                     coordListSnap(cont_ListSnap).z = Elevazione
-                    indListSnap(cont_ListSnap) = Snap_i
+                    indListSnap(cont_ListSnap) = indRaster
 
                 End If
 
