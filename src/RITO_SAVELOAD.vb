@@ -429,7 +429,11 @@ Partial Public Class rito
                 FrmSelezLibPreg.InputCosa = "pregeo"
                 FrmSelezLibPreg.ShowDialog()
                 ' Cancelling here exports nothing.
-                If Annulla Then Exit Sub
+                If Annulla Then
+                    FrmSelezLibPreg.Close()
+                    FrmSelezLibPreg.Dispose()
+                    Exit Sub
+                End If
                 ' The chosen counts replace the ones found by the scan. Only the first NumLibGPS
                 ' and NumLibTopo array entries are read afterwards, so leftover entries from the
                 ' scan are ignored.
@@ -645,9 +649,8 @@ EsisteSezione:
                                                 End Select
                                             Next
 
-                                            ' Removes one character when the line ends with the
-                                            ' separator.
-                                            If eCosaInserire.EndsWith(eTrasp) Then eCosaInserire = eCosaInserire.Substring(0, eCosaInserire.Length - 1)
+                                            ' Removes the separator when the line ends with it.
+                                            If eTrasp.Length > 0 AndAlso eCosaInserire.EndsWith(eTrasp) Then eCosaInserire = eCosaInserire.Substring(0, eCosaInserire.Length - eTrasp.Length)
 
                                             eCosaInserire = eCosaInserire & ElFormOpSave.TxtSuffASCII.Text
                                             ificcio.WriteLine(eCosaInserire)
@@ -734,7 +737,7 @@ EsisteSezione:
 
                                             End Select
 
-                                            If eCosaInserire.EndsWith(eTrasp) Then eCosaInserire = eCosaInserire.Substring(0, eCosaInserire.Length - 1)
+                                            If eTrasp.Length > 0 AndAlso eCosaInserire.EndsWith(eTrasp) Then eCosaInserire = eCosaInserire.Substring(0, eCosaInserire.Length - eTrasp.Length)
 
                                             eCosaInserire = eCosaInserire & ElFormOpSave.TxtSuffASCII.Text
 
@@ -763,7 +766,7 @@ EsisteSezione:
                             Exit Sub
 
                         Catch ex As Exception
-
+                            MessageBox.Show(ex.Message, MsgLoaderImp.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Error)
                         End Try
 
                     End If
