@@ -228,7 +228,7 @@ Partial Public Class rito
                         FormProprietaCont.txt_proprietario.Text = campo.Proprietario
                         FormProprietaCont.txt_località.Text = campo.Località
                         FormProprietaCont.txt_area.Text = NumFormat.MyOutFormat(superficie_cens, "0.000")
-                        FormProprietaCont.txt_area_inclinata.Text = ""
+                        FormProprietaCont.txt_area_inclinata.Text = campo.SupCensEsposta.ToString(System.Globalization.CultureInfo.InvariantCulture)
 
                         '11/05/2010
                         FormProprietaCont.txt_perimetro.Text = ModUniMeasure.ValueFromMeterToLocalUnit(PerimetroInclinato, "0.000")
@@ -715,29 +715,45 @@ Partial Public Class rito
                             End If
 
                             '23/07/2007
-                            contorno.SupCensEsposta = CDbl(Val(FormProprietaCont.txt_area_inclinata.Text.Trim))
+                            If num_contorni = 1 OrElse FormProprietaCont.txt_area_inclinata.Text.Trim <> "" Then
+                                contorno.SupCensEsposta = CDbl(Val(FormProprietaCont.txt_area_inclinata.Text.Trim))
+                            End If
 
                             '11/05/2010
-                            contorno.Perimetro = ModUniMeasure.ValueFromLocalUnittoMeter(FormProprietaCont.txt_perimetro)
-                            contorno.PerimetroInclinato = ModUniMeasure.ValueFromLocalUnittoMeter(FormProprietaCont.txt_perimetro_inclinato)
+                            If num_contorni = 1 OrElse FormProprietaCont.txt_perimetro.Text.Trim <> "" Then
+                                contorno.Perimetro = ModUniMeasure.ValueFromLocalUnittoMeter(FormProprietaCont.txt_perimetro)
+                            End If
+                            If num_contorni = 1 OrElse FormProprietaCont.txt_perimetro_inclinato.Text.Trim <> "" Then
+                                contorno.PerimetroInclinato = ModUniMeasure.ValueFromLocalUnittoMeter(FormProprietaCont.txt_perimetro_inclinato)
+                            End If
 
-                            contorno.Proprietario = FormProprietaCont.txt_proprietario.Text.Trim
+                            If num_contorni = 1 OrElse FormProprietaCont.txt_proprietario.Text.Trim <> "" Then
+                                contorno.Proprietario = FormProprietaCont.txt_proprietario.Text.Trim
+                            End If
 
-                            contorno.Località = FormProprietaCont.txt_località.Text.Trim
+                            If num_contorni = 1 OrElse FormProprietaCont.txt_località.Text.Trim <> "" Then
+                                contorno.Località = FormProprietaCont.txt_località.Text.Trim
+                            End If
 
-                            contorno.Nota1 = FormProprietaCont.txt_nota1.Text.Trim
-                            contorno.Nota2 = FormProprietaCont.txt_nota2.Text.Trim
+                            If num_contorni = 1 OrElse FormProprietaCont.txt_nota1.Text.Trim <> "" Then
+                                contorno.Nota1 = FormProprietaCont.txt_nota1.Text.Trim
+                            End If
+                            If num_contorni = 1 OrElse FormProprietaCont.txt_nota2.Text.Trim <> "" Then
+                                contorno.Nota2 = FormProprietaCont.txt_nota2.Text.Trim
+                            End If
 
                             '09/05/2005
-                            contorno.AreeInterne = ""
+                            If num_contorni = 1 Then
+                                contorno.AreeInterne = ""
 
-                            Dim num_aree As Short = CShort(FormProprietaCont.lst_areeInterne.Items.Count)
+                                Dim num_aree As Short = CShort(FormProprietaCont.lst_areeInterne.Items.Count)
 
-                            For a = 1 To num_aree
+                                For a = 1 To num_aree
 
-                                contorno.AreeInterne &= FormProprietaCont.lst_areeInterne.Items(a - 1).ToString & "|"
+                                    contorno.AreeInterne &= FormProprietaCont.lst_areeInterne.Items(a - 1).ToString & "|"
 
-                            Next
+                                Next
+                            End If
 
                             If FormProprietaCont.GridPunti.Enabled Then
 
