@@ -16,7 +16,7 @@ Partial Public Class rito
                                           ByRef NomeCont As String, ByRef Qualita As String, ByRef Classe As Short, _
                                           ByRef SupCens As Single, ByRef RA As Single, ByRef RD As Single, ByRef Ditta As Short, _
                                           ByRef Madre As String, ByRef idLibretto As Short, ByRef areainclinata As Double, ByRef perimetro As Double, ByRef perimetroinclinato As Double, _
-                                          ByRef proprietario As String, ByRef località As String, ByRef nota1 As String, nota2 As String)
+                                          ByRef proprietario As String, ByRef località As String, ByRef nota1 As String, ByRef nota2 As String)
 
 
         Dim objContorni As CubeContorni = var_global.getActiveDocument().GetContorni()
@@ -454,6 +454,8 @@ Partial Public Class rito
                 CalcDTM.ElaboraContorno(CmdExternalData.LocalVarInteger(1))
 
                 RigeneraGrafica(False)
+
+                AggiornaAutoGestioneProgetto()
 
                 LblIstruz.Text = MsgLoaderImp.GetMsg(2560)  '"Selezionare punto topografico da inserire nel contorno (ESC per terminare)..."
 
