@@ -631,21 +631,18 @@ Partial Public Class rito
         Else
             ' Any other key is appended to the command line by its lowercase key name and cleaned
             ' below, so the command line collects input even while the 3D view has focus.
-            Dim mstr As String = RigaComando.Text & e.KeyCode.ToString.ToLower
-            ' A line of one character skips the chain, so a single key on an empty line is kept as
-            ' its raw lowercase key name.
+            Dim mstr As String = e.KeyCode.ToString.ToLower
+            ' A key name of one character skips the chain, so it is kept as its raw lowercase key
+            ' name.
             If mstr.Length > 1 Then
-                ' This chain runs over the whole command line, not only the new key name, so text
-                ' typed earlier is rewritten too. Order matters: "d" is stripped first, which is
-                ' why later patterns lack it. For example "divide" becomes "ivie" and then "/",
-                ' "decimal" becomes "ecimal" and then ".", "oemperiod" becomes "oemperio" and
-                ' "oemtilde" becomes "oemtile". "D5" becomes "5". "oemopenbrackets" must be
-                ' matched before the bare "en" pattern, which would otherwise eat part of it.
-                mstr = mstr.Replace("numpad", "").Replace("d", "").Replace("shiftkey", "").Replace("controlkey", "").Replace("return", "").Replace("subtract", "-").Replace("oemminus", "-").Replace("multiply", "*").Replace("ivie", "/").Replace("capital", "").Replace(", control", "").Replace("oem5", "").Replace("back", "").Replace("oemcomma", ",").Replace("oemperio", ".").Replace("oemquestion", "ù").Replace("oem7", "à").Replace("oemtile", "ò").Replace("oem1", "è").Replace("insert", "").Replace("oem6", "").Replace("oemopenbrackets", "").Replace("en", "").Replace("home", "").Replace("ecimal", ".")
+                ' This chain runs over the new key name only, so text typed earlier is kept as it
+                ' is. For example "D5" becomes "5", "numpad5" becomes "5", "divide" becomes "/",
+                ' "decimal" becomes "." and "add" becomes "+".
+                mstr = If(mstr.Length = 2 AndAlso mstr.StartsWith("d"), mstr.Substring(1), mstr).Replace("numpad", "").Replace("shiftkey", "").Replace("controlkey", "").Replace("return", "").Replace("subtract", "-").Replace("oemminus", "-").Replace("multiply", "*").Replace("divide", "/").Replace("capital", "").Replace(", control", "").Replace("oem5", "").Replace("back", "").Replace("oemcomma", ",").Replace("oemperiod", ".").Replace("oemquestion", "ù").Replace("oem7", "à").Replace("oemtilde", "ò").Replace("oem1", "è").Replace("insert", "").Replace("oem6", "").Replace("oemopenbrackets", "").Replace("end", "").Replace("home", "").Replace("decimal", ".").Replace("add", "+")
             End If
-            RigaComando.Text = mstr
-            ' Puts the caret after the first character rather than at the end of the text.
-            RigaComando.SelectionStart = 1
+            RigaComando.Text = RigaComando.Text & mstr
+            ' Puts the caret at the end of the text.
+            RigaComando.SelectionStart = RigaComando.Text.Length
             RigaComando.Focus()
         End If
     End Sub
@@ -661,15 +658,14 @@ Partial Public Class rito
         ElseIf e.KeyCode = Keys.Delete Then
             InviaComando(MsgLoaderImp.GetMsg(1104), False)
         Else
-            Dim mstr As String = RigaComando.Text & e.KeyCode.ToString.ToLower
+            Dim mstr As String = e.KeyCode.ToString.ToLower
             If mstr.Length > 1 Then
-                ' Same replacement chain as the 3D handler, and it depends on the same order, so
-                ' change all three copies together. Because "d" goes first, "end" is reduced to
-                ' "en" and then dropped by the "en" pattern.
-                mstr = mstr.Replace("numpad", "").Replace("d", "").Replace("shiftkey", "").Replace("controlkey", "").Replace("return", "").Replace("subtract", "-").Replace("oemminus", "-").Replace("multiply", "*").Replace("ivie", "/").Replace("capital", "").Replace(", control", "").Replace("oem5", "").Replace("back", "").Replace("oemcomma", ",").Replace("oemperio", ".").Replace("oemquestion", "ù").Replace("oem7", "à").Replace("oemtile", "ò").Replace("oem1", "è").Replace("insert", "").Replace("oem6", "").Replace("oemopenbrackets", "").Replace("en", "").Replace("home", "").Replace("ecimal", ".")
+                ' Same replacement chain as the 3D handler, so change all three copies together.
+                ' The "end" key name is dropped by the "end" pattern.
+                mstr = If(mstr.Length = 2 AndAlso mstr.StartsWith("d"), mstr.Substring(1), mstr).Replace("numpad", "").Replace("shiftkey", "").Replace("controlkey", "").Replace("return", "").Replace("subtract", "-").Replace("oemminus", "-").Replace("multiply", "*").Replace("divide", "/").Replace("capital", "").Replace(", control", "").Replace("oem5", "").Replace("back", "").Replace("oemcomma", ",").Replace("oemperiod", ".").Replace("oemquestion", "ù").Replace("oem7", "à").Replace("oemtilde", "ò").Replace("oem1", "è").Replace("insert", "").Replace("oem6", "").Replace("oemopenbrackets", "").Replace("end", "").Replace("home", "").Replace("decimal", ".").Replace("add", "+")
             End If
-            RigaComando.Text = mstr
-            RigaComando.SelectionStart = 1
+            RigaComando.Text = RigaComando.Text & mstr
+            RigaComando.SelectionStart = RigaComando.Text.Length
             RigaComando.Focus()
         End If
     End Sub
@@ -685,14 +681,14 @@ Partial Public Class rito
         ElseIf e.KeyCode = Keys.Delete Then
             InviaComando(MsgLoaderImp.GetMsg(1104), False)
         Else
-            Dim mstr As String = RigaComando.Text & e.KeyCode.ToString.ToLower
+            Dim mstr As String = e.KeyCode.ToString.ToLower
             If mstr.Length > 1 Then
                 ' Third copy of the key-name chain. It must stay identical to the other two, or
                 ' the section view will read keys differently from the plan and 3D views.
-                mstr = mstr.Replace("numpad", "").Replace("d", "").Replace("shiftkey", "").Replace("controlkey", "").Replace("return", "").Replace("subtract", "-").Replace("oemminus", "-").Replace("multiply", "*").Replace("ivie", "/").Replace("capital", "").Replace(", control", "").Replace("oem5", "").Replace("back", "").Replace("oemcomma", ",").Replace("oemperio", ".").Replace("oemquestion", "ù").Replace("oem7", "à").Replace("oemtile", "ò").Replace("oem1", "è").Replace("insert", "").Replace("oem6", "").Replace("oemopenbrackets", "").Replace("en", "").Replace("home", "").Replace("ecimal", ".")
+                mstr = If(mstr.Length = 2 AndAlso mstr.StartsWith("d"), mstr.Substring(1), mstr).Replace("numpad", "").Replace("shiftkey", "").Replace("controlkey", "").Replace("return", "").Replace("subtract", "-").Replace("oemminus", "-").Replace("multiply", "*").Replace("divide", "/").Replace("capital", "").Replace(", control", "").Replace("oem5", "").Replace("back", "").Replace("oemcomma", ",").Replace("oemperiod", ".").Replace("oemquestion", "ù").Replace("oem7", "à").Replace("oemtilde", "ò").Replace("oem1", "è").Replace("insert", "").Replace("oem6", "").Replace("oemopenbrackets", "").Replace("end", "").Replace("home", "").Replace("decimal", ".").Replace("add", "+")
             End If
-            RigaComando.Text = mstr
-            RigaComando.SelectionStart = 1
+            RigaComando.Text = RigaComando.Text & mstr
+            RigaComando.SelectionStart = RigaComando.Text.Length
             RigaComando.Focus()
         End If
     End Sub
