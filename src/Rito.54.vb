@@ -235,7 +235,7 @@ Partial Public Class rito
         ' The text height is scaled to screen units for measuring. Dividing by FattScreen below
         ' brings width and height back to drawing units.
         CharPTXT = (EntCAD.VertexCoords(0).x * CharFact) * mCAD2DWindow.R2S2D.FattScreen
-        FontQt = New Font(StriQt, CharPTXT, FontStyle.Regular)
+        FontQt = New Font(EntCAD.StriNomi, CharPTXT, FontStyle.Regular)
         dimStri = mCAD2DWindow.GBuffers.BufferGraphicPianta.MeasureString(StriQt, FontQt)
         dimPerc = dimStri.Width / mCAD2DWindow.R2S2D.FattScreen
         dimAlt = dimStri.Height / mCAD2DWindow.R2S2D.FattScreen
