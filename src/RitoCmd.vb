@@ -456,8 +456,8 @@ Partial Public Class rito
 
                     NValSel = appo.Num
                     For idx = 1 To NValSel
-                        appo.SetVertexY(idx, appo.VertexCoords(idx).x + Tras.x - CmdExternalData.P1Click.x)
-                        appo.SetVertexX(idx, appo.VertexCoords(idx).y + Tras.y - CmdExternalData.P1Click.y)
+                        appo.SetVertexX(idx, appo.VertexCoords(idx).x + Tras.x - CmdExternalData.P1Click.x)
+                        appo.SetVertexY(idx, appo.VertexCoords(idx).y + Tras.y - CmdExternalData.P1Click.y)
                         If From3D = True Then
                             appo.SetVertexZ(idx, appo.VertexCoords(idx).z + Tras.z - CmdExternalData.P1Click.z)
                         End If
