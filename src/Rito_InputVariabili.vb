@@ -248,10 +248,9 @@ Module Rito_InputVariabili
                     My.Settings.Save()
 
                 Case "var" & MsgLoaderImp.GetMsg(2384) '= VALORE MESSAGGI: Ampiezza Etichette "StrWidth"
-                    ' Unlike the other numeric cases, this conversion parses the text as a whole
-                    ' number. Decimal, blank or non-numeric input, or a number outside Int16,
-                    ' throws an exception instead of showing the warning.
-                    ValCmdNum = Convert.ToInt16(StriCmd.Replace(",", "."))
+                    ' Like the other numeric cases, this reads the text with Val, so blank or
+                    ' non-numeric input reads as 0 and shows the warning.
+                    ValCmdNum = Val(StriCmd.Replace(",", "."))
                     If ValCmdNum < 2 Or ValCmdNum > 60 Then
                         MessageBox.Show(MsgLoaderImp.GetMsg(1627), MsgLoaderImp.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                     Else
