@@ -1015,6 +1015,7 @@ Module Rito_InviaComando
                         Exit Sub
                     Else
                         L_CmdIS.IstruzMem = rito.LblIstruz.Text
+                        L_CmdIS.StdToMem()
                         rito.LblIstruz.Text = MsgLoaderImp.GetMsg(524) 'Dimensione X continuità textures sulle cave
                         L_CmdIS.VarCmdP = "var" & StriCmd : L_CmdIS.VarCmdS = 1 : L_CmdIS.VarCmdOpDef = "100"
                         L_CmdIS.CmdTrasp = True
@@ -1155,7 +1156,7 @@ Module Rito_InviaComando
                         L_CmdIS.IstruzMem = rito.LblIstruz.Text
                         L_CmdIS.StdToMem()
                         rito.LblIstruz.Text = MsgLoaderImp.GetMsg(2415) & " {1.0} / [1.2] / [1.4] / [1.6] / [1.8]" 'Scala in millimetri per lo stile di tratteggio delle campiture (*.tef)
-                        L_CmdIS.VarCmdP = "var" & StriCmd : L_CmdIS.VarCmdS = 1 : L_CmdIS.VarCmdOpDef = "1.2"
+                        L_CmdIS.VarCmdP = "var" & StriCmd : L_CmdIS.VarCmdS = 1 : L_CmdIS.VarCmdOpDef = "1.0"
                         L_CmdIS.CmdTrasp = True
                     End If
 
@@ -1308,6 +1309,7 @@ Module Rito_InviaComando
                     ' Lista punti più vicini
                     Dim frmPuntiVicini As New frm_PuntiVicini()
                     frmPuntiVicini.ShowDialog()
+                    frmPuntiVicini.Dispose()
 
                 Case ClsCmd.GetCmdName(2007)
                     'Edita simboli
