@@ -2,6 +2,8 @@ Imports CubeOfficeAppCore
 
 Module Rito_ResettaComandi
 
+    Private mCursoreSelNorm As Windows.Forms.Cursor
+
     '''<summary>
     ''' resetta il comando eseguito nel ciclo precedente.
     ''' da usare p.es. quando si è finito una determinata serie di operazione e si vuole avere un nuovo comando.
@@ -41,7 +43,10 @@ Module Rito_ResettaComandi
                 rito.MemIdSel = 0
                 rito.AspettaStringa = False
                 ' The cursor is reset only when the 2D window exists.
-                If Not IsNothing(rito.mCAD2DWindow) Then rito.mCAD2DWindow.PicCADPianta.Cursor = New Windows.Forms.Cursor(New IO.MemoryStream(My.Resources.sel_norm))
+                If Not IsNothing(rito.mCAD2DWindow) Then
+                    If IsNothing(mCursoreSelNorm) Then mCursoreSelNorm = New Windows.Forms.Cursor(New IO.MemoryStream(My.Resources.sel_norm))
+                    rito.mCAD2DWindow.PicCADPianta.Cursor = mCursoreSelNorm
+                End If
                 rito.PanDin = False
                 rito.NumVC = 0
                 rito.NZTri = 0
