@@ -19,6 +19,7 @@ Class Cmd_arcbe
         Dim Bulge, angarc As Double
         Dim CentroArco As CubeDoc.Types.co2d
         Dim DX, DY As Double
+        Dim TrePunti As Boolean
         '---------------------------------------------------------------------
         If (CmdExternalData.CmdIS.VarCmdS = 1) Then
             If (EstraiCoordinate(StriCmd, P3Click, codice)) Then
@@ -46,6 +47,7 @@ Class Cmd_arcbe
             If (EstraiCoordinate(StriCmd, P3Click, codice, Bulge)) Then
                 If (Bulge = 0) Then
                     'acquisito Punto 3 (arco è definito attraverso 3 punti)
+                    TrePunti = True
                     Call CmdExternalData.fCAD.CerchioPer3Pti(CmdExternalData.P1Click.x, CmdExternalData.P1Click.y, P3Click.x, P3Click.y, CmdExternalData.P2Click.x, CmdExternalData.P2Click.y, CentroArco.x, CentroArco.y, Bulge)
                 Else 'noto raggio e secondo punto
                     'HP: P1Click->punto inziale arco|P2Click->punto finale arco|Bulge->raggio arco
@@ -91,6 +93,22 @@ Class Cmd_arcbe
                 ' start of 5.5 and an end of 0.5 give -5.0 + 2π, about 1.28 rad.
                 angArc2 = angArc2 - angarc
                 If angArc2 < 0 Then angArc2 = 2 * Math.PI + angArc2
+                ' With three points, the arc must pass through the third point: if it lies
+                ' outside this sweep, the arc runs from the end direction over the other part.
+                If TrePunti Then
+                    Dim angP3 As Double
+                    DX = P3Click.x - CentroArco.x
+                    DY = P3Click.y - CentroArco.y
+                    Call ThpCAD.Azimut(DX, DY, angP3)
+                    Call ThpCAD.AzimutToDirez(angP3)
+                    angP3 = angP3 - angarc
+                    If angP3 < 0 Then angP3 = 2 * Math.PI + angP3
+                    If angP3 > angArc2 Then
+                        angarc = angarc + angArc2
+                        If angarc >= 2 * Math.PI Then angarc = angarc - 2 * Math.PI
+                        angArc2 = 2 * Math.PI - angArc2
+                    End If
+                End If
                 ' A sweep under Teta means start and end lie in the same direction from the
                 ' centre, so no arc is drawn.
                 If Math.Abs(angArc2) < var_global.Teta Then
