@@ -14,7 +14,9 @@ Partial Public Class frm_CAD2D
         If Not IsNothing(GBuffers.BufferBitmapPianta) Then
             ' This draws straight onto the panel outside Paint, so the next repaint can replace
             ' it. Nothing is shown while the buffer is not yet created.
-            Me.PicCADPianta.CreateGraphics.DrawImage(GBuffers.BufferBitmapPianta, 0, 0)
+            Using g As Graphics = Me.PicCADPianta.CreateGraphics
+                g.DrawImage(GBuffers.BufferBitmapPianta, 0, 0)
+            End Using
         End If
 
 
@@ -253,9 +255,9 @@ Partial Public Class frm_CAD2D
                 PTick(1).Y = CInt(R2S2D.RealToScreenY(EntCAD.VertexCoords(1).y - EntCAD.VertexCoords(0).z / 2 * Math.Cos(az - Math.PI / 4)))
                 BufferGraphic.DrawLine(Penna, PTick(0), PTick(1))
                 PTick(0).X = CInt(R2S2D.RealToScreenX(EntCAD.VertexCoords(2).x + EntCAD.VertexCoords(0).z / 2 * Math.Sin(az - Math.PI / 4)))
-                PTick(0).Y = CInt(R2S2D.RealToScreenY(EntCAD.VertexCoords(2).y - EntCAD.VertexCoords(0).z / 2 * Math.Cos(az - Math.PI / 4)))
+                PTick(0).Y = CInt(R2S2D.RealToScreenY(EntCAD.VertexCoords(2).y + EntCAD.VertexCoords(0).z / 2 * Math.Cos(az - Math.PI / 4)))
                 PTick(1).X = CInt(R2S2D.RealToScreenX(EntCAD.VertexCoords(2).x - EntCAD.VertexCoords(0).z / 2 * Math.Sin(az - Math.PI / 4)))
-                PTick(1).Y = CInt(R2S2D.RealToScreenY(EntCAD.VertexCoords(2).y + EntCAD.VertexCoords(0).z / 2 * Math.Cos(az - Math.PI / 4)))
+                PTick(1).Y = CInt(R2S2D.RealToScreenY(EntCAD.VertexCoords(2).y - EntCAD.VertexCoords(0).z / 2 * Math.Cos(az - Math.PI / 4)))
                 BufferGraphic.DrawLine(Penna, PTick(0), PTick(1))
         End Select
     End Sub
