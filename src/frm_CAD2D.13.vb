@@ -392,7 +392,11 @@ Esci:
         fontTB.Dispose()
 
         ' Copies the whole buffer at 0,0 so the highlight shows without waiting for a repaint.
-        If Not IsNothing(GBuffers.BufferBitmapPianta) Then PicCADPianta.CreateGraphics.DrawImage(GBuffers.BufferBitmapPianta, 0, 0)
+        If Not IsNothing(GBuffers.BufferBitmapPianta) Then
+            Using gPic As Graphics = PicCADPianta.CreateGraphics
+                gPic.DrawImage(GBuffers.BufferBitmapPianta, 0, 0)
+            End Using
+        End If
 
     End Sub
 
@@ -485,8 +489,11 @@ Esci:
                     If rito.OutOfScreen(vertex1X, vertex1Y, vertex2X, vertex2Y, True) = False Then GBuffers.BufferGraphicPianta.DrawLine(clearPen, vertex1X, vertex1Y, vertex2X, vertex2Y)
                 End If
             End If
+            clearPen.Dispose()
 
         Next
+
+        ColorPen.Dispose()
 
         If Not IsNothing(GBuffers.BufferBitmapPianta) Then AppReferences.RitoIntf.DrawImageOnPicCADPianta(GBuffers.BufferBitmapPianta, 0, 0)
 
