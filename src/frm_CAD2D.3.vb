@@ -442,6 +442,7 @@ Partial Public Class frm_CAD2D
                         ' After the clamp to 2, only the 3000 upper bound can fail; larger labels
                         ' are not drawn.
                         If wsize > 0.1 And wsize < 3000 Then
+                            oldFont.Dispose()
                             oldFont = New Font(PuntoTopo.NomeFont, wsize, FontStyle.Regular)
 
                             Dim pstr As String
@@ -490,6 +491,7 @@ Partial Public Class frm_CAD2D
                                 ' positive, the full size is used instead.
                                 wsize = ((PuntoTopo.HFont - 0.5) / 1000 * CharFact * R2S2D.FattScreen)
                                 If wsize <= 0 Then wsize = PuntoTopo.HFont / 1000 * CharFact * R2S2D.FattScreen
+                                oldFont.Dispose()
                                 oldFont = New Font(PuntoTopo.NomeFont, wsize, FontStyle.Regular)
                                 For I1 As Integer = 2 To ndec
                                     punto(0).Y += wsize * 1.35
@@ -684,8 +686,11 @@ Partial Public Class frm_CAD2D
         ' disegno video -------------------------
         If NoVideo = False Then
             ' With NoVideo True the buffer is filled but not copied to the panel.
-            If Not IsNothing(GBuffers.BufferBitmapPianta) Then _
-                PicCADPianta.CreateGraphics.DrawImage(GBuffers.BufferBitmapPianta, 0, 0)
+            If Not IsNothing(GBuffers.BufferBitmapPianta) Then
+                Using gVideo = PicCADPianta.CreateGraphics()
+                    gVideo.DrawImage(GBuffers.BufferBitmapPianta, 0, 0)
+                End Using
+            End If
         End If
 
         If VistaPanoramica = True Then
