@@ -96,7 +96,9 @@ Partial Public Class frm_CAD2D
                                     rito.mCAD3DWindow.PuntiNotevoliPuntoTopo3D(Snap_i, rito.mCAD3DWindow.GBuffers.BufferGraphic3D)
 
                                     If Not IsNothing(rito.mCAD3DWindow.GBuffers.BufferBitmap3D) Then
-                                        rito.mCAD3DWindow.PicCAD3D.CreateGraphics.DrawImage(rito.mCAD3DWindow.GBuffers.BufferBitmap3D, 0, 0)
+                                        Using g3D As System.Drawing.Graphics = rito.mCAD3DWindow.PicCAD3D.CreateGraphics()
+                                            g3D.DrawImage(rito.mCAD3DWindow.GBuffers.BufferBitmap3D, 0, 0)
+                                        End Using
 
                                     End If
 
