@@ -105,6 +105,7 @@ Partial Public Class frm_CAD2D
                 BufferGr.DrawEllipse(rpenna, R2S2D.RealToScreenX(CurPosX) - dimsimbSnap / 2, R2S2D.RealToScreenY(CurPosY) - dimsimbSnap / 2, dimsimbSnap, dimsimbSnap)
                 BufferGr.DrawString(GetMsg(488), fontSnap, Brushes.Gray, R2S2D.RealToScreenX(CurPosX) + dimsimbSnap, R2S2D.RealToScreenY(CurPosY) - dimsimbSnap * 1.5)
         End Select
+        rpenna.Dispose()
         fontSnap.Dispose()
     End Sub
 
@@ -285,6 +286,7 @@ Partial Public Class frm_CAD2D
 
 
     Friend Sub EvidenziaRaster(ByVal idImg As Short, Optional ByVal BufferGr As CubeOfficeAppCore.ExtendedGraphics = Nothing)
+        If IsNothing(BufferGr) Then BufferGr = GBuffers.BufferGraphicPianta
         Dim ent As RasterImage = CubeOfficeAppCore.var_global.getActiveDocument.GetEntRaster.EntRasterByIndex(idImg)
         Dim cPenna As Pen = New Pen(Me.PicCADPianta.BackColor)
         cPenna.Width = 3
