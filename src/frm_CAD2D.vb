@@ -63,6 +63,7 @@ Partial Public Class frm_CAD2D
 
     Private mAllowClose As Boolean
     Private mOnUserAction As CAD2DUserActionEvent
+    Private mSelNormCursor As Cursor
 
     ' Vars used to sync events between mouse and the Main timer
     Friend WZCenterX As Double
@@ -132,7 +133,8 @@ Partial Public Class frm_CAD2D
             If IsNothing(GBuffers) Then Exit Sub
             GBuffers.Init2D(PicCADPianta.Size.Width, PicCADPianta.Size.Height, PicCADPianta.BackColor, PicCADPianta.CreateGraphics, GdiQual, My.Settings.RasterQuality)
 
-            PicCADPianta.Cursor = New Cursor(New System.IO.MemoryStream(My.Resources.sel_norm))
+            If IsNothing(mSelNormCursor) Then mSelNormCursor = New Cursor(New System.IO.MemoryStream(My.Resources.sel_norm))
+            PicCADPianta.Cursor = mSelNormCursor
 
         Catch ex As Exception
             ' The error is shown and not rethrown, so Load and Resize carry on.
