@@ -681,8 +681,8 @@ Partial Class frm_CAD3D
                             Case CubeDoc.Types.EntityTypeEnum.FACCE3D, CubeDoc.Types.EntityTypeEnum.DimensionManager, CubeDoc.Types.EntityTypeEnum.CoordinataGPS
                             Case CubeDoc.Types.EntityTypeEnum.Segment, CubeDoc.Types.EntityTypeEnum.QUOTE
 
-                                VPtFig(2).x = Math.Sqrt(Math.Pow(VPtFig(1).x - .VertexCoords(1).x, 2) + Math.Pow(VPtFig(1).y - .VertexCoords(1).y, 2))
-                                VPtFig(3).x = Math.Sqrt(Math.Pow(VPtFig(1).x - .VertexCoords(2).x, 2) + Math.Pow(VPtFig(1).y - .VertexCoords(2).y, 2))
+                                VPtFig(2).x = Math.Sqrt(Math.Pow(VPtFig(1).x - From3Dto2DX(R2S3D.DistPtoVis, Seno_AngOriz, Seno_AngVert, Coseno_AngOriz, Coseno_AngVert, .VertexCoords(1).x - R2S3D.OrigineVista3D.x, .VertexCoords(1).y - R2S3D.OrigineVista3D.y, .VertexCoords(1).z - R2S3D.OrigineVista3D.z), 2) + Math.Pow(VPtFig(1).y - From3Dto2DY(R2S3D.DistPtoVis, Seno_AngOriz, Seno_AngVert, Coseno_AngOriz, Coseno_AngVert, .VertexCoords(1).x - R2S3D.OrigineVista3D.x, .VertexCoords(1).y - R2S3D.OrigineVista3D.y, .VertexCoords(1).z - R2S3D.OrigineVista3D.z), 2))
+                                VPtFig(3).x = Math.Sqrt(Math.Pow(VPtFig(1).x - From3Dto2DX(R2S3D.DistPtoVis, Seno_AngOriz, Seno_AngVert, Coseno_AngOriz, Coseno_AngVert, .VertexCoords(2).x - R2S3D.OrigineVista3D.x, .VertexCoords(2).y - R2S3D.OrigineVista3D.y, .VertexCoords(2).z - R2S3D.OrigineVista3D.z), 2) + Math.Pow(VPtFig(1).y - From3Dto2DY(R2S3D.DistPtoVis, Seno_AngOriz, Seno_AngVert, Coseno_AngOriz, Coseno_AngVert, .VertexCoords(2).x - R2S3D.OrigineVista3D.x, .VertexCoords(2).y - R2S3D.OrigineVista3D.y, .VertexCoords(2).z - R2S3D.OrigineVista3D.z), 2))
                                 If VPtFig(2).x >= VPtFig(3).x Then
                                     VPtFig(4).x = .VertexCoords(2).x
                                     VPtFig(4).y = .VertexCoords(2).y
@@ -711,8 +711,8 @@ Partial Class frm_CAD3D
 
                             Case CubeDoc.Types.EntityTypeEnum.ParagrafoTesto, CubeDoc.Types.EntityTypeEnum.BattutaTopo, CubeDoc.Types.EntityTypeEnum.SymbolAnnotation, CubeDoc.Types.EntityTypeEnum.Cella, CubeDoc.Types.EntityTypeEnum.GraficoLineare
 
-                                VPtFig(2).x = Math.Sqrt(Math.Pow(VPtFig(1).x - .VertexCoords(Snap_Sub_i).x, 2) + Math.Pow(VPtFig(1).y - .VertexCoords(Snap_Sub_i).y, 2))
-                                VPtFig(3).x = Math.Sqrt(Math.Pow(VPtFig(1).x - .VertexCoords(Snap_Sub_i + 1).x, 2) + Math.Pow(VPtFig(1).y - .VertexCoords(Snap_Sub_i + 1).y, 2))
+                                VPtFig(2).x = Math.Sqrt(Math.Pow(VPtFig(1).x - From3Dto2DX(R2S3D.DistPtoVis, Seno_AngOriz, Seno_AngVert, Coseno_AngOriz, Coseno_AngVert, .VertexCoords(Snap_Sub_i).x - R2S3D.OrigineVista3D.x, .VertexCoords(Snap_Sub_i).y - R2S3D.OrigineVista3D.y, .VertexCoords(Snap_Sub_i).z - R2S3D.OrigineVista3D.z), 2) + Math.Pow(VPtFig(1).y - From3Dto2DY(R2S3D.DistPtoVis, Seno_AngOriz, Seno_AngVert, Coseno_AngOriz, Coseno_AngVert, .VertexCoords(Snap_Sub_i).x - R2S3D.OrigineVista3D.x, .VertexCoords(Snap_Sub_i).y - R2S3D.OrigineVista3D.y, .VertexCoords(Snap_Sub_i).z - R2S3D.OrigineVista3D.z), 2))
+                                VPtFig(3).x = Math.Sqrt(Math.Pow(VPtFig(1).x - From3Dto2DX(R2S3D.DistPtoVis, Seno_AngOriz, Seno_AngVert, Coseno_AngOriz, Coseno_AngVert, .VertexCoords(Snap_Sub_i + 1).x - R2S3D.OrigineVista3D.x, .VertexCoords(Snap_Sub_i + 1).y - R2S3D.OrigineVista3D.y, .VertexCoords(Snap_Sub_i + 1).z - R2S3D.OrigineVista3D.z), 2) + Math.Pow(VPtFig(1).y - From3Dto2DY(R2S3D.DistPtoVis, Seno_AngOriz, Seno_AngVert, Coseno_AngOriz, Coseno_AngVert, .VertexCoords(Snap_Sub_i + 1).x - R2S3D.OrigineVista3D.x, .VertexCoords(Snap_Sub_i + 1).y - R2S3D.OrigineVista3D.y, .VertexCoords(Snap_Sub_i + 1).z - R2S3D.OrigineVista3D.z), 2))
                                 If VPtFig(2).x >= VPtFig(3).x Then
                                     VPtFig(4).x = .VertexCoords(Snap_Sub_i + 1).x
                                     VPtFig(4).y = .VertexCoords(Snap_Sub_i + 1).y
@@ -760,7 +760,8 @@ Partial Class frm_CAD3D
 
                                 ' The candidate comes back in VPtFig(2), and its z is taken from
                                 ' P1Click.
-                                CubeOfficeAppCore.ThpCAD.intersection(.VertexCoords(1).x, .VertexCoords(1).y, .VertexCoords(2).x, .VertexCoords(2).y, CmdExternalData.P1Click.x, CmdExternalData.P1Click.y, VPtFig(1).x, VPtFig(1).y, VPtFig(2).x, VPtFig(2).y)
+                                From2Dto3D(R2S3D.DistPtoVis, Seno_AngOriz, Seno_AngVert, Coseno_AngOriz, Coseno_AngVert, R2S3D.ScreenToRealX3D(CurPos.X), R2S3D.ScreenToRealY3D(CurPos.Y), CmdExternalData.P1Click.z, VPtFig(3).x, VPtFig(3).y, i)
+                                CubeOfficeAppCore.ThpCAD.intersection(.VertexCoords(1).x, .VertexCoords(1).y, .VertexCoords(2).x, .VertexCoords(2).y, CmdExternalData.P1Click.x, CmdExternalData.P1Click.y, VPtFig(3).x, VPtFig(3).y, VPtFig(2).x, VPtFig(2).y)
                                 UltimoSubSnap += 1
                                 ReDim Preserve Valori3D(UltimoSubSnap)
                                 ReDim Preserve IndiciEnt(UltimoSubSnap)
@@ -772,7 +773,8 @@ Partial Class frm_CAD3D
                                 IndiciEnt(UltimoSubSnap) = Snap_i
 
                             Case CubeDoc.Types.EntityTypeEnum.ParagrafoTesto, CubeDoc.Types.EntityTypeEnum.BattutaTopo, CubeDoc.Types.EntityTypeEnum.Cella, CubeDoc.Types.EntityTypeEnum.GraficoLineare
-                                CubeOfficeAppCore.ThpCAD.intersection(.VertexCoords(Snap_Sub_i).x, .VertexCoords(Snap_Sub_i).y, .VertexCoords(Snap_Sub_i + 1).x, .VertexCoords(Snap_Sub_i + 1).y, CmdExternalData.P1Click.x, CmdExternalData.P1Click.y, VPtFig(1).x, VPtFig(1).y, VPtFig(2).x, VPtFig(2).y)
+                                From2Dto3D(R2S3D.DistPtoVis, Seno_AngOriz, Seno_AngVert, Coseno_AngOriz, Coseno_AngVert, R2S3D.ScreenToRealX3D(CurPos.X), R2S3D.ScreenToRealY3D(CurPos.Y), CmdExternalData.P1Click.z, VPtFig(3).x, VPtFig(3).y, i)
+                                CubeOfficeAppCore.ThpCAD.intersection(.VertexCoords(Snap_Sub_i).x, .VertexCoords(Snap_Sub_i).y, .VertexCoords(Snap_Sub_i + 1).x, .VertexCoords(Snap_Sub_i + 1).y, CmdExternalData.P1Click.x, CmdExternalData.P1Click.y, VPtFig(3).x, VPtFig(3).y, VPtFig(2).x, VPtFig(2).y)
                                 UltimoSubSnap += 1
                                 ReDim Preserve Valori3D(UltimoSubSnap)
                                 ReDim Preserve IndiciEnt(UltimoSubSnap)
