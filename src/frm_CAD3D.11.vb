@@ -239,6 +239,7 @@ Partial Public Class frm_CAD3D
 
         End Select
         Pen.Dispose()
+        brush.Dispose()
     End Sub
 
 
