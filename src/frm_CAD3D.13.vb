@@ -215,7 +215,7 @@ Partial Public Class frm_CAD3D
                                 '////Ruoto e trasferisco il cerchio ora che ho finito
                                 '////le coordinate nel sistema di rifermento globale.
                                 '////%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%
-                                g_circle.DrawPolygon(penSel, cir_vert)
+                                g_circle.DrawLines(penSel, cir_vert)
                             End With
 
                             '///Disegnato
@@ -480,7 +480,9 @@ Partial Public Class frm_CAD3D
             ' All highlights go into the off-screen buffer first, and only here, after every
             ' entity is done, is the bitmap copied to the PictureBox at 0,0. Without a bitmap
             ' nothing reaches the screen.
-            PicCAD3D.CreateGraphics.DrawImage(GBuffers.BufferBitmap3D, 0, 0)
+            Using gPic As System.Drawing.Graphics = PicCAD3D.CreateGraphics
+                gPic.DrawImage(GBuffers.BufferBitmap3D, 0, 0)
+            End Using
         End If
 
 
