@@ -354,7 +354,9 @@ proxvertice2:
     ''' </summary>
     Friend Sub UpgradeWindowsBitmap()
         If Not IsNothing(GBuffers.BufferBitmap3D) Then
-            PicCAD3D.CreateGraphics().DrawImage(GBuffers.BufferBitmap3D, 0, 0)
+            Using g As System.Drawing.Graphics = PicCAD3D.CreateGraphics()
+                g.DrawImage(GBuffers.BufferBitmap3D, 0, 0)
+            End Using
         End If
     End Sub
 
