@@ -52,7 +52,7 @@ Partial Public Class frm_CAD3D
             InizializzaVista(0)
             R2S3D.FattoreScalaPixel(rito.FinX3D, rito.FinY3D)
             RegenPending = True
-            Invalidate()
+            PicCAD3D.Invalidate()
         End If
     End Sub
 
