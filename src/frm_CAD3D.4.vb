@@ -6,6 +6,11 @@ Imports AppSharedCS
 Partial Public Class frm_CAD3D
     Inherits AppSharedCS.STX_ControlBehavior_Form
 
+    ' Cursors and image loaded once from the resources and reused on every move.
+    Private mCursoreOrbita3D As Cursor
+    Private mCursoreSelNorm3D As Cursor
+    Private mImmagineTarghet3D As Bitmap
+
     ''' <summary>
     ''' Runs on every mouse move over the 3D view. Orbit and pan update the view and return early.
     ''' Otherwise it draws the crosshair and finds the nearest topo point, entity or outline to
@@ -41,9 +46,11 @@ Partial Public Class frm_CAD3D
             ' IconaAssi is on; everywhere else the normal cursor is shown. The cursor shape is
             ' left alone while orbiting or panning.
             If rito.IconaAssi = True And e.X > rito.FinX3D - 100 And e.Y < 100 Then
-                PicCAD3D.Cursor = New Cursor(New System.IO.MemoryStream(My.Resources.Resources.orbita))
+                If mCursoreOrbita3D Is Nothing Then mCursoreOrbita3D = New Cursor(New System.IO.MemoryStream(My.Resources.Resources.orbita))
+                PicCAD3D.Cursor = mCursoreOrbita3D
             Else
-                PicCAD3D.Cursor = New Cursor(New System.IO.MemoryStream(My.Resources.Resources.sel_norm))
+                If mCursoreSelNorm3D Is Nothing Then mCursoreSelNorm3D = New Cursor(New System.IO.MemoryStream(My.Resources.Resources.sel_norm))
+                PicCAD3D.Cursor = mCursoreSelNorm3D
             End If
         End If
         '***
@@ -289,7 +296,11 @@ Partial Public Class frm_CAD3D
                     GBuffers.BufferGraphicTemp.DrawRectangle(gr, Math.Min(R2S3D.RealToScreenX3D(CmdExternalData.P1Click.x), e.X), Math.Min(R2S3D.RealToScreenY3D(CmdExternalData.P1Click.y), e.Y), Math.Abs(e.X - R2S3D.RealToScreenX3D(CmdExternalData.P1Click.x)), Math.Abs(e.Y - R2S3D.RealToScreenY3D(CmdExternalData.P1Click.y)))
                 End If
                 '***
-                If GBuffers.BufferBitmapTemp IsNot Nothing Then PicCAD3D.CreateGraphics.DrawImage(GBuffers.BufferBitmapTemp, 0, 0)
+                If GBuffers.BufferBitmapTemp IsNot Nothing Then
+                    Using gSchermo As Graphics = PicCAD3D.CreateGraphics
+                        gSchermo.DrawImage(GBuffers.BufferBitmapTemp, 0, 0)
+                    End Using
+                End If
                 ' This exit skips the disposal at the end of the method, so the drawing objects
                 ' are released here.
                 f.Dispose()
@@ -374,14 +385,14 @@ Partial Public Class frm_CAD3D
                     ' On a plane entity with ModoQuota = 1, the Z shown is the plane height under
                     ' the cursor: z = a*X + b*Y + c, with a, b and c taken from the entity's first
                     ' three vertices. With a = 0.1, b = 0, c = 100 and X = 50, the label shows
-                    ' 105. X and Y come from the 2D window's screen conversion, so
-                    ' rito.mCAD2DWindow has to be set on this path.
+                    ' 105. X and Y are the cursor's position at the working elevation, held in
+                    ' PosFine at this point.
                     If ent.Tipo = CubeDoc.Types.EntityTypeEnum.ENTIT_PIANO32_GRAFICO3D And rito.ModoQuota = 1 Then
                         rito.Piano3Pti(ent.get_VertexCoords(1), ent.get_VertexCoords(2), ent.get_VertexCoords(3), a, b, c)
                         If CubeOfficeAppCore.var_global.SistCat = True Then
-                            strUNITA_SC_print = " ; " + MsgLoader.GetMsg(1883) + " " + NumFormat.MyOutFormat((rito.mCAD2DWindow.R2S2D.ScreenToRealX(e.X) * a + rito.mCAD2DWindow.R2S2D.ScreenToRealY(e.Y) * b + c), CubeOfficeAppCore.var_global.dec_coord, 0)
+                            strUNITA_SC_print = " ; " + MsgLoader.GetMsg(1883) + " " + NumFormat.MyOutFormat((PosFine.x * a + PosFine.y * b + c), CubeOfficeAppCore.var_global.dec_coord, 0)
                         Else
-                            strUNITA_SC_print = " ; " + MsgLoader.GetMsg(1886) + " " + NumFormat.MyOutFormat((rito.mCAD2DWindow.R2S2D.ScreenToRealX(e.X) * a + rito.mCAD2DWindow.R2S2D.ScreenToRealY(e.Y) * b + c), CubeOfficeAppCore.var_global.dec_coord, 0)
+                            strUNITA_SC_print = " ; " + MsgLoader.GetMsg(1886) + " " + NumFormat.MyOutFormat((PosFine.x * a + PosFine.y * b + c), CubeOfficeAppCore.var_global.dec_coord, 0)
                         End If
                     End If
 
@@ -1042,7 +1053,8 @@ Partial Public Class frm_CAD3D
                                     GBuffers.BufferGraphicTemp.DrawLine(gr, R2S3D.RealToScreenX3D(From3Dto2DX(R2S3D.DistPtoVis, x1, y1, cx1, cy1, rito.CoordRelX(k) - R2S3D.OrigineVista3D.x, rito.CoordRelY(k) - R2S3D.OrigineVista3D.y, rito.CoordRelZ(k) - R2S3D.OrigineVista3D.z)), R2S3D.RealToScreenY3D(From3Dto2DY(R2S3D.DistPtoVis, x1, y1, cx1, cy1, rito.CoordRelX(k) - R2S3D.OrigineVista3D.x, rito.CoordRelY(k) - R2S3D.OrigineVista3D.y, rito.CoordRelZ(k) - R2S3D.OrigineVista3D.z)), R2S3D.RealToScreenX3D(From3Dto2DX(R2S3D.DistPtoVis, x1, y1, cx1, cy1, rito.CoordAssX(k) - R2S3D.OrigineVista3D.x, rito.CoordAssY(k) - R2S3D.OrigineVista3D.y, rito.CoordAssZ(k) - R2S3D.OrigineVista3D.z)), R2S3D.RealToScreenY3D(From3Dto2DY(R2S3D.DistPtoVis, x1, y1, cx1, cy1, rito.CoordAssX(k) - R2S3D.OrigineVista3D.x, rito.CoordAssY(k) - R2S3D.OrigineVista3D.y, rito.CoordAssZ(k) - R2S3D.OrigineVista3D.z)))
                                     GBuffers.BufferGraphicTemp.DrawString(k.ToString.Trim, f, Brushes.Red, R2S3D.RealToScreenX3D(From3Dto2DX(R2S3D.DistPtoVis, x1, y1, cx1, cy1, rito.CoordRelX(k) - R2S3D.OrigineVista3D.x, rito.CoordRelY(k) - R2S3D.OrigineVista3D.y, rito.CoordRelZ(k) - R2S3D.OrigineVista3D.z)) + 5, R2S3D.RealToScreenY3D(From3Dto2DY(R2S3D.DistPtoVis, x1, y1, cx1, cy1, rito.CoordRelX(k) - R2S3D.OrigineVista3D.x, rito.CoordRelY(k) - R2S3D.OrigineVista3D.y, rito.CoordRelZ(k) - R2S3D.OrigineVista3D.z)) + 2)
                                     GBuffers.BufferGraphicTemp.FillEllipse(Brushes.Orange, R2S3D.RealToScreenX3D(From3Dto2DX(R2S3D.DistPtoVis, x1, y1, cx1, cy1, rito.CoordAssX(k) - R2S3D.OrigineVista3D.x, rito.CoordAssY(k) - R2S3D.OrigineVista3D.y, rito.CoordAssZ(k) - R2S3D.OrigineVista3D.z)) - 3, R2S3D.RealToScreenY3D(From3Dto2DY(R2S3D.DistPtoVis, x1, y1, cx1, cy1, rito.CoordAssX(k) - R2S3D.OrigineVista3D.x, rito.CoordAssY(k) - R2S3D.OrigineVista3D.y, rito.CoordAssZ(k) - R2S3D.OrigineVista3D.z)) - 3, 6, 6)
-                                    GBuffers.BufferGraphicTemp.DrawImage(My.Resources.Resources.targhet, CInt(R2S3D.RealToScreenX3D(From3Dto2DX(R2S3D.DistPtoVis, x1, y1, cx1, cy1, rito.CoordRelX(k) - R2S3D.OrigineVista3D.x, rito.CoordRelY(k) - R2S3D.OrigineVista3D.y, rito.CoordRelZ(k) - R2S3D.OrigineVista3D.z)) - 8), CInt(R2S3D.RealToScreenY3D(From3Dto2DY(R2S3D.DistPtoVis, x1, y1, cx1, cy1, rito.CoordRelX(k) - R2S3D.OrigineVista3D.x, rito.CoordRelY(k) - R2S3D.OrigineVista3D.y, rito.CoordRelZ(k) - R2S3D.OrigineVista3D.z)) - 8))
+                                    If mImmagineTarghet3D Is Nothing Then mImmagineTarghet3D = My.Resources.Resources.targhet
+                                    GBuffers.BufferGraphicTemp.DrawImage(mImmagineTarghet3D, CInt(R2S3D.RealToScreenX3D(From3Dto2DX(R2S3D.DistPtoVis, x1, y1, cx1, cy1, rito.CoordRelX(k) - R2S3D.OrigineVista3D.x, rito.CoordRelY(k) - R2S3D.OrigineVista3D.y, rito.CoordRelZ(k) - R2S3D.OrigineVista3D.z)) - 8), CInt(R2S3D.RealToScreenY3D(From3Dto2DY(R2S3D.DistPtoVis, x1, y1, cx1, cy1, rito.CoordRelX(k) - R2S3D.OrigineVista3D.x, rito.CoordRelY(k) - R2S3D.OrigineVista3D.y, rito.CoordRelZ(k) - R2S3D.OrigineVista3D.z)) - 8))
                                 Next
 
                             ElseIf rito.CmdIS.VarCmdS = 2 Then
@@ -1051,7 +1063,8 @@ Partial Public Class frm_CAD3D
                                     GBuffers.BufferGraphicTemp.DrawLine(gr, R2S3D.RealToScreenX3D(From3Dto2DX(R2S3D.DistPtoVis, x1, y1, cx1, cy1, rito.CoordRelX(k) - R2S3D.OrigineVista3D.x, rito.CoordRelY(k) - R2S3D.OrigineVista3D.y, rito.CoordRelZ(k) - R2S3D.OrigineVista3D.z)), R2S3D.RealToScreenY3D(From3Dto2DY(R2S3D.DistPtoVis, x1, y1, cx1, cy1, rito.CoordRelX(k) - R2S3D.OrigineVista3D.x, rito.CoordRelY(k) - R2S3D.OrigineVista3D.y, rito.CoordRelZ(k) - R2S3D.OrigineVista3D.z)), R2S3D.RealToScreenX3D(From3Dto2DX(R2S3D.DistPtoVis, x1, y1, cx1, cy1, rito.CoordAssX(k) - R2S3D.OrigineVista3D.x, rito.CoordAssY(k) - R2S3D.OrigineVista3D.y, rito.CoordAssZ(k) - R2S3D.OrigineVista3D.z)), R2S3D.RealToScreenY3D(From3Dto2DY(R2S3D.DistPtoVis, x1, y1, cx1, cy1, rito.CoordAssX(k) - R2S3D.OrigineVista3D.x, rito.CoordAssY(k) - R2S3D.OrigineVista3D.y, rito.CoordAssZ(k) - R2S3D.OrigineVista3D.z)))
                                     GBuffers.BufferGraphicTemp.DrawString(k.ToString.Trim, f, Brushes.Red, R2S3D.RealToScreenX3D(From3Dto2DX(R2S3D.DistPtoVis, x1, y1, cx1, cy1, rito.CoordRelX(k) - R2S3D.OrigineVista3D.x, rito.CoordRelY(k) - R2S3D.OrigineVista3D.y, rito.CoordRelZ(k) - R2S3D.OrigineVista3D.z)) + 5, R2S3D.RealToScreenY3D(From3Dto2DY(R2S3D.DistPtoVis, x1, y1, cx1, cy1, rito.CoordRelX(k) - R2S3D.OrigineVista3D.x, rito.CoordRelY(k) - R2S3D.OrigineVista3D.y, rito.CoordRelZ(k) - R2S3D.OrigineVista3D.z)) + 2)
                                     GBuffers.BufferGraphicTemp.FillEllipse(Brushes.Orange, R2S3D.RealToScreenX3D(From3Dto2DX(R2S3D.DistPtoVis, x1, y1, cx1, cy1, rito.CoordAssX(k) - R2S3D.OrigineVista3D.x, rito.CoordAssY(k) - R2S3D.OrigineVista3D.y, rito.CoordAssZ(k) - R2S3D.OrigineVista3D.z)) - 3, R2S3D.RealToScreenY3D(From3Dto2DY(R2S3D.DistPtoVis, x1, y1, cx1, cy1, rito.CoordAssX(k) - R2S3D.OrigineVista3D.x, rito.CoordAssY(k) - R2S3D.OrigineVista3D.y, rito.CoordAssZ(k) - R2S3D.OrigineVista3D.z)) - 3, 6, 6)
-                                    GBuffers.BufferGraphicTemp.DrawImage(My.Resources.Resources.targhet, CInt(R2S3D.RealToScreenX3D(From3Dto2DX(R2S3D.DistPtoVis, x1, y1, cx1, cy1, rito.CoordRelX(k) - R2S3D.OrigineVista3D.x, rito.CoordRelY(k) - R2S3D.OrigineVista3D.y, rito.CoordRelZ(k) - R2S3D.OrigineVista3D.z)) - 8), CInt(R2S3D.RealToScreenY3D(From3Dto2DY(R2S3D.DistPtoVis, x1, y1, cx1, cy1, rito.CoordRelX(k) - R2S3D.OrigineVista3D.x, rito.CoordRelY(k) - R2S3D.OrigineVista3D.y, rito.CoordRelZ(k) - R2S3D.OrigineVista3D.z)) - 8))
+                                    If mImmagineTarghet3D Is Nothing Then mImmagineTarghet3D = My.Resources.Resources.targhet
+                                    GBuffers.BufferGraphicTemp.DrawImage(mImmagineTarghet3D, CInt(R2S3D.RealToScreenX3D(From3Dto2DX(R2S3D.DistPtoVis, x1, y1, cx1, cy1, rito.CoordRelX(k) - R2S3D.OrigineVista3D.x, rito.CoordRelY(k) - R2S3D.OrigineVista3D.y, rito.CoordRelZ(k) - R2S3D.OrigineVista3D.z)) - 8), CInt(R2S3D.RealToScreenY3D(From3Dto2DY(R2S3D.DistPtoVis, x1, y1, cx1, cy1, rito.CoordRelX(k) - R2S3D.OrigineVista3D.x, rito.CoordRelY(k) - R2S3D.OrigineVista3D.y, rito.CoordRelZ(k) - R2S3D.OrigineVista3D.z)) - 8))
                                 Next
                             End If
                         End If
@@ -1141,7 +1154,9 @@ Partial Public Class frm_CAD3D
         If Not GBuffers.BufferBitmapTemp Is Nothing Then
             ' The temp buffer is copied to the control on every event that reaches this point,
             ' including when the selection button is off.
-            PicCAD3D.CreateGraphics.DrawImage(GBuffers.BufferBitmapTemp, 0, 0)
+            Using gSchermo As Graphics = PicCAD3D.CreateGraphics
+                gSchermo.DrawImage(GBuffers.BufferBitmapTemp, 0, 0)
+            End Using
         End If
         'vfinestra
         If CubeOfficeAppCore.var_global.FinestraZoom Then
