@@ -149,9 +149,20 @@ Partial Public Class frm_CAD3D
         Try
             ' The buffers are rebuilt at the new size. If this fails, the error is shown and
             ' regeneration is skipped.
-            GBuffers.BufferBitmap3D = New Bitmap(PicCAD3D.Size.Width, PicCAD3D.Size.Height, PicCAD3D.CreateGraphics)
-            GBuffers.BufferBitmapTemp = New Bitmap(PicCAD3D.Size.Width, PicCAD3D.Size.Height, PicCAD3D.CreateGraphics)
+            Dim OldGraphic3D As IDisposable = TryCast(CObj(GBuffers.BufferGraphic3D), IDisposable)
+            Dim OldBitmap3D As IDisposable = TryCast(CObj(GBuffers.BufferBitmap3D), IDisposable)
+            Dim OldBitmapTemp As IDisposable = TryCast(CObj(GBuffers.BufferBitmapTemp), IDisposable)
+            Dim OldGraphicTemp As IDisposable = TryCast(CObj(GBuffers.BufferGraphicTemp), IDisposable)
+            Using G As Graphics = PicCAD3D.CreateGraphics
+                GBuffers.BufferBitmap3D = New Bitmap(PicCAD3D.Size.Width, PicCAD3D.Size.Height, G)
+                GBuffers.BufferBitmapTemp = New Bitmap(PicCAD3D.Size.Width, PicCAD3D.Size.Height, G)
+            End Using
             GBuffers.BufferGraphic3D = ExtendedGraphics.FromImage(GBuffers.BufferBitmap3D, 0, My.Settings.RasterQuality)
+            GBuffers.BufferGraphicTemp = ExtendedGraphics.FromImage(GBuffers.BufferBitmapTemp, 0, My.Settings.RasterQuality)
+            If OldGraphic3D IsNot Nothing Then OldGraphic3D.Dispose()
+            If OldGraphicTemp IsNot Nothing Then OldGraphicTemp.Dispose()
+            If OldBitmap3D IsNot Nothing Then OldBitmap3D.Dispose()
+            If OldBitmapTemp IsNot Nothing Then OldBitmapTemp.Dispose()
         Catch ex As Exception
             Dim ErrResize As String = MsgLoader.GetMsg(1880)
             Dim ErrText As String = MsgLoader.GetMsg(458)
