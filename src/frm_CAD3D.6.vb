@@ -169,7 +169,7 @@ Partial Public Class frm_CAD3D
         ReDim DistList(0)
         ' DistMax and DistMin start at opposite extremes, so the first collected triangle sets
         ' both. With no triangles they are never used, because the shading loop does not run.
-        Dim DistMax As Double = 0.000000000000000000000000000001
+        Dim DistMax As Double = -1000000000000000000000000000000.0
         Dim DistMin As Double = 1000000000000000000000000000000.0
         With VetRay
             .x = 0
@@ -809,34 +809,34 @@ Partial Public Class frm_CAD3D
                             For Liv = 1 To Entity.Num - 1
                                 Dim DX, DY, RADI, SP2, stepx As Double
                                 DX = From3Dto2DX(R2S3D.DistPtoVis, CosAngOriz, SinAngOriz, CosAngVert, SinAngVert, _
-                                                               Entity.VertexCoords(Liv + 1).x, _
-                                                               Entity.VertexCoords(Liv + 1).y, _
-                                                               Entity.VertexCoords(Liv + 1).z) - _
+                                                               Entity.VertexCoords(Liv + 1).x - R2S3D.OrigineVista3D.x, _
+                                                               Entity.VertexCoords(Liv + 1).y - R2S3D.OrigineVista3D.y, _
+                                                               Entity.VertexCoords(Liv + 1).z - R2S3D.OrigineVista3D.z) - _
                                             From3Dto2DX(R2S3D.DistPtoVis, CosAngOriz, SinAngOriz, CosAngVert, SinAngVert, _
-                                                               Entity.VertexCoords(Liv).x, _
-                                                               Entity.VertexCoords(Liv).y, _
-                                                               Entity.VertexCoords(Liv).z)
+                                                               Entity.VertexCoords(Liv).x - R2S3D.OrigineVista3D.x, _
+                                                               Entity.VertexCoords(Liv).y - R2S3D.OrigineVista3D.y, _
+                                                               Entity.VertexCoords(Liv).z - R2S3D.OrigineVista3D.z)
                                 DY = From3Dto2DY(R2S3D.DistPtoVis, CosAngOriz, SinAngOriz, CosAngVert, SinAngVert, _
-                                                               Entity.VertexCoords(Liv + 1).x, _
-                                                               Entity.VertexCoords(Liv + 1).y, _
-                                                               Entity.VertexCoords(Liv + 1).z) - _
+                                                               Entity.VertexCoords(Liv + 1).x - R2S3D.OrigineVista3D.x, _
+                                                               Entity.VertexCoords(Liv + 1).y - R2S3D.OrigineVista3D.y, _
+                                                               Entity.VertexCoords(Liv + 1).z - R2S3D.OrigineVista3D.z) - _
                                             From3Dto2DY(R2S3D.DistPtoVis, CosAngOriz, SinAngOriz, CosAngVert, SinAngVert, _
-                                                               Entity.VertexCoords(Liv).x, _
-                                                               Entity.VertexCoords(Liv).y, _
-                                                               Entity.VertexCoords(Liv).z)
+                                                               Entity.VertexCoords(Liv).x - R2S3D.OrigineVista3D.x, _
+                                                               Entity.VertexCoords(Liv).y - R2S3D.OrigineVista3D.y, _
+                                                               Entity.VertexCoords(Liv).z - R2S3D.OrigineVista3D.z)
                                 CubeOfficeAppCore.ThpCAD.Azimut(DX, DY, Ang)
                                 RADI = System.Math.Sqrt(DX * DX + DY * DY) - Entity_Layer.LineTypeScale
                                 SP2 = Entity_Layer.LineTypeScale
                                 For stepx = 0 To RADI Step SP2
                                     MidPoint.x = From3Dto2DX(R2S3D.DistPtoVis, CosAngOriz, SinAngOriz, CosAngVert, SinAngVert, _
-                                                                   Entity.VertexCoords(Liv).x, _
-                                                                   Entity.VertexCoords(Liv).y, _
-                                                                   Entity.VertexCoords(Liv).z) + _
+                                                                   Entity.VertexCoords(Liv).x - R2S3D.OrigineVista3D.x, _
+                                                                   Entity.VertexCoords(Liv).y - R2S3D.OrigineVista3D.y, _
+                                                                   Entity.VertexCoords(Liv).z - R2S3D.OrigineVista3D.z) + _
                                                                    stepx * Sin(Ang)
                                     MidPoint.y = From3Dto2DY(R2S3D.DistPtoVis, CosAngOriz, SinAngOriz, CosAngVert, SinAngVert, _
-                                                                   Entity.VertexCoords(Liv).x, _
-                                                                   Entity.VertexCoords(Liv).y, _
-                                                                   Entity.VertexCoords(Liv).z) + _
+                                                                   Entity.VertexCoords(Liv).x - R2S3D.OrigineVista3D.x, _
+                                                                   Entity.VertexCoords(Liv).y - R2S3D.OrigineVista3D.y, _
+                                                                   Entity.VertexCoords(Liv).z - R2S3D.OrigineVista3D.z) + _
                                                                    stepx * Cos(Ang)
                                     'Disegna motivo schema
                                     DisegnaMotivoLinea(MidPoint, Tipo_ent, Entity_Layer.LineTypeScale, Ang, BufferGraphic, Linea, 3)
@@ -1238,34 +1238,34 @@ Partial Public Class frm_CAD3D
                             For Liv = 1 To Entity.Num - 1
                                 Dim DX, DY, RADI, SP2, stepx As Double
                                 DX = From3Dto2DX(R2S3D.DistPtoVis, CosAngOriz, SinAngOriz, CosAngVert, SinAngVert, _
-                                                               Entity.VertexCoords(Liv + 1).x, _
-                                                               Entity.VertexCoords(Liv + 1).y, _
-                                                               Entity.VertexCoords(Liv + 1).z) - _
+                                                               Entity.VertexCoords(Liv + 1).x - R2S3D.OrigineVista3D.x, _
+                                                               Entity.VertexCoords(Liv + 1).y - R2S3D.OrigineVista3D.y, _
+                                                               Entity.VertexCoords(Liv + 1).z - R2S3D.OrigineVista3D.z) - _
                                             From3Dto2DX(R2S3D.DistPtoVis, CosAngOriz, SinAngOriz, CosAngVert, SinAngVert, _
-                                                               Entity.VertexCoords(Liv).x, _
-                                                               Entity.VertexCoords(Liv).y, _
-                                                               Entity.VertexCoords(Liv).z)
+                                                               Entity.VertexCoords(Liv).x - R2S3D.OrigineVista3D.x, _
+                                                               Entity.VertexCoords(Liv).y - R2S3D.OrigineVista3D.y, _
+                                                               Entity.VertexCoords(Liv).z - R2S3D.OrigineVista3D.z)
                                 DY = From3Dto2DY(R2S3D.DistPtoVis, CosAngOriz, SinAngOriz, CosAngVert, SinAngVert, _
-                                                               Entity.VertexCoords(Liv + 1).x, _
-                                                               Entity.VertexCoords(Liv + 1).y, _
-                                                               Entity.VertexCoords(Liv + 1).z) - _
+                                                               Entity.VertexCoords(Liv + 1).x - R2S3D.OrigineVista3D.x, _
+                                                               Entity.VertexCoords(Liv + 1).y - R2S3D.OrigineVista3D.y, _
+                                                               Entity.VertexCoords(Liv + 1).z - R2S3D.OrigineVista3D.z) - _
                                             From3Dto2DY(R2S3D.DistPtoVis, CosAngOriz, SinAngOriz, CosAngVert, SinAngVert, _
-                                                               Entity.VertexCoords(Liv).x, _
-                                                               Entity.VertexCoords(Liv).y, _
-                                                               Entity.VertexCoords(Liv).z)
+                                                               Entity.VertexCoords(Liv).x - R2S3D.OrigineVista3D.x, _
+                                                               Entity.VertexCoords(Liv).y - R2S3D.OrigineVista3D.y, _
+                                                               Entity.VertexCoords(Liv).z - R2S3D.OrigineVista3D.z)
                                 CubeOfficeAppCore.ThpCAD.Azimut(DX, DY, Ang)
                                 RADI = System.Math.Sqrt(DX * DX + DY * DY) - Entity_Layer.LineTypeScale
                                 SP2 = Entity_Layer.LineTypeScale
                                 For stepx = 0 To RADI Step SP2
                                     MidPoint.x = From3Dto2DX(R2S3D.DistPtoVis, CosAngOriz, SinAngOriz, CosAngVert, SinAngVert, _
-                                                                   Entity.VertexCoords(Liv).x, _
-                                                                   Entity.VertexCoords(Liv).y, _
-                                                                   Entity.VertexCoords(Liv).z) + _
+                                                                   Entity.VertexCoords(Liv).x - R2S3D.OrigineVista3D.x, _
+                                                                   Entity.VertexCoords(Liv).y - R2S3D.OrigineVista3D.y, _
+                                                                   Entity.VertexCoords(Liv).z - R2S3D.OrigineVista3D.z) + _
                                                                    stepx * Sin(Ang)
                                     MidPoint.y = From3Dto2DY(R2S3D.DistPtoVis, CosAngOriz, SinAngOriz, CosAngVert, SinAngVert, _
-                                                                   Entity.VertexCoords(Liv).x, _
-                                                                   Entity.VertexCoords(Liv).y, _
-                                                                   Entity.VertexCoords(Liv).z) + _
+                                                                   Entity.VertexCoords(Liv).x - R2S3D.OrigineVista3D.x, _
+                                                                   Entity.VertexCoords(Liv).y - R2S3D.OrigineVista3D.y, _
+                                                                   Entity.VertexCoords(Liv).z - R2S3D.OrigineVista3D.z) + _
                                                                    stepx * Cos(Ang)
                                     'Disegna motivo schema
                                     DisegnaMotivoLinea(MidPoint, Tipo_ent, Entity_Layer.LineTypeScale, Ang, BufferGraphic, Linea, 3)
@@ -1417,34 +1417,34 @@ Partial Public Class frm_CAD3D
                             For Liv = 1 To Entity.Num - 1
                                 Dim DX, DY, RADI, SP2, stepx As Double
                                 DX = From3Dto2DX(R2S3D.DistPtoVis, CosAngOriz, SinAngOriz, CosAngVert, SinAngVert, _
-                                                               Entity.VertexCoords(Liv + 1).x, _
-                                                               Entity.VertexCoords(Liv + 1).y, _
-                                                               Entity.VertexCoords(Liv + 1).z) - _
+                                                               Entity.VertexCoords(Liv + 1).x - R2S3D.OrigineVista3D.x, _
+                                                               Entity.VertexCoords(Liv + 1).y - R2S3D.OrigineVista3D.y, _
+                                                               Entity.VertexCoords(Liv + 1).z - R2S3D.OrigineVista3D.z) - _
                                             From3Dto2DX(R2S3D.DistPtoVis, CosAngOriz, SinAngOriz, CosAngVert, SinAngVert, _
-                                                               Entity.VertexCoords(Liv).x, _
-                                                               Entity.VertexCoords(Liv).y, _
-                                                               Entity.VertexCoords(Liv).z)
+                                                               Entity.VertexCoords(Liv).x - R2S3D.OrigineVista3D.x, _
+                                                               Entity.VertexCoords(Liv).y - R2S3D.OrigineVista3D.y, _
+                                                               Entity.VertexCoords(Liv).z - R2S3D.OrigineVista3D.z)
                                 DY = From3Dto2DY(R2S3D.DistPtoVis, CosAngOriz, SinAngOriz, CosAngVert, SinAngVert, _
-                                                               Entity.VertexCoords(Liv + 1).x, _
-                                                               Entity.VertexCoords(Liv + 1).y, _
-                                                               Entity.VertexCoords(Liv + 1).z) - _
+                                                               Entity.VertexCoords(Liv + 1).x - R2S3D.OrigineVista3D.x, _
+                                                               Entity.VertexCoords(Liv + 1).y - R2S3D.OrigineVista3D.y, _
+                                                               Entity.VertexCoords(Liv + 1).z - R2S3D.OrigineVista3D.z) - _
                                             From3Dto2DY(R2S3D.DistPtoVis, CosAngOriz, SinAngOriz, CosAngVert, SinAngVert, _
-                                                               Entity.VertexCoords(Liv).x, _
-                                                               Entity.VertexCoords(Liv).y, _
-                                                               Entity.VertexCoords(Liv).z)
+                                                               Entity.VertexCoords(Liv).x - R2S3D.OrigineVista3D.x, _
+                                                               Entity.VertexCoords(Liv).y - R2S3D.OrigineVista3D.y, _
+                                                               Entity.VertexCoords(Liv).z - R2S3D.OrigineVista3D.z)
                                 CubeOfficeAppCore.ThpCAD.Azimut(DX, DY, Ang)
                                 RADI = System.Math.Sqrt(DX * DX + DY * DY) - Entity_Layer.LineTypeScale
                                 SP2 = Entity_Layer.LineTypeScale
                                 For stepx = 0 To RADI Step SP2
                                     MidPoint.x = From3Dto2DX(R2S3D.DistPtoVis, CosAngOriz, SinAngOriz, CosAngVert, SinAngVert, _
-                                                                   Entity.VertexCoords(Liv).x, _
-                                                                   Entity.VertexCoords(Liv).y, _
-                                                                   Entity.VertexCoords(Liv).z) + _
+                                                                   Entity.VertexCoords(Liv).x - R2S3D.OrigineVista3D.x, _
+                                                                   Entity.VertexCoords(Liv).y - R2S3D.OrigineVista3D.y, _
+                                                                   Entity.VertexCoords(Liv).z - R2S3D.OrigineVista3D.z) + _
                                                                    stepx * Sin(Ang)
                                     MidPoint.y = From3Dto2DY(R2S3D.DistPtoVis, CosAngOriz, SinAngOriz, CosAngVert, SinAngVert, _
-                                                                   Entity.VertexCoords(Liv).x, _
-                                                                   Entity.VertexCoords(Liv).y, _
-                                                                   Entity.VertexCoords(Liv).z) + _
+                                                                   Entity.VertexCoords(Liv).x - R2S3D.OrigineVista3D.x, _
+                                                                   Entity.VertexCoords(Liv).y - R2S3D.OrigineVista3D.y, _
+                                                                   Entity.VertexCoords(Liv).z - R2S3D.OrigineVista3D.z) + _
                                                                    stepx * Cos(Ang)
                                     'Disegna motivo schema
                                     DisegnaMotivoLinea(MidPoint, Tipo_ent, Entity_Layer.LineTypeScale, Ang, BufferGraphic, Linea, 3)
@@ -1774,6 +1774,7 @@ Partial Public Class frm_CAD3D
         If Linea.Width = 0 Then Linea.Width = 1
         ' This size, PtDimEtic, is used for the fixed-size labels of PtModoRil, and it is also the
         ' font used to measure them.
+        FontEtic.Dispose()
         FontEtic = New Font("Arial", CSng(Me.rito.PtDimEtic), FontStyle.Regular)
         Linea.Color = Drawing.Color.DarkBlue
         ReDim VetScr(0)
@@ -1827,6 +1828,7 @@ Partial Public Class frm_CAD3D
                     ' Outside 0.1 to 3000 the label is skipped, so a far-zoomed or closely zoomed
                     ' view shows symbols without names.
                     If FontUnitScale > 0.1 And FontUnitScale < 3000 Then
+                        FontEtic.Dispose()
                         FontEtic = New Font(PuntoTopo.NomeFont, FontUnitScale, FontStyle.Regular)
                         ' The placeholders are replaced in sequence. String.Replace is ordinal and
                         ' case-sensitive, so only placeholders written exactly in lowercase as
@@ -1917,6 +1919,7 @@ Partial Public Class frm_CAD3D
 
         ' The selection pen is replaced only after the contours, so DisegnaContorni still receives
         ' the background-coloured dashed one.
+        LineaAss2.Dispose()
         LineaAss2 = New Pen(Drawing.Color.Gray)
         LineaAss2.Width = 1
         LineaAss2.DashStyle = Drawing2D.DashStyle.Solid
@@ -1954,7 +1957,9 @@ Partial Public Class frm_CAD3D
         ' screen always comes from GBuffers.BufferBitmap3D, whatever BufferGraphic was passed in.
         If NoVideo = False Then
             If Not IsNothing(GBuffers.BufferBitmap3D) Then
-                Me.PicCAD3D.CreateGraphics.DrawImage(GBuffers.BufferBitmap3D, 0, 0)
+                Using GrVideo As Graphics = Me.PicCAD3D.CreateGraphics
+                    GrVideo.DrawImage(GBuffers.BufferBitmap3D, 0, 0)
+                End Using
             End If
         End If
 
