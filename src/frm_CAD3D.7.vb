@@ -118,7 +118,9 @@ Partial Public Class frm_CAD3D
                             ' The 2D buffer can be Nothing, so it is copied onto the plan picture
                             ' box only when it exists.
                             If Not IsNothing(rito.mCAD2DWindow.GBuffers.BufferBitmapPianta) Then
-                                rito.mCAD2DWindow.PicCADPianta.CreateGraphics.DrawImage(rito.mCAD2DWindow.GBuffers.BufferBitmapPianta, 0, 0)
+                                Using gPianta As System.Drawing.Graphics = rito.mCAD2DWindow.PicCADPianta.CreateGraphics
+                                    gPianta.DrawImage(rito.mCAD2DWindow.GBuffers.BufferBitmapPianta, 0, 0)
+                                End Using
                             End If
 
                         End If
@@ -407,6 +409,8 @@ Partial Public Class frm_CAD3D
             G.DrawLine(A1, a1x, a1y, b1x, b1y)
 
         Next
+
+        A1.Dispose()
 
     End Sub
 
