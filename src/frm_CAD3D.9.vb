@@ -121,7 +121,7 @@ Partial Public Class frm_CAD3D
 
                         Next h
 
-                        GBuffers.BufferGraphicTemp.DrawPolygon(PenCalc, Punti)
+                        GBuffers.BufferGraphicTemp.DrawLines(PenCalc, Punti)
 
                     '-----------
                     'Polilinee
@@ -276,8 +276,9 @@ Partial Public Class frm_CAD3D
 
         End Select
 
-        ' The font is created on each call, so it is disposed here.
+        ' The font and the pen are created on each call, so they are disposed here.
         Font.Dispose()
+        PenC.Dispose()
 
 
     End Sub
