@@ -196,10 +196,12 @@ Public Class frm_selezionaRaster
                 fattoreY = fattoreXY
         End Select
 
-        ' In the affine case a side of 1 means the extent rounded to zero pixels. The bitmap and
-        ' the image data are then left unchanged.
-        If PixAltezzaImg1Modificato = 1 Or PixSwImg1Modificato = 1 Then
+        ' A side of 1 in the affine case, or 0 in the perspective one, means the extent rounded
+        ' to zero pixels. The bitmap and the image data are then left unchanged.
+        If PixAltezzaImg1Modificato <= 1 Or PixSwImg1Modificato <= 1 Then
             MessageBox.Show(MsgLoaderImp.GetMsg(2287), MsgLoaderImp.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            ProgBar.Visible = False
+            solBrush.Dispose()
             Windows.Forms.Cursor.Current = Cursors.Default
             Return False
         End If
@@ -311,6 +313,10 @@ Public Class frm_selezionaRaster
         End If
         If Path.GetExtension(dir.ToLower) = ".exif" Then
             FileCome = dir.Substring(0, dir.Length - 4) + "exw"
+        End If
+        If FileCome = "" AndAlso Path.GetExtension(dir).Length > 2 Then
+            Dim estensione As String = Path.GetExtension(dir.ToLower)
+            FileCome = Path.ChangeExtension(dir, estensione.Substring(1, 1) + estensione.Substring(estensione.Length - 1) + "w")
         End If
         filepgw = FileCome
         Dim WriterT As New System.IO.StreamWriter(filepgw, False)
@@ -443,7 +449,6 @@ Public Class frm_selezionaRaster
         '------------> Memorizza anche l'immagine
         '------------> Salva lo stato ed aumenta il valore delle cancellazioni undo
         If SiSalva Then
-            MemUndo.Write(Convert.ToInt16(1S))
             SalvaRasterUndo(idImg)
         Else
             MemUndo.Write(Convert.ToInt16(0S))
@@ -457,6 +462,7 @@ Public Class frm_selezionaRaster
 
         Dim activeDoc As CubeDocument = getActiveDocument()
         Dim EntRasterScan As CubeEntRaster = activeDoc.GetEntRaster
+        Dim scritto As Boolean = False
 
         Try
             '------------> Trova il nome del file
@@ -468,7 +474,9 @@ Public Class frm_selezionaRaster
             Do Until i > 2000
                 If Not File.Exists(mStrTempFolder & "pngtemp" & idimg.ToString.Trim & i.ToString.Trim & ".png") Then
                     rimget.Bmp.Save(mStrTempFolder & "pngtemp" & idimg.ToString.Trim & i.ToString.Trim & ".png", Drawing.Imaging.ImageFormat.Png)
+                    MemUndo.Write(Convert.ToInt16(1S))
                     MemUndo.Write(mStrTempFolder & "pngtemp" & idimg.ToString.Trim & i.ToString.Trim & ".png")
+                    scritto = True
                     Exit Do
                 End If
                 i += 1S
@@ -477,6 +485,9 @@ Public Class frm_selezionaRaster
             ' Errors are shown as a warning and are not rethrown.
             MessageBox.Show(MsgLoaderImp.GetMsg(1752) + vbCrLf + ex.Message, MsgLoaderImp.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
+        If Not scritto Then
+            MemUndo.Write(Convert.ToInt16(0S))
+        End If
 
     End Sub
 
