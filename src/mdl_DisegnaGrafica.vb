@@ -53,6 +53,8 @@ Public Module mdl_DisegnaGrafica
             End If
         Next
 
+        penna.Dispose()
+
     End Sub
 
 
@@ -742,8 +744,6 @@ Public Module mdl_DisegnaGrafica
 
                             Dim ent2 As TextEntity = CType(ent, Types.TextEntity)
 
-                            If Not params.Fast Then params.ElemVista += 1
-
                             If pwSpessorePrec <> pwSpessore Or pwColorePrec <> pwColore Or pwTipoLinPrec <> pwTipoLin Then
                                 params.rito.mCAD2DWindow.MakePenBrush(penna, brennaurgb, ent2, NumLin, tipoLinIdx, pwSpessorePrec, pwColorePrec, pwTipoLinPrec)
                             End If
@@ -763,6 +763,7 @@ Public Module mdl_DisegnaGrafica
 
                             If params.rito.OutOfScreen(xT, yT, rX, rY, False) Then
                             Else
+                                If Not params.Fast Then params.ElemVista += 1
 
                                 ' Fonts are built only between 0.8 and 3000 px. Outside that range
                                 ' the text is drawn as a plain line along its stored width.
@@ -1301,6 +1302,8 @@ Public Module mdl_DisegnaGrafica
                     End Select
 
                 Catch exm As OutOfMemoryException
+                    params.BufferGraphic.ResetTransform()
+                    If FontT IsNot Nothing Then FontT.Dispose()
                     penna.DashStyle = Drawing2D.DashStyle.Solid
                     path.Reset()
                     pathSel.Reset()
@@ -1309,12 +1312,24 @@ Public Module mdl_DisegnaGrafica
                 Catch ex As Exception
                     ' Any other failure is shown to the user and TrovaMaxMin is called on the
                     ' active window. The loop then carries on with the next entity.
+                    params.BufferGraphic.ResetTransform()
+                    If FontT IsNot Nothing Then FontT.Dispose()
                     MessageBox.Show(ex.Message & vbCrLf & MsgLoaderImp.GetMsg(471), MsgLoaderImp.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Error)
                     params.rito.TrovaMaxMin(rito.getActiveWindow())
                 End Try
             End If
             '*****FINE CICLO SULLE ENTITA'*****
         Next
+
+        brennaurgbSolidBG.Dispose()
+        brennaurgbSolid.Dispose()
+        path.Dispose()
+        pathSel.Dispose()
+        pennaSel.Dispose()
+        pennaCentro.Dispose()
+        penna.Dispose()
+        brennaurgb.Dispose()
+        pennaTesto.Dispose()
     End Sub
 
     ''' <summary>
