@@ -280,7 +280,7 @@ Partial Public Class rito
                             End If
                             CmdExternalData.P1Click = PuntiGrips(1)
                             Snap_i = i
-                            Snap_Sub_i = j
+                            Snap_Sub_i = 0
                             Exit Sub
                         End If
 
