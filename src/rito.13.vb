@@ -122,10 +122,10 @@ Partial Public Class rito
                         ' corner.
                         mCAD2DWindow.R2S2D.SetDwgMinXY(.Pos.x, .Pos.y)
                         mCAD2DWindow.R2S2D.SetDwgMaxXY(.Pos.x, .Pos.y)
+                        CubeOfficeAppCore.var_globalGPS.FattoMinMax = True
                     Else
                         ' Otherwise the extent only grows to include the point.
                         mCAD2DWindow.R2S2D.IncludeInDwgBounds(.Pos.as_co2d)
-                        CubeOfficeAppCore.var_globalGPS.FattoMinMax = True
                     End If
                 End With
             End If
