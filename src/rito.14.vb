@@ -222,9 +222,9 @@ Partial Public Class rito
                             Else
                                 If pp.Dist3D(Punto.Pos()) > 0.0001 Then
                                     Punto.AddFixedCoords(False, pp)
-                                    ' The position is compared again after the add. The flag is
-                                    ' set only if Pos still differs from the entered coordinates.
-                                    AnalisiFixCoo = (pp.Dist3D(Punto.Pos()) > 0.0001)
+                                    ' The flag is set whenever the fixed coordinates are
+                                    ' changed.
+                                    AnalisiFixCoo = True
                                 End If
                             End If
 
@@ -354,7 +354,7 @@ Partial Public Class rito
                                         ' The default X offset is DimSimb / 2 * 1.1; DimSimb = 3
                                         ' gives 1.65. Both defaults fill the dialog fields, which
                                         ' are read below and by every later selected point.
-                                        .txt_offsetx.Text = CStr(ps_Info.DimSimb / 2 * (1.1))
+                                        .txt_offsetx.Text = CStr(ps_Info.DimSimb / 2 * (1.1)).Replace(",", ".")
                                     End If
                                 Catch ex As Exception
                                 End Try
