@@ -189,6 +189,7 @@ Partial Public Class rito
         If CmdIS.VarCmdS = 1 Then
 
             SelezionePuntiTopo(StriCmd)
+            Return
 
         ElseIf CmdIS.VarCmdS = 2 And StriCmd = MsgLoaderImp.GetMsg(601) Then
 
@@ -321,8 +322,8 @@ Partial Public Class rito
             MsgLoaderImp.GetMsg(1911), 0) Then
             RigeneraGrafica(False)
             PopolaListaLayer()
-            mFormDemp.Dispose()
         End If
+        mFormDemp.Dispose()
     End Sub
 
     ''' <summary>
