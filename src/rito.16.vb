@@ -231,8 +231,9 @@ Partial Public Class rito
                 VettCoord(3).x, VettCoord(3).y, CmdExternalData.P1Click.x, CmdExternalData.P1Click.y)
 
                 ' Height is interpolated along 1-2 by distance from point 1. Example: z1=10,
-                ' z2=20, line length 100, foot 25 from point 1 gives 12.5. DistPunto has no sign.
-                DistPunto = Math.Sqrt(Math.Pow(CmdExternalData.P1Click.x - VettCoord(1).x, 2) + Math.Pow(CmdExternalData.P1Click.y - VettCoord(1).y, 2))
+                ' z2=20, line length 100, foot 25 from point 1 gives 12.5. DistPunto is negative
+                ' when the foot lies before point 1, on the side away from point 2.
+                DistPunto = Math.Sqrt(Math.Pow(CmdExternalData.P1Click.x - VettCoord(1).x, 2) + Math.Pow(CmdExternalData.P1Click.y - VettCoord(1).y, 2)) * Math.Sign((CmdExternalData.P1Click.x - VettCoord(1).x) * (VettCoord(2).x - VettCoord(1).x) + (CmdExternalData.P1Click.y - VettCoord(1).y) * (VettCoord(2).y - VettCoord(1).y))
                 DistLinea = Math.Sqrt(Math.Pow(VettCoord(2).x - VettCoord(1).x, 2) + Math.Pow(VettCoord(2).y - VettCoord(1).y, 2))
                 ' A zero-length line would divide by zero, so point 1's height is used instead.
                 If DistLinea <> 0 Then
