@@ -267,7 +267,7 @@ Partial Public Class rito
                     ' Azimuths grow clockwise from north (x uses Sin, y uses Cos). Adding a full
                     ' turn keeps Azimut2 above Azimut1, so the stakes always run clockwise from
                     ' vertex 1 to vertex 2.
-                    If Azimut1 > Azimut2 Then
+                    If Azimut1 >= Azimut2 Then
                         Azimut2 += 2 * Math.PI
                     End If
 
