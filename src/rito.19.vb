@@ -623,7 +623,7 @@ Partial Public Class rito
 
                                         ' The row needs at least four fields. Field 2 is the start
                                         ' date and field 3 the start time of the current station.
-                                        If ritorno2 - 1 > 2 Then
+                                        If ritorno2 - 1 > 2 AndAlso IsNothing(S1) = False Then
                                             Dim punto1 As CubeGPSStation
                                             punto1 = S1.GPSStationByIndex(ContSottoLavoro)
                                             punto1.SetFormattedStartDateUTC(DateTimeUtils.DateFormatEnum.formatDateNET, StrEstr(2), ChrW(0))
@@ -643,6 +643,7 @@ Partial Public Class rito
                             sr.Close()
                             sr.Dispose()
                         End If
+                        Throw
                     End Try
 
                     ' The common points table opens only when non-common points were removed. If
@@ -695,10 +696,11 @@ Partial Public Class rito
                 InOutData.ImportaContorniTHR(strDAT)
 
                 ' The map extract is offered only when its file exists and the outline flag is
-                ' set. Otherwise all outlines are processed.
+                ' set. Otherwise all outlines are processed. With no survey created it is
+                ' imported with survey id 0.
                 If FileReady(CUPATH, True) And elaboracontorno Then
                     If MessageBox.Show("E' stato individuato un estratto di mappa, importarlo nel lavoro?", "Estratto digitale", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
-                        ImportaFileEMP(CUPATH, "", False, CShort(S1.idLibretto), True)
+                        ImportaFileEMP(CUPATH, "", False, If(IsNothing(S1), 0S, CShort(S1.idLibretto)), True)
                     End If
                 Else
                     ElaboraTuttiContorni()
