@@ -170,6 +170,7 @@ Partial Public Class rito
         ' Set before ShowDialog so the dialog already has the value while it opens.
         FrmSelBasi.DaDoveVengo = 1
         FrmSelBasi.ShowDialog()
+        FrmSelBasi.Dispose()
     End Sub
 
     Private Sub RibbonButtonMarcatura_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RibbonButtonMarcatura.Click
