@@ -223,32 +223,32 @@ Partial Public Class rito
                                 Geodesia.CalcolaData(PGV.endWeek, PGV.endSeconds, Anno, Mese, Giorno, Ora, Minuti, Secondi)
                                 _End_Letto = Giorno.ToString.PadLeft(2, "0") & "-" & Mese.ToString.PadLeft(2, "0") & "-" & Anno.ToString & "/" & Ora.ToString.PadLeft(2, "0") & ":" & Minuti.ToString.PadLeft(2, "0") & ":" & NumFormat.MyOutFormat(Secondi, "0.0000000").PadLeft(10, "0")
 
-                                M2.DataGridViewListaPunti.Rows.Add()
+                                Dim _Riga As Integer = M2.DataGridViewListaPunti.Rows.Add()
                                 ' gpsAttivo = 0 means active, shown as a ticked check box.
                                 Dim _Attivo As Boolean = If(PGV.gpsAttivo = 0, True, False)
-                                M2.DataGridViewListaPunti.Rows(iii - 1).Cells(0).Value = _Attivo
-                                M2.DataGridViewListaPunti.Rows(iii - 1).Cells(1).Value = StrName
-                                M2.DataGridViewListaPunti.Rows(iii - 1).Cells(2).Value = ValueFromMeterToLocalUnit(_HAntenna)        'h antenna
-                                M2.DataGridViewListaPunti.Rows(iii - 1).Cells(3).Value = _Lat               'lat sessagesimale
-                                M2.DataGridViewListaPunti.Rows(iii - 1).Cells(4).Value = _Long              'lon sessagesimale
-                                M2.DataGridViewListaPunti.Rows(iii - 1).Cells(5).Value = ValueFromMeterToLocalUnit(_CoordGeod.Alt)        'alt
-                                M2.DataGridViewListaPunti.Rows(iii - 1).Cells(6).Value = _Start_Letto       'inizio sol. di prec.
-                                M2.DataGridViewListaPunti.Rows(iii - 1).Cells(7).Value = _End_Letto         'fine sol. di prec.
+                                M2.DataGridViewListaPunti.Rows(_Riga).Cells(0).Value = _Attivo
+                                M2.DataGridViewListaPunti.Rows(_Riga).Cells(1).Value = StrName
+                                M2.DataGridViewListaPunti.Rows(_Riga).Cells(2).Value = ValueFromMeterToLocalUnit(_HAntenna)        'h antenna
+                                M2.DataGridViewListaPunti.Rows(_Riga).Cells(3).Value = _Lat               'lat sessagesimale
+                                M2.DataGridViewListaPunti.Rows(_Riga).Cells(4).Value = _Long              'lon sessagesimale
+                                M2.DataGridViewListaPunti.Rows(_Riga).Cells(5).Value = ValueFromMeterToLocalUnit(_CoordGeod.Alt)        'alt
+                                M2.DataGridViewListaPunti.Rows(_Riga).Cells(6).Value = _Start_Letto       'inizio sol. di prec.
+                                M2.DataGridViewListaPunti.Rows(_Riga).Cells(7).Value = _End_Letto         'fine sol. di prec.
 
-                                ReDim Preserve M2.MarcaPunto(iii - 1)
-                                M2.MarcaPunto(iii - 1).NomePunto = StrName
+                                ReDim Preserve M2.MarcaPunto(_Riga)
+                                M2.MarcaPunto(_Riga).NomePunto = StrName
                                 ' MarcaPunto.Attivo keeps the gpsAttivo convention: 0 when active,
                                 ' 1 when not.
-                                M2.MarcaPunto(iii - 1).Attivo = 0
-                                M2.MarcaPunto(iii - 1).HAntenna = _HAntenna
+                                M2.MarcaPunto(_Riga).Attivo = 0
+                                M2.MarcaPunto(_Riga).HAntenna = _HAntenna
                                 If _Attivo = False Then
-                                    M2.MarcaPunto(iii - 1).Attivo = 1
+                                    M2.MarcaPunto(_Riga).Attivo = 1
                                 End If
-                                M2.MarcaPunto(iii - 1).Geocentriche = _VetG
-                                M2.MarcaPunto(iii - 1).StartWeek = _StartWeek
-                                M2.MarcaPunto(iii - 1).StartSecondi = _StartSeconds
-                                M2.MarcaPunto(iii - 1).EndWeek = _EndWeek
-                                M2.MarcaPunto(iii - 1).EndSecondi = _EndSeconds
+                                M2.MarcaPunto(_Riga).Geocentriche = _VetG
+                                M2.MarcaPunto(_Riga).StartWeek = _StartWeek
+                                M2.MarcaPunto(_Riga).StartSecondi = _StartSeconds
+                                M2.MarcaPunto(_Riga).EndWeek = _EndWeek
+                                M2.MarcaPunto(_Riga).EndSecondi = _EndSeconds
 
                             Next
                             M2.DataGridViewListaPunti.ClearSelection()
@@ -269,6 +269,7 @@ Partial Public Class rito
             End If
 
             M2.ShowDialog()
+            M2.Dispose()
             Me.Cursor = Cursors.Default
         End If
 
