@@ -120,7 +120,7 @@ Partial Public Class rito
                                 For i = 1 To puntitopo.GetCount()
                                     ' The name is required, because break line points are mapped
                                     ' to array indexes only by name.
-                                    If layers.LayerByIndex(puntitopo.PointByIndex(i).Layer).Visibile And puntitopo.PointByIndex(i).Nome <> "" Then
+                                    If Not puntitopo.PointByIndex(i).IsDeleted AndAlso layers.LayerByIndex(puntitopo.PointByIndex(i).Layer).Visibile And puntitopo.PointByIndex(i).Nome <> "" Then
                                         If CubeGeomUtils.PtoInside(Vert, NumVerticiContorno, puntitopo.PointByIndex(i).Pos.x, puntitopo.PointByIndex(i).Pos.y, var_global.Teta, False) = 4 Then
                                             idx_max = idx_max + 1
                                             StriPTin(idx_max) = puntitopo.PointByIndex(i).Nome
