@@ -205,8 +205,11 @@ Partial Public Class rito
         Dim i, j, k As Short
         Dim RitornoDati As Boolean = False
         Dim xR, yR As Double
+        Dim Zeroed(PoliLine.Num) As Boolean
         For i = 1 To PoliLine.Num - 3
+            If Zeroed(i) Or Zeroed(i + 1) Then Continue For
             For j = i + 2 To PoliLine.Num - 1
+                If Zeroed(j) Or Zeroed(j + 1) Then Continue For
                 ' Each segment i to i+1 is tested against every later, non-adjacent segment j to
                 ' j+1. On a crossing, vertex i+1 moves to the crossing point and vertices i+2..j
                 ' are zeroed as removal markers. Example: with 6 vertices, if segment 1-2 crosses
@@ -232,6 +235,7 @@ Partial Public Class rito
                     If Con2 > 0 Then PoliLine.SetVertexZ(i + 1, ZInterp / Con2)
                     For k = i + 2 To j
                         PoliLine.SetVertexCoords(k, 0, 0, 0)
+                        Zeroed(k) = True
                     Next k
                     RitornoDati = True
                 End If
@@ -458,6 +462,13 @@ L1:
                         ControCoin(CntPV) = 2
                     End If
 
+                    If CntPV < 4 Then
+                        MessageBox.Show(MsgLoaderImp.GetMsg(1966), MsgLoaderImp.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                        Me.CmdIS.VarCmdS = 1
+                        num3Dface.Sel = False
+                        Me.LblIstruz.Text = MsgLoaderImp.GetMsg(1287)
+                        Exit Sub
+                    End If
                     ' The three vertex numbers sum to 6, so slot 5 becomes the Facciares vertex
                     ' off the shared edge, and slot 6 below becomes the num3Dface one.
                     If (ControCoin(1) = 1 And ControCoin(3) = 2) Or (ControCoin(1) = 2 And ControCoin(3) = 1) Then
