@@ -250,7 +250,7 @@ Partial Public Class rito
                                 MsgLoaderImp.GetMsg(1969) & "1 : " & ModUniMeasure.ValueFromMeterToLocalUnit(entToRet.get_VertexCoords(1).z, dec_coord) & vbCrLf & _
                                 MsgLoaderImp.GetMsg(1967) & "2 : " & ModUniMeasure.ValueFromMeterToLocalUnit(entToRet.get_VertexCoords(2).x, dec_coord) & vbCrLf & _
                                 MsgLoaderImp.GetMsg(1968) & "2 : " & ModUniMeasure.ValueFromMeterToLocalUnit(entToRet.get_VertexCoords(2).y, dec_coord) & vbCrLf & _
-                                MsgLoaderImp.GetMsg(1969) & "2 : " & NumFormat.MyOutFormat(entToRet.get_VertexCoords(2).z, dec_coord) & vbCrLf & _
+                                MsgLoaderImp.GetMsg(1969) & "2 : " & ModUniMeasure.ValueFromMeterToLocalUnit(entToRet.get_VertexCoords(2).z, dec_coord) & vbCrLf & _
                                 MsgLoaderImp.GetMsg(621) & " " & ModUniMeasure.ValueFromMeterToLocalUnit(fLunghAppo, dec_mis) & vbCrLf & _
                                 MsgLoaderImp.GetMsg(1386) & " " & NumFormat.MyOutFormat(RadToUAng(dyxsegnoAppo), dec_ang) & " " & TxtUAng() & vbCrLf & _
                                 MsgLoaderImp.GetMsg(623) & " " & ModUniMeasure.ValueFromMeterToLocalUnit(dzAppo, dec_mis) & vbCrLf & _
@@ -263,7 +263,7 @@ Partial Public Class rito
                              MsgLoaderImp.GetMsg(1969) & "1 : " & ModUniMeasure.ValueFromMeterToLocalUnit(entToRet.get_VertexCoords(1).z, dec_coord) & vbCrLf & _
                              MsgLoaderImp.GetMsg(1967) & "2 : " & ModUniMeasure.ValueFromMeterToLocalUnit(entToRet.get_VertexCoords(2).x, dec_coord) & vbCrLf & _
                              MsgLoaderImp.GetMsg(1968) & "2 : " & ModUniMeasure.ValueFromMeterToLocalUnit(entToRet.get_VertexCoords(2).y, dec_coord) & vbCrLf & _
-                             MsgLoaderImp.GetMsg(1969) & "2 : " & NumFormat.MyOutFormat(entToRet.get_VertexCoords(2).z, dec_coord) & vbCrLf & _
+                             MsgLoaderImp.GetMsg(1969) & "2 : " & ModUniMeasure.ValueFromMeterToLocalUnit(entToRet.get_VertexCoords(2).z, dec_coord) & vbCrLf & _
                              MsgLoaderImp.GetMsg(621) & " " & ModUniMeasure.ValueFromMeterToLocalUnit(fLunghAppo, dec_mis) & vbCrLf & _
                              MsgLoaderImp.GetMsg(1386) & " " & NumFormat.MyOutFormat(RadToUAng(dyxsegnoAppo), dec_ang) & " " & TxtUAng() & vbCrLf & _
                              MsgLoaderImp.GetMsg(623) & " " & ModUniMeasure.ValueFromMeterToLocalUnit(dzAppo, dec_mis) & vbCrLf & _
