@@ -122,7 +122,7 @@ Partial Public Class rito
         If FileImg <> "" Then
             If File.Exists(FileImg) = True Then
 
-                Dim bmGraph As Bitmap
+                Dim bmGraph As Bitmap = Nothing
                 Dim rectBmSource As Rectangle
 
                 Try
@@ -157,6 +157,11 @@ Partial Public Class rito
                     End If
                 Catch ex As Exception
                     MessageBox.Show(MsgLoaderImp.GetMsg(1991) & vbCrLf & ex.Message, MsgLoaderImp.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Stop)
+                    If bmGraph IsNot Nothing Then bmGraph.Dispose()
+                    drawBrush.Dispose()
+                    drawFont.Dispose()
+                    linepen.Dispose()
+                    drawBrush_black.Dispose()
                     Exit Sub
                 End Try
 
@@ -179,12 +184,16 @@ Partial Public Class rito
         If WtActiveWindow = ActiveWindowEnum.IsFormCAD2D Then
             'disegna immagine
             If mCAD2DWindow.GBuffers.BufferBitmapTemp IsNot Nothing Then
-                mCAD2DWindow.PicCADPianta.CreateGraphics().DrawImage(mCAD2DWindow.GBuffers.BufferBitmapTemp, 0, 0)
+                Using gSchermo As Graphics = mCAD2DWindow.PicCADPianta.CreateGraphics()
+                    gSchermo.DrawImage(mCAD2DWindow.GBuffers.BufferBitmapTemp, 0, 0)
+                End Using
             End If
         ElseIf WtActiveWindow = ActiveWindowEnum.IsFormCAD3D Then
             'disegna immagine
             If mCAD3DWindow.GBuffers.BufferBitmapTemp IsNot Nothing Then
-                mCAD3DWindow.PicCAD3D.CreateGraphics().DrawImage(mCAD3DWindow.GBuffers.BufferBitmapTemp, 0, 0)
+                Using gSchermo As Graphics = mCAD3DWindow.PicCAD3D.CreateGraphics()
+                    gSchermo.DrawImage(mCAD3DWindow.GBuffers.BufferBitmapTemp, 0, 0)
+                End Using
             End If
         End If
         ' Stops the timer from drawing again on later ticks.
