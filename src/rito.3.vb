@@ -149,7 +149,7 @@ Partial Public Class rito
                             End If
                             ' Se è una polilinea chiusa e l'utente ha cancellato il 1° o l'ultimo
                             ' vertice lo rendo una polilinea aperta
-                            If g.Flags = 1 AndAlso (i = 1 Or i = g.Num) Then g.Flags = 0
+                            If g.Flags = 1 AndAlso (i = 1 Or i = g.Num + 1) Then g.Flags = 0
                             ' Deseleziono l'entità
                             g.Sel = False
                             RigeneraGrafica(False)
