@@ -106,8 +106,7 @@ Partial Public Class rito
                                 TreeProject.Nodes(pointsGroup).Nodes.Add(pointsFileContent, aPoint.Nome, "mediaCoord_1", "mediaCoord_1")
                             ElseIf aPoint.GetCoordSourcesCount = 1 Then
                                 ' With a single source only these four types get a node. Any other
-                                ' type adds no point node, and its images are then attached by the
-                                ' key left in pointsFileContent.
+                                ' type adds no point node, and its images are then not listed.
                                 Dim aSrcType As PointCoordSourceType = aPoint.GetCoordSourceType(0)
                                 If aSrcType = PointCoordSourceType.TotalStation Then
                                     pointsFileContent = pointsGroup & "s;" & i.ToString.Trim
@@ -126,9 +125,9 @@ Partial Public Class rito
                         End If
 
                         'img
-                        If aPoint.Risorsa <> "" Then
+                        If aPoint.Risorsa <> "" AndAlso TreeProject.Nodes(pointsGroup).Nodes.ContainsKey(pointsGroup & "s;" & i.ToString.Trim) Then
                             ' The image nodes hang under the node keyed by pointsFileContent. This
-                            ' block therefore relies on one of the branches above having just
+                            ' block therefore runs only when one of the branches above has just
                             ' added this point's node under that key. Every image of a point gets
                             ' the same key, "pts;<index>;img". The key is only split on double
                             ' click, while the node text carries the file name that gets opened.
