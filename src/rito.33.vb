@@ -766,7 +766,8 @@ Partial Public Class rito
         Dim b As LinearGradientBrush
         ' An angle of 90 runs the gradient from top to bottom.
         b = New LinearGradientBrush(r1, SystemColors.ControlDark, SystemColors.ControlDarkDark, CSng(90.0), False)
-        Me.TabStrumenti.CreateGraphics.FillRectangle(b, r1)
+        e.Graphics.FillRectangle(b, r1)
+        b.Dispose()
 
         r1.Height = 8
         r1.Width = Me.TabStrumenti.Width
@@ -774,7 +775,7 @@ Partial Public Class rito
         r1.Y = 8
 
         b = New LinearGradientBrush(r1, SystemColors.ControlDarkDark, SystemColors.ControlDark, CSng(90.0), False)
-        Me.TabStrumenti.CreateGraphics.FillRectangle(b, r1)
+        e.Graphics.FillRectangle(b, r1)
 
         ' The frame spans both halves, from 0 to 16 pixels.
         r1.Height = 16
@@ -784,11 +785,13 @@ Partial Public Class rito
 
         Dim p As Pen = New Pen(SystemColors.ActiveBorder)
         p.Width = 1
-        Me.TabStrumenti.CreateGraphics.DrawRectangle(p, r1)
+        e.Graphics.DrawRectangle(p, r1)
         ' The text starts at x = 3 so it clears the left edge of the frame.
-        Me.TabStrumenti.CreateGraphics.DrawString( _
-            MsgLoaderImp.GetMsg(588), New Font("Tahoma", 9.0!, FontStyle.Regular), _
-            New SolidBrush(SystemColors.ControlLightLight), 3.0!, 0)
+        Using f As New Font("Tahoma", 9.0!, FontStyle.Regular), sb As New SolidBrush(SystemColors.ControlLightLight)
+            e.Graphics.DrawString( _
+                MsgLoaderImp.GetMsg(588), f, _
+                sb, 3.0!, 0)
+        End Using
 
         p.Dispose()
         b.Dispose()
