@@ -431,7 +431,7 @@ Partial Public Class rito
                                 End With
                             Next PP
                         Next Nv
-                        For N As Integer = 1 To NumVC - 1
+                        For N As Integer = 1 To Cn.NumV - 1
                             DeltaX = Cn.vertex(N + 1).x - Cn.vertex(N).x
                             DeltaY = Cn.vertex(N + 1).y - Cn.vertex(N).y
                             DeltaZ = Cn.vertex(N + 1).z - Cn.vertex(N).z
