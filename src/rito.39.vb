@@ -183,6 +183,8 @@ Partial Public Class rito
                     If CubeOfficeAppCore.var_global.Annulla Then
                         selezionaRasterForm.Close()
                         selezionaRasterForm.Dispose()
+                        roto_frm.Close()
+                        roto_frm.Dispose()
                         Exit Sub
                     End If
                     ' The selection form returns the number of chosen rasters in AlmenoUno. Zero
@@ -199,6 +201,10 @@ Partial Public Class rito
                 If x = 0 Then
                     message = message & " - " & CubeOfficeAppCore.MsgLoaderImp.GetMsg(2650)
                     If MessageBox.Show(message, CubeOfficeAppCore.MsgLoaderImp.GetMsg(458), MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.No Then
+                        selezionaRasterForm.Close()
+                        selezionaRasterForm.Dispose()
+                        roto_frm.Close()
+                        roto_frm.Dispose()
                         GoTo L0
                     End If
                 End If
@@ -381,6 +387,7 @@ Partial Public Class rito
                 coloreSimb = p.ColoreSimb
                 coloreTesto = p.ColoreTxt
                 dimSimbolo = p.DimSimb
+                simbolo = p.Simbolo
                 ' Existing points mean the bounds already exist, so new points only extend them
                 ' instead of resetting them.
                 boundsinitialized = False
@@ -546,6 +553,7 @@ L0:
         If elemgeodesiaform.LineeGrigliaGeografiche > 0 Then elemgeodesiaform.lbl_tipoPunti.Text = var_global.FileThpAperto
         Me.Cursor = Cursors.Default
         elemgeodesiaform.ShowDialog()
+        elemgeodesiaform.Dispose()
 
     End Sub
 
