@@ -269,13 +269,15 @@ Partial Public Class rito
                 Next
 
                 ' If no point matches, a new point is created. Its display style and layer are
-                ' copied from the point at index num, the last point before any additions.
+                ' copied from the point at index num, the last point before any additions;
+                ' with no point before (num = 0) it keeps its own.
                 If is_in_basefile = False Then
                     Dim pi0 As CubeDoc.CubePuntoTopo
-                    pi0 = puntiTopo.PointByIndex(num)
+                    pi0 = If(num > 0, puntiTopo.PointByIndex(num), Nothing)
 
                     Dim newname As String = frm_Conv.RisultatiCartesiane(k - 1).Nome
                     Dim pnt0 As CubeDoc.CubePuntoTopo = puntiTopo.AddNewPointWithUniqueName(newname, True, -1)
+                    If pi0 Is Nothing Then pi0 = pnt0
                     pnt0.AddFixedCoords(False, frm_Conv.RisultatiCartesiane(k - 1).CoordinateModificate)
 
                     pnt0.Tipo = 1
@@ -303,7 +305,7 @@ Partial Public Class rito
                     ' none exists, the new point gets no GPS source.
                     Dim np0 As Integer = FB.GetSurveyCount()
                     Dim Simb4 As CubeDoc.CubeSurvey.TipoTrasfGPSEnum
-                    Do
+                    Do While np0 > 0
                         Dim surv1 As CubeDoc.CubeSurvey
                         surv1 = FB.SurveyByIndex(np0)
                         ' segue istruzioni fErr_Libretto per collegamento punto ricostruito al fieldbook
@@ -332,7 +334,7 @@ Partial Public Class rito
                             Exit Do
                         End If
                         np0 -= 1
-                    Loop While np0 <> 0
+                    Loop
                 End If
 
                 ' Every converted point extends the drawing bounds, whether it was matched or
