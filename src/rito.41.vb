@@ -193,6 +193,7 @@ Partial Public Class rito
         ' Tells the dialog how many leading rows and PuntiCalcolo entries hold valid pairs.
         Frm.ContaLinee = io
         Frm.ShowDialog()
+        Frm.Dispose()
 
     End Sub
 
