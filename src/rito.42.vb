@@ -228,12 +228,10 @@ Partial Public Class rito
                                                                         indice_2 = .NumeroIncogniti
                                                                     End If
                                                                 End If
-                                                                ' VB evaluates True as -1 and False as 0. When
-                                                                ' indice_2 is 0 this is indice_1 And -1, which is
-                                                                ' indice_1. Otherwise it is indice_1 And 0, which is
-                                                                ' 0. So the row is skipped only when A is unknown
-                                                                ' (indice_1 > 0) and B is known (indice_2 = 0).
-                                                                If (indice_1 And (indice_2 = 0)) = 0 Then
+                                                                ' The row is skipped only when both A and B are
+                                                                ' known (indice_1 = 0 and indice_2 = 0), since such
+                                                                ' a measure has no unknown.
+                                                                If indice_1 <> 0 Or indice_2 <> 0 Then
                                                                     righeCaricate += 1
                                                                     ' The grid starts with NumeroRigheFisse rows. From
                                                                     ' then on one row is added per loaded measure, so
@@ -407,9 +405,8 @@ Partial Public Class rito
                                         End If
                                     End If
                                     ' Same test as for the field book. The row is skipped only
-                                    ' when indice_1 is nonzero and indice_2 is zero, because True
-                                    ' is -1 and False is 0 in the bitwise And.
-                                    If (indice_1 And (indice_2 = 0)) = 0 Then
+                                    ' when indice_1 and indice_2 are both zero.
+                                    If indice_1 <> 0 Or indice_2 <> 0 Then
                                         righeCaricate += 1
                                         If righeCaricate >= .NumeroRigheFisse Then
                                             .DataGridViewMisure.Rows.Add()
@@ -453,13 +450,14 @@ Partial Public Class rito
                         Else
                             Me.Cursor = Cursors.Default
                             If MessageBox.Show(MsgLoaderImp.GetMsg(40468), MsgLoaderImp.GetMsg(458), MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.No Then
+                                .Dispose()
                                 Exit Sub
                             End If
                             .FileQuote = "Sconosciuto"
                             righeCaricate = 0
                         End If
                         .NomeLibretto = ""
-                        .FileQuote = selezionato
+                        If dialogOk Then .FileQuote = selezionato
 
                 End Select
 
@@ -470,9 +468,11 @@ Partial Public Class rito
                 If dialogOk Then
                     If .NumeroNoti = 0 Then
                         MessageBox.Show(MsgLoaderImp.GetMsg(40469), MsgLoaderImp.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                        .Dispose()
                         Exit Sub
                     ElseIf (righeCaricate = 0) Or (.NumeroIncogniti = 0) Or righeCaricate < .NumeroIncogniti Then
                         MessageBox.Show(MsgLoaderImp.GetMsg(40413), MsgLoaderImp.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                        .Dispose()
                         Exit Sub
                     End If
 
