@@ -88,6 +88,7 @@ Partial Public Class rito
 				If controlloFlagProcessedData = False Then
 					Cursor = Cursors.Default
 					MessageBox.Show(MsgLoaderImp.GetMsg(63242), MsgLoaderImp.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+					Import.Dispose()
 					Exit Sub
 				End If
 
@@ -821,8 +822,8 @@ Partial Public Class rito
 
 								If azimut < 0 Then azimut += 360
 
-								DrawRotatedEllipse(easting, northing, asseMaggiore, asseMinore, azimut, Import.EllisseErrore(i - 1).Pos.z, ColoreEll, LayerEll, FScalaEll, EllissiAttive)
-								LineeAssiEllisse(easting, northing, asseMaggiore, asseMinore, Import.EllisseErrore(i - 1).Azimut, Import.EllisseErrore(i - 1).Pos.z, ColoreAssiEll, LayerEll, FScalaEll, EllissiAttive)
+								DrawRotatedEllipse(easting, northing, asseMaggiore, asseMinore, azimut, g2d3.z, ColoreEll, LayerEll, FScalaEll, EllissiAttive)
+								LineeAssiEllisse(easting, northing, asseMaggiore, asseMinore, Import.EllisseErrore(i - 1).Azimut, g2d3.z, ColoreAssiEll, LayerEll, FScalaEll, EllissiAttive)
 							Next
 
 						End If
