@@ -236,7 +236,7 @@ Esci:
         If recWinMessage.Msg = 1123L Then
 
             Try
-                If Not (IsNothing(frm_splash)) And frm_splash.Visible Then
+                If Not (IsNothing(frm_splash)) AndAlso frm_splash.Visible Then
                     Dim mInvoker As System.Windows.Forms.MethodInvoker
                     ' The splash screen may run on another thread, so Close is marshalled to it
                     ' through Invoke.
