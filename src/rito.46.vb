@@ -35,9 +35,9 @@ Partial Public Class rito
             ModUniMeasure.SetTextLbl(LblUniMis, ModUniMeasure.UniMisDist)
 
             'Cambia testo dei combrox colore e spessore
-            ListColor.Items.Add(MsgLoaderImp.GetMsg(567))
+            ListColor.Items(0) = MsgLoaderImp.GetMsg(567)
             ' Spessore is divided by 10 for display; for example, 35 is shown as 3.50.
-            ListSpess.Items.Add(MsgLoaderImp.GetMsg(567) & ": " & AppSharedCS.NumFormat.MyOutFormat(mLayers.GetActiveLayer.Spessore / 10, "0.00", 0))
+            ListSpess.Items(0) = MsgLoaderImp.GetMsg(567) & ": " & AppSharedCS.NumFormat.MyOutFormat(mLayers.GetActiveLayer.Spessore / 10, "0.00", 0)
         End With
     End Sub
 
