@@ -485,9 +485,15 @@ Partial Public Class rito
                         ' The off-screen buffer is recreated at the export size and redrawn before
                         ' the dialog opens. Large sizes can make the Bitmap constructor throw, and
                         ' the Catch below shows that message.
-                        mCAD2DWindow.GBuffers.BufferBitmapPianta = New Bitmap(.vwpFinX, .vwpFinY, mCAD2DWindow.PicCADPianta.CreateGraphics)
+                        Dim oldBitmap2D As Object = mCAD2DWindow.GBuffers.BufferBitmapPianta
+                        Dim oldGraphic2D As Object = mCAD2DWindow.GBuffers.BufferGraphicPianta
+                        Using screenGraphics As Graphics = mCAD2DWindow.PicCADPianta.CreateGraphics
+                            mCAD2DWindow.GBuffers.BufferBitmapPianta = New Bitmap(.vwpFinX, .vwpFinY, screenGraphics)
+                        End Using
                         mCAD2DWindow.GBuffers.BufferGraphicPianta =
                         ExtendedGraphics.FromImage(mCAD2DWindow.GBuffers.BufferBitmapPianta, ExtendedGraphics.RenderModes.MODE2D, My.Settings.RasterQuality)
+                        ReleaseBuffer(oldGraphic2D)
+                        ReleaseBuffer(oldBitmap2D)
 
                         mCAD2DWindow.GBuffers.BufferGraphicPianta.Clear(mCAD2DWindow.PicCADPianta.BackColor)
                         mCAD2DWindow.DisegnaGrafica(mCAD2DWindow.GBuffers.BufferGraphicPianta, False, True)
@@ -522,7 +528,7 @@ Partial Public Class rito
                                         If Not SelectedFile.ToLower.EndsWith(".exif") Then
                                             SelectedFile = SelectedFile & ".exif"
                                         End If
-                                        mCAD2DWindow.GBuffers.BufferBitmapPianta.Save(SelectedFile, Drawing.Imaging.ImageFormat.Exif)
+                                        mCAD2DWindow.GBuffers.BufferBitmapPianta.Save(SelectedFile, Drawing.Imaging.ImageFormat.Jpeg)
                                     Case 4
                                         If Not SelectedFile.ToLower.EndsWith(".jpg") Then
                                             SelectedFile = SelectedFile & ".jpg"
@@ -543,15 +549,16 @@ Partial Public Class rito
                             End If
                         End Using
 
+                    Catch e As System.Exception
+                        MessageBox.Show(MsgLoaderImp.GetMsg(1410) & vbCrLf &
+                                        e.Message, MsgLoaderImp.GetMsg(1411), MessageBoxButtons.OK,
+                                        MessageBoxIcon.Warning)
+                    Finally
                         ' The scale, view and buffers are restored to the on-screen size. This
                         ' happens even when the save dialog was cancelled.
                         FattoreScalaPixel2D(True)
                         InizializzaVista(0)
                         RigeneraGrafica(False)
-                    Catch e As System.Exception
-                        MessageBox.Show(MsgLoaderImp.GetMsg(1410) & vbCrLf &
-                                        e.Message, MsgLoaderImp.GetMsg(1411), MessageBoxButtons.OK,
-                                        MessageBoxIcon.Warning)
                     End Try
                 End With
             End If
@@ -581,9 +588,15 @@ Partial Public Class rito
             mCAD3DWindow.R2S3D.FattoreScalaPixel(FinX3D, FinY3D)
             Try
                 'Rieseguo la funzione PicCAD_ClientSizeChanged del frm_CAD3D
-                mCAD3DWindow.GBuffers.BufferBitmap3D = New Bitmap(FinX3D, FinY3D, mCAD3DWindow.PicCAD3D.CreateGraphics)
+                Dim oldBitmap3D As Object = mCAD3DWindow.GBuffers.BufferBitmap3D
+                Dim oldGraphic3D As Object = mCAD3DWindow.GBuffers.BufferGraphic3D
+                Using screenGraphics As Graphics = mCAD3DWindow.PicCAD3D.CreateGraphics
+                    mCAD3DWindow.GBuffers.BufferBitmap3D = New Bitmap(FinX3D, FinY3D, screenGraphics)
+                End Using
                 mCAD3DWindow.GBuffers.BufferGraphic3D =
                     ExtendedGraphics.FromImage(mCAD3DWindow.GBuffers.BufferBitmap3D, ExtendedGraphics.RenderModes.MODE2D, My.Settings.RasterQuality)
+                ReleaseBuffer(oldGraphic3D)
+                ReleaseBuffer(oldBitmap3D)
                 mCAD3DWindow.GBuffers.BufferGraphic3D.Clear(mCAD3DWindow.PicCAD3D.BackColor)
                 mCAD3DWindow.DisegnaGrafica3D(mCAD3DWindow.GBuffers.BufferGraphic3D, False, True)
                 'fine rieseguo funzione PicCAD_ClientSizeChanged del frm_CAD3D
@@ -615,7 +628,7 @@ Partial Public Class rito
                                 If Not SelectedFile.ToLower.EndsWith(".exif") Then
                                     SelectedFile = SelectedFile & ".exif"
                                 End If
-                                mCAD3DWindow.GBuffers.BufferBitmap3D.Save(SelectedFile, Drawing.Imaging.ImageFormat.Exif)
+                                mCAD3DWindow.GBuffers.BufferBitmap3D.Save(SelectedFile, Drawing.Imaging.ImageFormat.Jpeg)
                             Case 4
                                 If Not SelectedFile.ToLower.EndsWith(".jpg") Then
                                     SelectedFile = SelectedFile & ".jpg"
@@ -638,6 +651,11 @@ Partial Public Class rito
                 End Using
 
 
+            Catch e As System.Exception
+                MessageBox.Show(MsgLoaderImp.GetMsg(1410) & vbCrLf &
+                                e.Message, MsgLoaderImp.GetMsg(1411), MessageBoxButtons.OK,
+                                MessageBoxIcon.Warning)
+            Finally
                 ' FinX3D and FinY3D return to the picture box size, so the next export starts from
                 ' the on-screen size rather than the exported one.
                 FinX3D = mCAD3DWindow.PicCAD3D.Width
@@ -645,13 +663,15 @@ Partial Public Class rito
                 mCAD3DWindow.R2S3D.FattoreScalaPixel(FinX3D, FinY3D)
                 InizializzaVista(0)
                 RigeneraGrafica(False)
-            Catch e As System.Exception
-                MessageBox.Show(MsgLoaderImp.GetMsg(1410) & vbCrLf &
-                                e.Message, MsgLoaderImp.GetMsg(1411), MessageBoxButtons.OK,
-                                MessageBoxIcon.Warning)
             End Try
         End If
 
+    End Sub
+
+
+    Private Shared Sub ReleaseBuffer(ByVal buffer As Object)
+        Dim disposable As IDisposable = TryCast(buffer, IDisposable)
+        If disposable IsNot Nothing Then disposable.Dispose()
     End Sub
 
 
