@@ -291,6 +291,7 @@ Partial Public Class rito
         Dim font As New Font("Microsoft Sans Serif", 10, FontStyle.Regular)
 
         If SnapOggetto = True Then
+            ValTipoSnap = 0
 
             If ActWind = ActiveWindowEnum.eCAD2DWindow And SiSimboloOsnap() = True Then
                 Dim PuntoRitorno As Integer
