@@ -30,11 +30,17 @@ Partial Public Class rito
             MyPen.Width = 1
             Select Case modo
                 Case AppWindowIDs.ActiveWindowEnum.CADpiano
-                    MyBitmap = New Bitmap(mCAD2DWindow.PicCADPianta.Size.Width, mCAD2DWindow.PicCADPianta.Size.Height, mCAD2DWindow.PicCADPianta.CreateGraphics())
+                    Using gSize As Graphics = mCAD2DWindow.PicCADPianta.CreateGraphics()
+                        MyBitmap = New Bitmap(mCAD2DWindow.PicCADPianta.Size.Width, mCAD2DWindow.PicCADPianta.Size.Height, gSize)
+                    End Using
                 Case AppWindowIDs.ActiveWindowEnum.CAD3D
-                    MyBitmap = New Bitmap(mCAD3DWindow.PicCAD3D.Size.Width, mCAD3DWindow.PicCAD3D.Size.Height, mCAD3DWindow.PicCAD3D.CreateGraphics())
+                    Using gSize As Graphics = mCAD3DWindow.PicCAD3D.CreateGraphics()
+                        MyBitmap = New Bitmap(mCAD3DWindow.PicCAD3D.Size.Width, mCAD3DWindow.PicCAD3D.Size.Height, gSize)
+                    End Using
                 Case Else
-                    MyBitmap = New Bitmap(mCAD2DWindow.PicCADPianta.Size.Width, mCAD2DWindow.PicCADPianta.Size.Height, mCAD2DWindow.PicCADPianta.CreateGraphics())
+                    Using gSize As Graphics = mCAD2DWindow.PicCADPianta.CreateGraphics()
+                        MyBitmap = New Bitmap(mCAD2DWindow.PicCADPianta.Size.Width, mCAD2DWindow.PicCADPianta.Size.Height, gSize)
+                    End Using
             End Select
             MyGraphicsTempTD = Graphics.FromImage(MyBitmap)
             ' The temp buffer of the 2D window is copied in first, in every view mode, so each
@@ -71,11 +77,15 @@ Partial Public Class rito
             Select Case modo
                 Case AppWindowIDs.ActiveWindowEnum.CADpiano
                     If MyBitmap IsNot Nothing Then
-                        mCAD2DWindow.PicCADPianta.CreateGraphics.DrawImage(MyBitmap, 0, 0)
+                        Using gView As Graphics = mCAD2DWindow.PicCADPianta.CreateGraphics()
+                            gView.DrawImage(MyBitmap, 0, 0)
+                        End Using
                     End If
                 Case AppWindowIDs.ActiveWindowEnum.CAD3D
                     If MyBitmap IsNot Nothing Then
-                        mCAD3DWindow.PicCAD3D.CreateGraphics.DrawImage(MyBitmap, 0, 0)
+                        Using gView As Graphics = mCAD3DWindow.PicCAD3D.CreateGraphics()
+                            gView.DrawImage(MyBitmap, 0, 0)
+                        End Using
                     End If
             End Select
             MyFont.Dispose()
