@@ -193,7 +193,7 @@ Partial Public Class rito
             CmdIS.VarCmdOpDef = "0"
         ElseIf CmdIS.VarCmdS = 3 Then
             Dim co As co3d
-            EstraiCoordinate(StriCmd, co, Nothing, Nothing)
+            If Not EstraiCoordinate(StriCmd, co, Nothing, Nothing) Then Exit Sub
             Dim numEnt As Integer = entGrafiche.GetCount
             Dim area As Double
             Dim volume As Double
