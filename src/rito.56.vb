@@ -341,24 +341,25 @@ Partial Public Class rito
 
                         DialogXRaster.Dispose()
 
-                        If (System.IO.File.Exists(ImmagineRaster.Substring(0, ImmagineRaster.Length - 3) & "tfw")) Or (System.IO.File.Exists(ImmagineRaster.Substring(0, ImmagineRaster.Length - 3) & "bpw")) Or (System.IO.File.Exists(ImmagineRaster.Substring(0, ImmagineRaster.Length - 3) & "jgw")) Or (System.IO.File.Exists(ImmagineRaster.Substring(0, ImmagineRaster.Length - 3) & "gfw")) Or (System.IO.File.Exists(ImmagineRaster.Substring(0, ImmagineRaster.Length - 3) & "pgw")) Then
+                        Dim NomeBaseRaster As String = System.IO.Path.ChangeExtension(ImmagineRaster, Nothing) & "."
+                        If (System.IO.File.Exists(NomeBaseRaster & "tfw")) Or (System.IO.File.Exists(NomeBaseRaster & "bpw")) Or (System.IO.File.Exists(NomeBaseRaster & "jgw")) Or (System.IO.File.Exists(NomeBaseRaster & "gfw")) Or (System.IO.File.Exists(NomeBaseRaster & "pgw")) Then
                             If MessageBox.Show(MsgLoaderImp.GetMsg(1703), MsgLoaderImp.GetMsg(1704), MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                                 ' If several world files exist, later checks overwrite earlier
                                 ' ones, so the priority is pgw, gfw, jgw, bpw, tfw.
-                                If System.IO.File.Exists(ImmagineRaster.Substring(0, ImmagineRaster.Length - 3) & "tfw") Then
-                                    ImmagineRasterTIFW = ImmagineRaster.Substring(0, ImmagineRaster.Length - 3) & "tfw"
+                                If System.IO.File.Exists(NomeBaseRaster & "tfw") Then
+                                    ImmagineRasterTIFW = NomeBaseRaster & "tfw"
                                 End If
-                                If System.IO.File.Exists(ImmagineRaster.Substring(0, ImmagineRaster.Length - 3) & "bpw") Then
-                                    ImmagineRasterTIFW = ImmagineRaster.Substring(0, ImmagineRaster.Length - 3) & "bpw"
+                                If System.IO.File.Exists(NomeBaseRaster & "bpw") Then
+                                    ImmagineRasterTIFW = NomeBaseRaster & "bpw"
                                 End If
-                                If System.IO.File.Exists(ImmagineRaster.Substring(0, ImmagineRaster.Length - 3) & "jgw") Then
-                                    ImmagineRasterTIFW = ImmagineRaster.Substring(0, ImmagineRaster.Length - 3) & "jgw"
+                                If System.IO.File.Exists(NomeBaseRaster & "jgw") Then
+                                    ImmagineRasterTIFW = NomeBaseRaster & "jgw"
                                 End If
-                                If System.IO.File.Exists(ImmagineRaster.Substring(0, ImmagineRaster.Length - 3) & "gfw") Then
-                                    ImmagineRasterTIFW = ImmagineRaster.Substring(0, ImmagineRaster.Length - 3) & "gfw"
+                                If System.IO.File.Exists(NomeBaseRaster & "gfw") Then
+                                    ImmagineRasterTIFW = NomeBaseRaster & "gfw"
                                 End If
-                                If System.IO.File.Exists(ImmagineRaster.Substring(0, ImmagineRaster.Length - 3) & "pgw") Then
-                                    ImmagineRasterTIFW = ImmagineRaster.Substring(0, ImmagineRaster.Length - 3) & "pgw"
+                                If System.IO.File.Exists(NomeBaseRaster & "pgw") Then
+                                    ImmagineRasterTIFW = NomeBaseRaster & "pgw"
                                 End If
                                 'legge dati dal file per ricostruire la tabella matriciale x rototraslazione dell'immagine xrast - legge dati file TIFW
                                 Dim ReadTif As StreamReader
@@ -517,7 +518,7 @@ Partial Public Class rito
         Dim LeadYaxis As Double
 
         Try
-            fs = New FileStream(ImmagineRasterCompleta, FileMode.Open)
+            fs = New FileStream(ImmagineRasterCompleta, FileMode.Open, FileAccess.Read)
             bEnc = System.Text.Encoding.ASCII
             br = New BinaryReader(fs, bEnc)
 
@@ -550,12 +551,12 @@ Partial Public Class rito
                 TipoTif = TipoTif & Carattere
                 br.ReadInt16()
 
-                NumRecord = br.ReadUInt32()
+                NumRecord = LeggiUInt32Tif(br, TipoTif)
 
 nuovoTagIFD:
                 fs.Position = NumRecord
 
-                Lung = br.ReadInt16()
+                Lung = LeggiUInt16Tif(br, TipoTif)
 
                 For NumPr = 1 To Lung
                     ' Each IFD starts with a 2-byte entry count followed by 12-byte entries (tag,
@@ -583,8 +584,8 @@ nuovoTagIFD:
                         Record1 = br.ReadUInt32()
                         Record2 = br.ReadUInt32()
                     Else
-                        Record1 = IPAddress.HostToNetworkOrder(CLng(br.ReadUInt32()))
-                        Record2 = IPAddress.HostToNetworkOrder(CLng(br.ReadUInt32()))
+                        Record1 = LeggiUInt32Tif(br, TipoTif)
+                        Record2 = LeggiUInt32Tif(br, TipoTif)
                     End If
                     ' Only entries whose type code times count exceeds 4 are examined, because
                     ' then Record2 is a file offset rather than an inline value. For example, the
@@ -665,7 +666,8 @@ prossimoTagIFD:
                 Next
 
                 ' A nonzero value restarts the scan at that offset; zero ends the chain of IFDs.
-                NumRecord = br.ReadUInt32()
+                fs.Position = NumRecord + 2 + (Lung * 12)
+                NumRecord = LeggiUInt32Tif(br, TipoTif)
                 If NumRecord <> 0 Then GoTo nuovoTagIFD
 
             Catch exc As Exception
@@ -677,9 +679,9 @@ prossimoTagIFD:
             ' A world file is written only when both a scale tag and a tie point were found,
             ' otherwise nothing is written.
             If ScalaOri And ScalaVer Then
-                ' The output path is the input path upper-cased with ".TIF" replaced by ".TFW".
-                ' Windows paths ignore case, so it lands next to the image.
-                Dim imggeow As String = Replace(UCase(ImmagineRasterCompleta), UCase(".tif"), UCase(".tfw"))
+                ' The output path is the input path with its extension changed to ".tfw", so it
+                ' lands next to the image.
+                Dim imggeow As String = System.IO.Path.ChangeExtension(ImmagineRasterCompleta, ".tfw")
                 Dim WriteTif As New StreamWriter(imggeow, False, System.Text.Encoding.Default)
 
                 Try
@@ -705,6 +707,18 @@ prossimoTagIFD:
         ' This returns True in every case. A failure to open the file is dropped by the outer
         ' Catch, a parse error only shows a message box, and write errors are discarded.
         Return True
+    End Function
+
+    Private Function LeggiUInt32Tif(ByVal br As BinaryReader, ByVal TipoTif As String) As UInt32
+        Dim b() As Byte = br.ReadBytes(4)
+        If TipoTif <> "II" Then Array.Reverse(b)
+        Return BitConverter.ToUInt32(b, 0)
+    End Function
+
+    Private Function LeggiUInt16Tif(ByVal br As BinaryReader, ByVal TipoTif As String) As UInt16
+        Dim b() As Byte = br.ReadBytes(2)
+        If TipoTif <> "II" Then Array.Reverse(b)
+        Return BitConverter.ToUInt16(b, 0)
     End Function
 
 #End Region
