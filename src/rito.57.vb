@@ -605,7 +605,7 @@ Partial Public Class rito
                 Try
                     ' .tif and .tiff files are handed to GeoTiff before the normal load and
                     ' world-file steps run.
-                    If IO.Path.GetExtension(StrSfondo) = ".tif" Or IO.Path.GetExtension(StrSfondo) = ".tiff" Then
+                    If IO.Path.GetExtension(StrSfondo.ToLower()) = ".tif" Or IO.Path.GetExtension(StrSfondo.ToLower()) = ".tiff" Then
                         Me.GeoTiff(StrSfondo)
                     End If
 
@@ -666,6 +666,9 @@ Partial Public Class rito
                 If IO.Path.GetExtension(StrSfondo.ToLower()) = ".tif" Then
                     StrTFW = StrSfondo.Substring(0, StrSfondo.Length - 3) & "tfw"
                 End If
+                If IO.Path.GetExtension(StrSfondo.ToLower()) = ".tiff" Then
+                    StrTFW = StrSfondo.Substring(0, StrSfondo.Length - 4) & "tfw"
+                End If
                 If IO.Path.GetExtension(StrSfondo.ToLower()) = ".bmp" Then
                     StrTFW = StrSfondo.Substring(0, StrSfondo.Length - 3) & "bpw"
                 End If
@@ -687,17 +690,23 @@ Partial Public Class rito
                 ' rotation, Y size -1 and origin 0,0, so a 600-row image ends up with origin Y 0 -
                 ' 600*1 = -600.
                 If Not (StrTFW <> "" And System.IO.File.Exists(StrTFW)) Then
-                    StrTFW = StrSfondo.Substring(0, StrSfondo.Length - 3) & "tfw"
+                    StrTFW = IO.Path.ChangeExtension(StrSfondo, "tfw")
 
-                    Dim sw1 As IO.StreamWriter
-                    sw1 = New IO.StreamWriter(StrTFW, False)
-                    sw1.WriteLine("1")
-                    sw1.WriteLine("0")
-                    sw1.WriteLine("0")
-                    sw1.WriteLine("-1")
-                    sw1.WriteLine("0")
-                    sw1.WriteLine("0")
-                    sw1.Close()
+                    Dim sw1 As IO.StreamWriter = Nothing
+                    Try
+                        sw1 = New IO.StreamWriter(StrTFW, False)
+                        sw1.WriteLine("1")
+                        sw1.WriteLine("0")
+                        sw1.WriteLine("0")
+                        sw1.WriteLine("-1")
+                        sw1.WriteLine("0")
+                        sw1.WriteLine("0")
+                        sw1.Close()
+                    Catch ex As Exception
+                        If sw1 IsNot Nothing Then sw1.Dispose()
+                        MessageBox.Show(GetMsg(1705) & vbCrLf & ex.Message, GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                        Exit Sub
+                    End Try
                     sw1.Dispose()
                 End If
 
@@ -817,7 +826,7 @@ Partial Public Class rito
 
         Dim Punto1 As CubeDoc.Types.co3d, Layer As Short, StrSfondo As String
         Dim Rasterindex As Short, StrFormato As Integer, StrFormato2 As Integer, StrNewSfondo As String
-        Dim SalvaImm As Bitmap
+        Dim SalvaImm As Bitmap = Nothing
 
         If CmdIS.VarCmdS = 1 Then
             '### Copia Raster
@@ -894,21 +903,12 @@ Partial Public Class rito
                     Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
                     tempRaster = obj.AddNewEntRaster()
-                    ' The new entry is the last one, so its index is GetCount() - 1.
+                    ' The new entry is the last one, so its index is GetCount() (rasters count from 1).
                     Rasterindex = obj.GetCount()
 
                     '###########################################
                     '#########
                     '#########      Salva dati per undo
-                    ReindirFileUndo()
-
-                    ' Type 12 records only the window and the index of the new raster. Undoing a
-                    ' placement needs nothing else.
-                    MemUndo.Write(Convert.ToInt16(12)) 'tipo 12= piazzamento raster
-                    MemUndo.Write(CShort(VarIntWindow))  '##Num windows
-                    MemUndo.Write(Rasterindex)
-
-                    MemUndo.Close()
 
 
                     'Creo una copia dell'immagine per poterla eliminare dagli appunti!
@@ -925,7 +925,7 @@ Partial Public Class rito
                             Case 2
                                 SalvaImm.Save(StrSfondo, ImageFormat.Gif)
                             Case 3
-                                SalvaImm.Save(StrSfondo, ImageFormat.Exif)
+                                SalvaImm.Save(StrSfondo, ImageFormat.Jpeg)
                             Case 4
                                 SalvaImm.Save(StrSfondo, ImageFormat.Jpeg)
                             Case 5
@@ -960,6 +960,16 @@ Partial Public Class rito
 
 
 
+                        ReindirFileUndo()
+
+                        ' Type 12 records only the window and the index of the new raster. Undoing a
+                        ' placement needs nothing else.
+                        MemUndo.Write(Convert.ToInt16(12)) 'tipo 12= piazzamento raster
+                        MemUndo.Write(CShort(VarIntWindow))  '##Num windows
+                        MemUndo.Write(Rasterindex)
+
+                        MemUndo.Close()
+
                         SalvaImm.Dispose()
 
                         OfD1.Dispose()
@@ -972,6 +982,7 @@ Partial Public Class rito
 
                     Catch ex As Exception
                         MessageBox.Show(GetMsg(1716) & vbCrLf & ex.Message, GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        If SalvaImm IsNot Nothing Then SalvaImm.Dispose()
                         ' Deleting everything after index - 1 removes the entry just added by
                         ' AddNewEntRaster, so a failed paste leaves no empty raster.
                         Rasterindex = Rasterindex - 1
@@ -992,6 +1003,10 @@ Partial Public Class rito
 
 
             If EstraiCoordinate(StriCmd, Punto1, Layer) Then
+                If Not Clipboard.ContainsImage() Then
+                    MessageBox.Show(GetMsg(1710), GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                    Exit Sub
+                End If
                 ''''################################
                 ''''############
                 ''''########### Si vede se il click è selettivo su immagine
@@ -1030,7 +1045,6 @@ Partial Public Class rito
                     MemUndo.Write(tempRaster.TraspON)
                     MemUndo.Write(tempRaster.TraspColor.ToArgb)
                     MemUndo.Write(tempRaster.FileRaster)
-                    MemUndo.Write(Convert.ToInt16(1)) 'TIPO 1= SOSTITUZIONE CON UNDO COMPLETO D'IMMAGINE
                     SalvaRasterUndo()
                     MemUndo.Close()
 
@@ -1338,6 +1352,9 @@ Partial Public Class rito
                 ' This is the straight-line distance between the two clicks in drawing units;
                 ' (0,0) to (30,40) gives 50.
                 CmdExternalData.LocalVarDouble(0) = Math.Sqrt((Math.Pow((CmdExternalData.P2Click.x - CmdExternalData.P1Click.x), 2)) + (Math.Pow((CmdExternalData.P2Click.y - CmdExternalData.P1Click.y), 2)))
+                If CmdExternalData.LocalVarDouble(0) = 0 Then
+                    Exit Sub
+                End If
                 LblIstruz.Text = GetMsg(1720) & " " & MyOutFormat(CmdExternalData.LocalVarDouble(0), var_global.dec_mis, 0) & ", " & GetMsg(1721) & " {" & MyOutFormat(CmdExternalData.LocalVarDouble(0), var_global.dec_mis, 0) & "}"
                 CmdIS.VarCmdS = 4
                 ' VarCmdOpDef holds the same formatted distance that the prompt shows in braces,
