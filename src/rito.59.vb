@@ -86,7 +86,7 @@ Partial Public Class rito
                                             strWorldFile = strFile.Substring(0, strFile.Length - 3) + "giw"
                                         Case 3
                                             If strFile.ToLower.EndsWith(".exif") = False Then strFile += ".exif"
-                                            .Bmp.Save(strFile, System.Drawing.Imaging.ImageFormat.Exif)
+                                            .Bmp.Save(strFile, System.Drawing.Imaging.ImageFormat.Jpeg)
                                             strWorldFile = strFile.Substring(0, strFile.Length - 4) + "exw"
                                         Case 4
                                             If strFile.ToLower.EndsWith(".jpg") = False Then strFile += ".jpg"
@@ -743,6 +743,8 @@ Partial Public Class rito
                         '
                         ' ripristina cursore
                         System.Windows.Forms.Cursor.Current = Cursors.Default
+                    Else
+                        FOC.Dispose()
                     End If
                 End If
             End If
