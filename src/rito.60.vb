@@ -180,9 +180,8 @@ Partial Public Class rito
         va.MemUndo.Write(rastImg.FileRaster)
         ' The 1/0 flag tells the reader whether a saved bitmap path follows.
         If SiSalva = True Then
-            va.MemUndo.Write(System.Convert.ToInt16(1S))
-            ' This must run before Close, because it writes the bitmap path into the same open
-            ' undo stream.
+            ' This must run before Close, because it writes the flag and the bitmap path into the
+            ' same open undo stream.
             Call SalvaRasterUndo()
         Else
             va.MemUndo.Write(System.Convert.ToInt16(0S))
@@ -209,11 +208,13 @@ Partial Public Class rito
             For r2 = 1 To 2000
                 If System.IO.File.Exists(Me.mStrTempFolder & "pngtemp" & LocalVarInteger(0).ToString.Trim & r2.ToString.Trim & ".png") = False Then
                     rastImg.Bmp.Save(Me.mStrTempFolder & "pngtemp" & LocalVarInteger(0).ToString.Trim & r2.ToString.Trim & ".png", System.Drawing.Imaging.ImageFormat.Png)
+                    va.MemUndo.Write(System.Convert.ToInt16(1S))
                     va.MemUndo.Write(Me.mStrTempFolder & "pngtemp" & LocalVarInteger(0).ToString.Trim & r2.ToString.Trim & ".png")
                     Exit For
                 End If
             Next
         Catch ex As Exception
+            va.MemUndo.Write(System.Convert.ToInt16(0S))
             MessageBox.Show(MsgLoaderImp.GetMsg(1752) + vbCrLf & ex.Message, MsgLoaderImp.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
     End Sub
