@@ -141,12 +141,16 @@ Partial Public Class rito
         If IsNothing(mCAD2DWindow) Then Return 'THERE COULD BE NO 2D CAD
         ' Drawing through CreateGraphics is not kept by the control, so the next repaint of the
         ' picture box draws over this image.
-        Me.mCAD2DWindow.PicCADPianta.CreateGraphics().DrawImage(image, x, y)
+        Using g As System.Drawing.Graphics = Me.mCAD2DWindow.PicCADPianta.CreateGraphics()
+            g.DrawImage(image, x, y)
+        End Using
     End Sub
 
     Public Sub DrawImageOnPicCAD3D(image As System.Drawing.Bitmap, x As Integer, y As Integer) Implements CubeOfficeAppCore.RitoInterfaceDef.DrawImageOnPicCAD3D
         If IsNothing(mCAD3DWindow) Then Return 'THERE COULD BE NO CAD
-        Me.mCAD3DWindow.PicCAD3D.CreateGraphics().DrawImage(image, x, y)
+        Using g As System.Drawing.Graphics = Me.mCAD3DWindow.PicCAD3D.CreateGraphics()
+            g.DrawImage(image, x, y)
+        End Using
     End Sub
 
     ''' <summary>
@@ -158,6 +162,10 @@ Partial Public Class rito
             Case CubeOfficeAppCore.RitoRuntimeOptionEnum.NoRegenGr
                 value = NoRegenGr
             Case CubeOfficeAppCore.RitoRuntimeOptionEnum.ViewportBackColor
+                If IsNothing(mCAD2DWindow) Then
+                    value = Nothing
+                    Return False
+                End If
                 value = mCAD2DWindow.PicCADPianta.BackColor
             Case CubeOfficeAppCore.RitoRuntimeOptionEnum.CurrentScale
                 value = Nothing
@@ -169,8 +177,16 @@ Partial Public Class rito
             Case CubeOfficeAppCore.RitoRuntimeOptionEnum.WindowSize
                 value = MyBase.Size
             Case CubeOfficeAppCore.RitoRuntimeOptionEnum.Ombre3D
+                If IsNothing(mCAD3DWindow) Then
+                    value = Nothing
+                    Return False
+                End If
                 value = mCAD3DWindow.btnOmbre3D.Checked
             Case CubeOfficeAppCore.RitoRuntimeOptionEnum.OmbreBordo3D
+                If IsNothing(mCAD3DWindow) Then
+                    value = Nothing
+                    Return False
+                End If
                 value = mCAD3DWindow.btnOmbreBordo3D.Checked
             Case Else
                 value = Nothing
@@ -191,6 +207,7 @@ Partial Public Class rito
                 ' exception rather than returning False.
                 NoRegenGr = CType(value, Boolean)
             Case CubeOfficeAppCore.RitoRuntimeOptionEnum.ViewportBackColor
+                If IsNothing(mCAD2DWindow) Then Return False
                 mCAD2DWindow.PicCADPianta.BackColor = CType(value, System.Drawing.Color)
             Case CubeOfficeAppCore.RitoRuntimeOptionEnum.CurrentScale
                 ' The scale is shown as a ratio; for example, a value of 500 becomes the text
