@@ -154,6 +154,14 @@ Namespace Jobs
             Disegna(Nothing, "puntiequistep", "clic 23,8", "ins", "p", "2", "EQ1")
             Assert.Equal(prima + 2, punti.GetCount())
         End Sub
+
+        <Fact>
+        Public Sub Arco3pPassaPerIlSecondoPunto()
+            Dim a = Disegna(Nothing, "arco3p", "1,0", "0,1", "-1,0").Single()
+            Dim m = a.VertexCoords(2).y + a.VertexCoords(2).z / 2
+            Assert.Equal(0.0, a.VertexCoords(1).x + a.VertexCoords(2).x * Math.Cos(m), 6)
+            Assert.Equal(1.0, a.VertexCoords(1).y - a.VertexCoords(2).x * Math.Sin(m), 6)
+        End Sub
     End Class
 
 End Namespace
