@@ -314,6 +314,21 @@ Namespace Jobs
             Annulla()
             Assert.Equal(n, Ents.GetCount())
         End Sub
+
+        <Fact>
+        Public Sub EsplodiTurnsA3DFaceIntoItsThreeEdges()
+            F.Digita("faccia3d", "16,46", "20,46", "20,50")
+            Dim n = Ents.GetCount()
+            Dim v = Ents.EntDisPiantaByIndex(n).VertexCoords.Skip(1).ToArray()
+            Seleziona("esplodi", 18, 46)
+            Assert.Equal(n + 3, Ents.GetCount())
+            For k = 0 To 2
+                AssertVertice(Ents.EntDisPiantaByIndex(n + 1 + k), 1, v(k).x, v(k).y)
+                AssertVertice(Ents.EntDisPiantaByIndex(n + 1 + k), 2, v((k + 1) Mod 3).x, v((k + 1) Mod 3).y)
+            Next
+            Annulla()
+            Assert.Equal(n, Ents.GetCount())
+        End Sub
     End Class
 
 End Namespace
