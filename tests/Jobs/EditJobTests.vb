@@ -329,6 +329,26 @@ Namespace Jobs
             Annulla()
             Assert.Equal(n, Ents.GetCount())
         End Sub
+
+        <Fact>
+        Public Sub AllineaLeavesTheUnselectedSurveyPointsWhereTheyAre()
+            Dim l = Linea(15, 64, 25, 64)
+            Dim dentro = Doc.GetPuntiTopo().AddNewPoint("EJA1"), fuori = Doc.GetPuntiTopo().AddNewPoint("EJA2")
+            dentro.AddFixedCoords(True, 20, 67, 0)
+            fuori.AddFixedCoords(True, 27, 74, 0)
+            F.Digita("allinea") : Clic(20, 64) : Clic(20, 67)
+            F.Digita("ins")
+            Using Rispondi("Yes", "OK")
+                F.Digita("15,64", "16,66", "25,64", "26,66", "")
+            End Using
+            AssertVertice(l, 2, 26, 66)
+            Assert.Equal(21.0, dentro.Pos.x, 6)
+            Assert.Equal(69.0, dentro.Pos.y, 6)
+            Assert.Equal(27.0, fuori.Pos.x, 6)
+            Assert.Equal(74.0, fuori.Pos.y, 6)
+            Annulla() : Annulla()
+            AssertVertice(l, 2, 25, 64)
+        End Sub
     End Class
 
 End Namespace
