@@ -349,6 +349,20 @@ Namespace Jobs
             Annulla() : Annulla()
             AssertVertice(l, 2, 25, 64)
         End Sub
+
+        <Fact>
+        Public Sub TagliaKeepsTheWholeTailOfAPolylinePickedBeforeTheCut()
+            Linea(24, 50, 24, 60)
+            F.Digita("polilinea", "15,52", "20,52", "20,56", "28,56", "28,60", "f", "")
+            Dim p = Ents.EntDisPiantaByIndex(Ents.GetCount())
+            F.Digita("taglia") : Clic(24, 51) : Clic(21.5, 56) : F.Digita("")
+            Assert.Equal(3, p.Num)
+            AssertVertice(p, 1, 24, 56)
+            AssertVertice(p, 2, 28, 56)
+            AssertVertice(p, 3, 28, 60)
+            Annulla()
+            AssertVertice(Ents.EntDisPiantaByIndex(Ents.GetCount()), 5, 28, 60)
+        End Sub
     End Class
 
 End Namespace
