@@ -307,5 +307,31 @@ Namespace Jobs
             Assert.Equal(0, Doc.GetContorni().GetCount())
             Assert.Equal(0, Doc.GetEntDisPianta().GetCount())
         End Sub
+
+        ' A polyline with a patterned line type is drawn in the 3D view along itself: its motifs are projected
+        ' from the view origin, as its vertices are.
+        <Fact>
+        Public Sub PatternedPolylineIn3DDrawsItsMotifsAlongIt()
+            With Doc.GetLineTable().AddNewLineType()
+                .Tipo = 77 : .Nome = "jmotivo" : .MultiCaps = True : .Pattern = {0, 0, 1, 0}
+            End With
+            Dim pl = Polilinea(False, "61.3,23.7", "71.3,23.7")
+            pl.TipoLin = 77
+            Dim v3 = F.Main.mCAD3DWindow
+            If v3.Visible Then v3.Activate() Else F.Digita("vista3d")
+            Application.DoEvents()
+            F.Digita("zoomli")
+            Dim r = v3.R2S3D, o = r.OrigineVista3D
+            Dim s1 = Math.Sin(r.AngOriz * Math.PI / 200), c1 = Math.Cos(r.AngOriz * Math.PI / 200)
+            Dim s2 = Math.Sin(r.AngVert * Math.PI / 200), c2 = Math.Cos(r.AngVert * Math.PI / 200)
+            Dim bmp = v3.GBuffers.BufferBitmap3D, bg = v3.GBuffers.BkColor3D.ToArgb(), vicini = 0
+            For t = 0.1 To 0.9 Step 0.05
+                Dim sx = CInt(r.RealToScreenX3D(frm_CAD3D.From3Dto2DX(r.DistPtoVis, s1, s2, c1, c2, 61.3 + 10 * t - o.x, 23.7 - o.y, -o.z)))
+                Dim sy = CInt(r.RealToScreenY3D(frm_CAD3D.From3Dto2DY(r.DistPtoVis, s1, s2, c1, c2, 61.3 + 10 * t - o.x, 23.7 - o.y, -o.z)))
+                If Enumerable.Range(-2, 5).Any(Function(d) bmp.GetPixel(sx + d, sy).ToArgb() <> bg OrElse bmp.GetPixel(sx, sy + d).ToArgb() <> bg) Then vicini += 1
+            Next
+            Assert.True(vicini > 10, vicini.ToString())
+            F.Main.mCAD2DWindow.Activate()
+        End Sub
     End Class
 End Namespace
