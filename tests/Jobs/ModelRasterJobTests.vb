@@ -333,5 +333,31 @@ Namespace Jobs
             Assert.True(vicini > 10, vicini.ToString())
             F.Main.mCAD2DWindow.Activate()
         End Sub
+
+        ' Hovering a DTM face in the 3D view seen from above, with heights read on the plane, shows the face's
+        ' height under the cursor.
+        <Fact>
+        Public Sub HoverOnADtmFaceIn3DShowsItsHeightUnderTheCursor()
+            ModelloDTM("H2", 10, 10, 10, 0)
+            Dim v3 = F.Main.mCAD3DWindow
+            If v3.Visible Then v3.Activate() Else F.Digita("vista3d")
+            Application.DoEvents()
+            v3.AltoToolStripMenuItem.PerformClick()
+            F.Digita("zoomli")
+            Dim r = v3.R2S3D, o = r.OrigineVista3D
+            Dim s1 = Math.Sin(r.AngOriz * Math.PI / 200), c1 = Math.Cos(r.AngOriz * Math.PI / 200)
+            Dim s2 = Math.Sin(r.AngVert * Math.PI / 200), c2 = Math.Cos(r.AngVert * Math.PI / 200)
+            Dim px = CInt(r.RealToScreenX3D(frm_CAD3D.From3Dto2DX(r.DistPtoVis, s1, s2, c1, c2, 10 - o.x, 4 - o.y, 4 - o.z)))
+            Dim py = CInt(r.RealToScreenY3D(frm_CAD3D.From3Dto2DY(r.DistPtoVis, s1, s2, c1, c2, 10 - o.x, 4 - o.y, 4 - o.z)))
+            F.Main.ModoQuota = 1
+            v3.btnSelezione3D.Checked = True
+            Try
+                GetType(Control).GetMethod("OnMouseMove", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(v3.PicCAD3D, {New MouseEventArgs(MouseButtons.None, 0, px, py, 0)})
+                Assert.Equal(4.0, Val(F.Main.LblCoord.Text.Split(" "c).Last()), 1)
+            Finally
+                F.Main.ModoQuota = 0
+                F.Main.mCAD2DWindow.Activate()
+            End Try
+        End Sub
     End Class
 End Namespace
