@@ -243,6 +243,37 @@ Namespace Jobs
             F.Main.ResetSelezione()
         End Sub
 
+        ' Extension snap in the turned 3D view while a line runs from (430,340): with the cursor on
+        ' the segment (420,350)-(440,350) at x 432, the ray from the first point through the cursor
+        ' meets the segment's line at (432,350).
+        <Fact>
+        Public Sub View3DExtensionSnapMeetsTheSegmentUnderTheCursor()
+            F.Digita("linea", "420,350", "440,350", "")
+            Dim v3 = F.Main.mCAD3DWindow
+            Dim r = v3.R2S3D
+            Dim vista = {r.AngOriz, r.AngVert, r.MinX3D, r.MinY3D, r.MaxX3D, r.MaxY3D, r.FattScreen3D}
+            r.AngOriz = 50 : r.AngVert = 50
+            Dim s1 = Math.Sin(r.AngOriz * Math.PI / 200), c1 = Math.Cos(r.AngOriz * Math.PI / 200)
+            Dim s2 = Math.Sin(r.AngVert * Math.PI / 200), c2 = Math.Cos(r.AngVert * Math.PI / 200)
+            Dim o = r.OrigineVista3D
+            Dim vx = frm_CAD3D.From3Dto2DX(r.DistPtoVis, s1, s2, c1, c2, 432 - o.x, 350 - o.y, -o.z)
+            Dim vy = frm_CAD3D.From3Dto2DY(r.DistPtoVis, s1, s2, c1, c2, 432 - o.x, 350 - o.y, -o.z)
+            r.MinX3D = vx - 10 : r.MinY3D = vy - 10 : r.MaxX3D = vx + 10 : r.MaxY3D = vy + 10
+            r.FattoreScalaPixel(r.FinX3D, r.FinY3D)
+            Dim prima = CType(F.Main.Osnap.Clone(), Boolean())
+            Array.Clear(F.Main.Osnap, 0, F.Main.Osnap.Length)
+            F.Main.Osnap(OsnapEnum.oSnapEstensione) = True
+            F.Digita("linea", "430,340")
+            Dim i As Integer, sub_i As Integer, c As co3d, tipo As Short
+            v3.CoordByOsnap3D(i, sub_i, c, tipo, False, New Point(CInt(r.RealToScreenX3D(vx)), CInt(r.RealToScreenY3D(vy))))
+            Array.Copy(prima, F.Main.Osnap, prima.Length)
+            r.AngOriz = vista(0) : r.AngVert = vista(1) : r.MinX3D = vista(2) : r.MinY3D = vista(3) : r.MaxX3D = vista(4) : r.MaxY3D = vista(5) : r.FattScreen3D = vista(6)
+            Rito_ResettaComandi.ResettaComandi()
+            Assert.Equal(CShort(OsnapEnum.oSnapEstensione), tipo)
+            Assert.Equal(432.0, c.x, 0)
+            Assert.Equal(350.0, c.y, 0)
+        End Sub
+
     End Class
 
 End Namespace
