@@ -417,6 +417,21 @@ Namespace Jobs
                 End Sub)
         End Sub
 
+        ' A raster named .jpeg gets the world file of its georeferenced copy, named .jgw.
+        <Fact>
+        Public Sub RotoTraslazioneWritesTheWorldFileOfAJpegRaster()
+            Dim jpeg = IO.Path.Combine(IO.Path.GetTempPath(), "rtraster.jpeg")
+            Dim jgw = IO.Path.Combine(IO.Path.GetTempPath(), "rtraster_cubemgr.jgw")
+            If IO.File.Exists(jgw) Then IO.File.Delete(jgw)
+            Dim testi = Messaggi(Sub() RotoConRaster(Sub(frm)
+                                                         IO.File.Copy(IO.Path.Combine(IO.Path.GetTempPath(), "rtraster.png"), jpeg, True)
+                                                         CubeOfficeAppCore.var_global.getActiveDocument().GetEntRaster().EntRasterByIndex(1).FileRaster = jpeg
+                                                         frm.btnAvanti.PerformClick()
+                                                     End Sub))
+            Assert.Empty(testi)
+            Assert.True(IO.File.Exists(jgw))
+        End Sub
+
     End Class
 
 End Namespace
