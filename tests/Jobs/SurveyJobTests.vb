@@ -121,6 +121,24 @@ Namespace Jobs
             End Using
             Assert.Equal({"L=", " m"}, {F.Main.DMPrefix, F.Main.DMSuffix})
         End Sub
+
+        ' Two boundaries picked and their properties confirmed untouched keep each its own owner and notes.
+        <Fact>
+        Public Sub ProprietaDiDueContorniConfermateSenzaModifiche()
+            Dim ks As New List(Of CubeDoc.Contorno)
+            For Each x In {401, 407}
+                Dim k = Doc.GetContorni().AddNewContorno_AutoUID()
+                k.Tipo = 1 : k.NumV = 4
+                k.vertex = {Nothing, New CubeDoc.Types.co3d(x, 409, 0), New CubeDoc.Types.co3d(x + 4, 409, 0), New CubeDoc.Types.co3d(x + 4, 413, 0), New CubeDoc.Types.co3d(x, 413, 0)}
+                k.ColTl = New Short(4) {}
+                k.Proprietario = "P" & x : k.Nota1 = "N" & x
+                ks.Add(k)
+            Next
+            Using Compila(Of frm_PropCont)(Sub(fm) Return)
+                F.Digita("contornoprop", "403,409", "409,409", "ins")
+            End Using
+            Assert.Equal({"P401", "N401", "P407", "N407"}, {ks(0).Proprietario, ks(0).Nota1, ks(1).Proprietario, ks(1).Nota1})
+        End Sub
     End Class
 
 End Namespace
