@@ -139,5 +139,27 @@ Namespace Jobs
                 Assert.True(Enumerable.Range(0, 9).Any(Function(k) v.GBuffers.BufferBitmapPianta.GetPixel(sx + k Mod 3 - 1, sy + k \ 3 - 1).ToArgb() = rosso))
             Next
         End Sub
+
+        ' A custom export with the separator left empty writes each name whole.
+        <Fact>
+        Public Sub AsciioutWithAnEmptySeparatorWritesTheNamesWhole()
+            Dim fout = IO.Path.Combine(IO.Path.GetTempPath(), "fjte.txt")
+            IO.File.Delete(fout)
+            Dim p = Doc.GetPuntiTopo().AddNewPoint("FJE1")
+            F.Main.ValoriDefaultPuntiTopo(p)
+            p.AddFixedCoords(False, 1, 2, 0)
+            p.Sel = True
+            Using Compila(Of frm_OpCalc)(Sub(fm)
+                                             fm.ComboBoxFormats.SelectedIndex = 3
+                                             fm.CheckedListBoxSelezione.SetItemChecked(0, True)
+                                             fm.CheckBoxIntestazione.Checked = False
+                                             fm.OpTabASCII.Checked = False
+                                             fm.TxtSepASCII.Text = ""
+                                         End Sub)
+                Rispondi(fout, "OK")
+                F.Digita("asciiout")
+            End Using
+            Assert.Equal({"FJE1"}, IO.File.ReadAllLines(fout))
+        End Sub
     End Class
 End Namespace
