@@ -274,6 +274,16 @@ Namespace Jobs
             Assert.Equal(350.0, c.y, 0)
         End Sub
 
+        ' A key pressed while the plan has focus joins the text already on the command line, the caret after it.
+        <Fact>
+        Public Sub KeyInThePlanJoinsTheCommandLineText()
+            F.Main.RigaComando.Text = "estend"
+            V.PicCADPianta.GetType().GetMethod("OnPreviewKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(V.PicCADPianta, {New PreviewKeyDownEventArgs(Keys.I)})
+            Assert.Equal("estendi", F.Main.RigaComando.Text)
+            Assert.Equal(7, F.Main.RigaComando.SelectionStart)
+            Rito_ResettaComandi.ResettaComandi()
+        End Sub
+
     End Class
 
 End Namespace
