@@ -162,6 +162,14 @@ Namespace Jobs
             Assert.Equal(0.0, a.VertexCoords(1).x + a.VertexCoords(2).x * Math.Cos(m), 6)
             Assert.Equal(1.0, a.VertexCoords(1).y - a.VertexCoords(2).x * Math.Sin(m), 6)
         End Sub
+
+        ' A zoom factor typed in the middle of a line: the line then goes on from its first point.
+        <Fact>
+        Public Sub FattoreZoomDigitatoDuranteUnaLinea()
+            Dim l = Disegna(Nothing, "linea", "0,300", "zoomfactor", CStr(F.Main.FattZoom), "5,300", "")
+            Assert.Single(l)
+            Assert.Equal(5.0, l(0).VertexCoords(2).x, 6)
+        End Sub
     End Class
 
 End Namespace
