@@ -271,6 +271,16 @@ Namespace Jobs
             Assert.True(F.Main.Visible)
         End Sub
 
+        ' A label width typed with decimals is read as a number and the command line goes back to its prompt.
+        <Fact>
+        Public Sub LabelWidthWithDecimalsIsRead()
+            Dim w = F.Main.PtDimEtic
+            F.Digita("strwidth", "12.4")
+            Assert.Equal(12S, F.Main.PtDimEtic)
+            Assert.Equal("", F.Main.CmdIS.VarCmdP)
+            F.Digita("strwidth", CStr(w))
+        End Sub
+
     End Class
 
 End Namespace
