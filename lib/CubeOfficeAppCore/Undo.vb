@@ -167,7 +167,8 @@ Namespace CubeOfficeAppCore
                     ' The automatic boundary writes the layer count as a Short.
                     doc.GetLayers().DeleteAllLayersAfterIndex(r.ReadInt16())
                 Case UndoCodeEnum.UndoPiazzaRaster
-                    doc.GetEntRaster().DeleteAllEntRasterAfterIndex(r.ReadInt32())
+                    ' The placements write the index (from 1) of the new raster as a Short; it and those after go.
+                    doc.GetEntRaster().DeleteAllEntRasterAfterIndex(r.ReadInt16() - 1)
                 Case 13, 14, 15, 22, 49, UndoCodeEnum.UndoGeoreferenziaRaster, UndoCodeEnum.UndoJoinPictureToDocumentCoordinates
                     RipristinaRaster(r, doc.GetEntRaster())
                 Case 20
