@@ -359,5 +359,17 @@ Namespace Jobs
                 F.Main.mCAD2DWindow.Activate()
             End Try
         End Sub
+
+        ' A 100 x 50 px image named .tiff takes the world file beside it (scale 0.5, top left 100,200).
+        <Fact>
+        Public Sub TiffImageTakesItsWorldFile()
+            Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "jmodras4.tiff")
+            Using b As New Bitmap(100, 50) : b.Save(file, Imaging.ImageFormat.Tiff) : End Using
+            IO.File.WriteAllLines(IO.Path.ChangeExtension(file, "tfw"), {"0.5", "0", "0", "-0.5", "100", "200"})
+            Esegui(F.Main.RibbonButtonRasOpen, DialogResult.OK, Sub(fm) ScegliFile(fm, file))
+            Dim img = Doc.GetEntRaster().EntRasterByIndex(Doc.GetEntRaster().GetCount())
+            Assert.Equal({0.5, 100, 175}, {CDbl(img.FattScalaX), img.Origine.x, img.Origine.y})
+        End Sub
+
     End Class
 End Namespace
