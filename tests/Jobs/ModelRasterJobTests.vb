@@ -371,5 +371,29 @@ Namespace Jobs
             Assert.Equal({0.5, 100, 175}, {CDbl(img.FattScalaX), img.Origine.x, img.Origine.y})
         End Sub
 
+        ' A big-endian GeoTIFF (2 x 2 px, pixel scale 0.5, tie point 100,200) is placed by the world file read from its tags.
+        <Fact>
+        Public Sub BigEndianGeoTiffIsPlacedByItsTags()
+            Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "jmodras5.tif")
+            IO.File.Delete(IO.Path.ChangeExtension(file, "tfw"))
+            Dim b As New List(Of Byte)(New Byte() {&H4D, &H4D, 0, 42, 0, 0, 0, 8, 0, 11})
+            Dim voce = Sub(tag As Integer, tipo As Integer, n As Integer, v As Integer)
+                           b.AddRange(New Byte() {CByte(tag >> 8), CByte(tag And 255), 0, CByte(tipo), 0, 0, 0, CByte(n)})
+                           b.AddRange(If(tipo = 3, New Byte() {0, CByte(v), 0, 0}, New Byte() {0, 0, 0, CByte(v)}))
+                       End Sub
+            voce(256, 3, 1, 2) : voce(257, 3, 1, 2) : voce(258, 3, 1, 8) : voce(259, 3, 1, 1) : voce(262, 3, 1, 1)
+            voce(273, 4, 1, 218) : voce(277, 3, 1, 1) : voce(278, 3, 1, 2) : voce(279, 4, 1, 4)
+            voce(33550, 12, 3, 146) : voce(33922, 12, 6, 170)
+            b.AddRange(New Byte() {0, 0, 0, 0})
+            For Each d In {0.5, 0.5, 0, 0, 0, 0, 100, 200, 0}
+                b.AddRange(BitConverter.GetBytes(CDbl(d)).Reverse())
+            Next
+            b.AddRange(New Byte() {0, 90, 180, 255})
+            IO.File.WriteAllBytes(file, b.ToArray())
+            Esegui(F.Main.RibbonButtonRasOpen, DialogResult.OK, Sub(fm) ScegliFile(fm, file))
+            Dim img = Doc.GetEntRaster().EntRasterByIndex(Doc.GetEntRaster().GetCount())
+            Assert.Equal({0.5, 100, 199}, {CDbl(img.FattScalaX), img.Origine.x, img.Origine.y})
+        End Sub
+
     End Class
 End Namespace
