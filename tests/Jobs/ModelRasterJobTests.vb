@@ -395,5 +395,16 @@ Namespace Jobs
             Assert.Equal({0.5, 100, 199}, {CDbl(img.FattScalaX), img.Origine.x, img.Origine.y})
         End Sub
 
+        ' An image loaded and then undone is gone again.
+        <Fact>
+        Public Sub LoadedRasterIsUndone()
+            Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "jmodras6.png")
+            Using b As New Bitmap(100, 50) : b.Save(file, Imaging.ImageFormat.Png) : End Using
+            Dim n = Doc.GetEntRaster().GetCount()
+            Esegui(F.Main.RibbonButtonRasOpen, DialogResult.OK, Sub(fm) ScegliFile(fm, file))
+            Assert.Equal(n + 1, Doc.GetEntRaster().GetCount())
+            F.Digita("", "annulla")
+            Assert.Equal(n, Doc.GetEntRaster().GetCount())
+        End Sub
     End Class
 End Namespace
