@@ -170,6 +170,16 @@ Namespace Jobs
             Assert.Single(l)
             Assert.Equal(5.0, l(0).VertexCoords(2).x, 6)
         End Sub
+
+        ' A point whose foot falls before point 1 of the line takes the height on the side away from point 2.
+        <Fact>
+        Public Sub CogoproiezPrimaDelPrimoPunto()
+            Disegna(Nothing, "cogoproiez", "0,0,10", "100,0,20", "-25,5", "PRJ1", "", "")
+            Dim p = Doc.GetPuntiTopo().PointByName("PRJ1")
+            Assert.Equal(7.5, p.Pos.z, 4)
+            p.Sel = False
+            Rito_ResettaComandi.ResettaComandi()
+        End Sub
     End Class
 
 End Namespace
