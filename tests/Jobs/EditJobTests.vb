@@ -363,6 +363,19 @@ Namespace Jobs
             Annulla()
             AssertVertice(Ents.EntDisPiantaByIndex(Ents.GetCount()), 5, 28, 60)
         End Sub
+
+        ' A closed polyline repeats its first vertex at the end: removing the last picked vertex keeps it closed.
+        <Fact>
+        Public Sub RimverticeSullUltimoVerticePiccatoLasciaChiusaLaPolilinea()
+            F.Digita("polilinea", "30,130", "40,130", "40,140", "30,140", "c")
+            Dim l = Ents.EntDisPiantaByIndex(Ents.GetCount())
+            F.Digita("rimvertice")
+            Clic(35, 130)
+            Clic(30, 140)
+            Assert.Equal(4, l.Num)
+            Assert.Equal(1S, l.Flags)
+            F.Digita("")
+        End Sub
     End Class
 
 End Namespace
