@@ -281,6 +281,23 @@ Namespace Jobs
             F.Digita("strwidth", CStr(w))
         End Sub
 
+        ' A language switch renames the first entry (the layer's own value) of the colour and thickness lists in place.
+        <Fact>
+        Public Sub LanguageSwitchRenamesTheColourAndThicknessListsFirstEntry()
+            Dim lista = Function(n As String) CType(F.Main.GetType().GetField(n, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(F.Main), ComboBox)
+            Dim colori = lista("ListColor").Items.Count, spessori = lista("ListSpess").Items.Count
+            Dim lingue = F.Main.RibbonButtonLingua.DropDownItems.Cast(Of RibbonItem)().ToList()
+            Using Rispondi(DialogResult.OK, Letti)
+                Premi(lingue(1))
+                Dim testo = MsgLoaderImp.GetMsg(567), dopo = {lista("ListColor").Items.Count, lista("ListSpess").Items.Count}
+                Dim primi = {CStr(lista("ListColor").Items(0)), CStr(lista("ListSpess").Items(0))}
+                Premi(lingue(0))
+                Assert.Equal({colori, spessori}, dopo)
+                Assert.Equal(testo, primi(0))
+                Assert.StartsWith(testo & ": ", primi(1))
+            End Using
+        End Sub
+
     End Class
 
 End Namespace
