@@ -139,6 +139,24 @@ Namespace Jobs
             End Using
             Assert.Equal({"P401", "N401", "P407", "N407"}, {ks(0).Proprietario, ks(0).Nota1, ks(1).Proprietario, ks(1).Nota1})
         End Sub
+
+        ' Levelling from a CSV of measures: the measure from an unknown point back to the known one is loaded
+        ' with the others, as it ties the unknowns to the known height.
+        <Fact>
+        Public Sub LivellazioneDaCsvCaricaLaMisuraVersoIlPuntoNoto()
+            Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "livgeom.csv")
+            IO.File.WriteAllLines(file, {"A;B;1.0;1000;100;0;2;0", "B;C;2.0;1000;0;0;0;0", "C;A;-3.006;2000;0;100;0;2"})
+            Dim righe As New List(Of String)
+            Using rete = Compila(Of LibrettoMisure.frm_CompensazioneAltimetrica)(
+                      Sub(fm)
+                          For Each r As DataGridViewRow In fm.DataGridViewMisure.Rows
+                              If r.Cells(1).Value IsNot Nothing Then righe.Add(r.Cells(1).Value & "-" & r.Cells(2).Value)
+                          Next
+                      End Sub), scelta = Rispondi(file)
+                F.Digita("livgeom")
+            End Using
+            Assert.Equal({"A-B", "B-C", "C-A"}, righe)
+        End Sub
     End Class
 
 End Namespace
