@@ -432,6 +432,34 @@ Namespace Jobs
             Assert.True(IO.File.Exists(jgw))
         End Sub
 
+        ' Roto-translation into new points (suffix "_r"), with points already in the job: the new points take
+        ' the symbol of the job's last point, as they take its other styling.
+        <Fact>
+        Public Sub RotoTraslazioneNewPointsTakeTheLastPointsSymbol()
+            Dim d = CubeOfficeAppCore.var_global.getActiveDocument()
+            d.GetEntRaster().DeleteAllEntRasterAfterIndex(0)
+            For Each n In {"RS1", "RS2", "RS3"}
+                d.GetPuntiTopo().AddNewPoint(n).AddFixedCoords(True, New CubeDoc.Types.co3d(If(n = "RS2", 10, 0), If(n = "RS3", 10, 0), 0))
+            Next
+            d.GetPuntiTopo().PointByName("RS3").Simbolo = 5
+            ConDialogo(Of CubeOfficeAppCore.Frm_RotoTraslazione)(AppShared.MsgLoader.GetMsg(2544),
+                Sub(frm)
+                    frm.cmb_listaRoto.SelectedIndex = 2
+                    For Each r As DataGridViewRow In frm.DataGridViewPunti.Rows
+                        If CStr(r.Cells(1).Value).StartsWith("RS") Then
+                            r.Cells(0).Value = True
+                            r.Cells(5).Value = (CDbl(r.Cells(2).Value) + 5).ToString()
+                            r.Cells(6).Value = (CDbl(r.Cells(3).Value) + 7).ToString()
+                        End If
+                    Next
+                    CType(GetType(CubeOfficeAppCore.Frm_RotoTraslazione).GetField("rdbNuovi", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm), RadioButton).Checked = True
+                    CType(GetType(CubeOfficeAppCore.B_Dialogo).GetField("BtnOK", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm), Button).PerformClick()
+                End Sub)
+            Dim p = d.GetPuntiTopo().PointByName("RS1_r")
+            Assert.Equal(5.0, p.Pos.x, 4)
+            Assert.Equal(5, CInt(p.Simbolo))
+        End Sub
+
     End Class
 
 End Namespace
