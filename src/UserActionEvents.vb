@@ -1,4 +1,4 @@
-' What the drawing windows tell rito about themselves (Rito2: HandleCAD2DUserAction, HandleCAD3DUserAction).
+' What the drawing windows tell rito about themselves (rito.AvvioFinestreVariabili: HandleCAD2DUserAction, HandleCAD3DUserAction).
 
 Public Enum CAD2DUserActionEventId
     uaeidFormCreated

@@ -2,7 +2,7 @@ Namespace AppShared
 
     Public NotInheritable Class LanguageIDs
 
-        ' Id 0 is the national language (rito.37 shows the national-only items for it).
+        ' Id 0 is the national language (rito.PulsantiLibretto shows the national-only items for it).
         Public Enum LanguageID
             ita = 0
             eng = 1

@@ -165,7 +165,7 @@ Namespace CubeDoc
         End Function
     End Class
 
-    ''' <summary>Other spellings of CubeLayers (Rito.31, frm_selezionaRaster, frm_CAD3D.15). Each inherits the
+    ''' <summary>Other spellings of CubeLayers (rito.CurveLivello, frm_selezionaRaster, frm_CAD3D.PulsantiVista3D). Each inherits the
     ''' one before and the document holds the last, so a cast to any of them holds.</summary>
     Public Class CubeDocumentLayers
         Inherits CubeLayers
@@ -179,12 +179,12 @@ Namespace CubeDoc
         Inherits CubeEntLayerM
     End Class
 
-    ''' <summary>The other spelling of CubeLineTable (frm_CAD3D.9).</summary>
+    ''' <summary>The other spelling of CubeLineTable (frm_CAD3D.Snap3D).</summary>
     Public Class CubeEntLineTableList
         Inherits CubeLineTable
     End Class
 
-    ''' <summary>The spelling of CubeLineTable in frm_CAD3D.13; the document holds this class.</summary>
+    ''' <summary>The spelling of CubeLineTable in frm_CAD3D.EvidenziaSelezione3D; the document holds this class.</summary>
     Public Class CubeTabStyleLT
         Inherits CubeEntLineTableList
     End Class

@@ -4,7 +4,7 @@ Namespace CubeDoc
 
     ''' <summary>
     ''' Survey point kinds (CubePuntoTopo.Tipo). Adding 100 marks a Pregeo vertex point and adding
-    ''' 200 a Pregeo direction point (rito.15 does so); a negative Tipo hides the point.
+    ''' 200 a Pregeo direction point (rito.CodiciPunto does so); a negative Tipo hides the point.
     ''' </summary>
     Public Enum PuntoTopoTypeEnum As Short
         Generico = 0
@@ -501,7 +501,7 @@ Namespace CubeDoc
         End Sub
     End Class
 
-    ''' <summary>The other spelling of CubePuntiTopo (frm_CAD3D.9).</summary>
+    ''' <summary>The other spelling of CubePuntiTopo (frm_CAD3D.Snap3D).</summary>
     Public Class CubeEntPuntiTopo
         Inherits CubePuntiTopo
     End Class

@@ -1,6 +1,6 @@
 Namespace CubeDoc
 
-    ''' <summary>The other spelling of CubeRefSys (rito.38).</summary>
+    ''' <summary>The other spelling of CubeRefSys (rito.PostprocessamentoStopAndGo).</summary>
     Public Class CubeRefSystem
         Inherits CubeRefSys
     End Class

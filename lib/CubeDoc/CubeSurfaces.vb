@@ -224,7 +224,7 @@ Namespace CubeDoc
         End Sub
     End Class
 
-    ''' <summary>The other spelling of CubePianiDiCalcolo (rito.26); the document holds this class.</summary>
+    ''' <summary>The other spelling of CubePianiDiCalcolo (rito.ListaEntitaDTM); the document holds this class.</summary>
     Public Class CubePianiCalcolo
         Inherits CubePianiDiCalcolo
     End Class

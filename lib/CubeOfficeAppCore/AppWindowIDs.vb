@@ -124,7 +124,7 @@ Namespace CubeOfficeAppCore
         Bold = 1
     End Enum
 
-    ' The drawing settings rito.30 sets back to "by layer": var_global.ImpostDis(1..3).
+    ' The drawing settings rito.FileRecentiModuli sets back to "by layer": var_global.ImpostDis(1..3).
     Public Enum OsnapInt As Short
         tct = 1
         int = 2

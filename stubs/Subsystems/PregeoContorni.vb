@@ -1,5 +1,5 @@
 ' Stand-in for CubeOfficeAppCore.cls_pregeo, which writes the drawing's contours as Pregeo contour
-' records. Not available in this build: no record is written, and rito.21 says no contour was made.
+' records. Not available in this build: no record is written, and rito.PregeoContorni says no contour was made.
 Namespace CubeOfficeAppCore
 
     Public Class cls_pregeo

@@ -32,7 +32,7 @@ Namespace ThEditor
         Private mForm As Form
         Private mModale As Boolean
 
-        ' Tipo 2 files are reports of ADDTEXT records (rito.36 FormattedText): the line after each
+        ' Tipo 2 files are reports of ADDTEXT records (rito.DroneArchivioPulsanti FormattedText): the line after each
         ' ADDTEXT is the text shown.
         Public Sub VisualizzaEditor(ByVal params As VisualizzaEditorParams)
             Dim righe() As String = IO.File.ReadAllLines(params.Filename, System.Text.Encoding.Default)

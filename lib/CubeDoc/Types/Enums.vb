@@ -6,7 +6,7 @@ Namespace CubeDoc.Types
     '''  5 point, 6 spline, 7 hatch, 8 polyline (Flags 1 closed), 9 3D face (3 vertices), 10 text,
     '''  11 measured line, 12 dimension, 13 measured polyline, 14 elevation label/symbol, 15 leader,
     '''  16 section line. 2 is unused.
-    ''' (This numbering is what mdl_DisegnaGrafica, EvidenziaSelezione, frm_CAD2D.13 and frm_CAD3D.6 draw.)
+    ''' (This numbering is what mdl_DisegnaGrafica, EvidenziaSelezione, frm_CAD2D.LimitiEvidenzia and frm_CAD3D.DisegnaGrafica3D draw.)
     ''' Each file names these numbers its own way, and one name can mean different numbers in two
     ''' files. Every name is an alias of one number: the number most files' code gives it (read from
     ''' what each branch does with the vertices); where another file uses the name for another
@@ -353,7 +353,7 @@ Namespace CubeDoc.Types
         ModificaStatoContorni = 142
     End Enum
 
-    ''' <summary>Undo record codes of the polyline edits in rito.3.</summary>
+    ''' <summary>Undo record codes of the polyline edits in rito.ModificaPolilinee.</summary>
     Public Enum UndoEvents As Short
         urModPoly = 143
         urDelPoly = 144

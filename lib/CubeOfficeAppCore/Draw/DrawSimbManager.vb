@@ -72,7 +72,7 @@ Namespace CubeOfficeAppCore
 
     End Class
 
-    ' The symbol table the program loaded at the start of a job (rito.30).
+    ' The symbol table the program loaded at the start of a job (rito.FileRecentiModuli).
     Public Module LocalizeSimb
         Public SimbManager As DrawSimbManager
 
