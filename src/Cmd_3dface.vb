@@ -42,7 +42,7 @@ Friend Class Cmd_3dface
                 ' the new face is added.
                 ReindirFileUndo()
 
-                MemUndo.Write(Convert.ToInt16(1S))
+                MemUndo.Write(1S)
                 MemUndo.Write(CType(ThpFinCAD, Short))
                 MemUndo.Write(entGrafiche.GetCount)
 

@@ -95,7 +95,7 @@ Friend Class Cmd_align
 
                 ReindirFileUndo()
 
-                MemUndo.Write(Convert.ToInt16(25S))
+                MemUndo.Write(25S)
                 MemUndo.Write(CType(ThpFinCAD, Short))
 
                 ' The two Int16 values take 4 bytes, so this leaves a 4-byte slot at offset 4 for
@@ -200,7 +200,7 @@ Friend Class Cmd_align
                     If System.Windows.Forms.MessageBox.Show(MsgLoader.GetMsg(1795), MsgLoader.GetMsg(1796), MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                         ReindirFileUndo()
 
-                        MemUndo.Write(Convert.ToInt16(33S))
+                        MemUndo.Write(33S)
                         MemUndo.Write(CType(ThpFinCAD, Short))
                         MemUndo.Seek(4, System.IO.SeekOrigin.Current)
                         KK = 0

@@ -45,7 +45,7 @@ Friend Class Cmd_line
                         ' The undo record is written before the entity is added: type 1, ThpFinCAD
                         ' as Short, then the entity count read before the add.
                         var_global.ReindirFileUndo()
-                        var_global.MemUndo.Write(System.Convert.ToInt16(1S))
+                        var_global.MemUndo.Write(1S)
                         var_global.MemUndo.Write(CShort(ThpFinCAD))
                         var_global.MemUndo.Write(UID)
                         var_global.MemUndo.Close()

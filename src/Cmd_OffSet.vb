@@ -115,7 +115,7 @@ Friend Class Cmd_offset
 					Call ReindirFileUndo()
 					' The undo record holds the command code, the drawing index and the entity
 					' count before the copy is added.
-					MemUndo.Write(System.Convert.ToInt16(38))
+					MemUndo.Write(38S)
 					MemUndo.Write(CShort(ThpFinCAD))
 					MemUndo.Write(CodEnt)
 					MemUndo.Close()
@@ -145,7 +145,7 @@ Friend Class Cmd_offset
 					If vc > 0 Then
 						CodEnt = entGrafiche.GetCount
 						Call ReindirFileUndo()
-						MemUndo.Write(System.Convert.ToInt16(38))
+						MemUndo.Write(38S)
 						MemUndo.Write(CShort(ThpFinCAD))
 						MemUndo.Write(CodEnt)
 						MemUndo.Close()
@@ -178,7 +178,7 @@ Friend Class Cmd_offset
 					
 					CodEnt = entGrafiche.GetCount
 					Call ReindirFileUndo()
-					MemUndo.Write(System.Convert.ToInt16(38))
+					MemUndo.Write(38S)
 					MemUndo.Write(CShort(ThpFinCAD))
 					MemUndo.Write(CodEnt)
 					MemUndo.Close()

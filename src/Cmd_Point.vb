@@ -22,7 +22,7 @@ Friend Class Cmd_point
                 Call ReindirFileUndo()
 
                 ' Undo record with code 1 and the entity count before the point is added.
-                MemUndo.Write(System.Convert.ToInt16(1))
+                MemUndo.Write(1S)
                 MemUndo.Write(CShort(ThpFinCAD))
 
                 MemUndo.Write(CodEnt)

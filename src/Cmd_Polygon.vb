@@ -53,7 +53,7 @@ Friend Class Cmd_polygon
 			
 			CodEnt = entGrafiche.GetCount
 			Call ReindirFileUndo()
-			MemUndo.Write(System.Convert.ToInt16(1))
+			MemUndo.Write(1S)
 			MemUndo.Write(CShort(ThpFinCAD))
 			MemUndo.Write(CodEnt)
 			MemUndo.Close()

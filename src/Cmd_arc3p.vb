@@ -104,7 +104,7 @@ Friend Class Cmd_arc3p
           num_ent = entGrafiche.GetCount()
 
           CubeOfficeAppCore.var_global.ReindirFileUndo()
-          CubeOfficeAppCore.var_global.MemUndo.Write(System.Convert.ToInt16(1S))
+          CubeOfficeAppCore.var_global.MemUndo.Write(1S)
           CubeOfficeAppCore.var_global.MemUndo.Write(CShort(CmdExternalData.ThpFinCAD))
           CubeOfficeAppCore.var_global.MemUndo.Write(num_ent)
           MemUndo.Close()

@@ -53,7 +53,7 @@ Friend Class Cmd_autobound
         ' Each undo record starts with an Int16 record type followed by an Int16 taken from
         ' ThpFinCAD.
         var_global.ReindirFileUndo()
-        var_global.MemUndo.Write(Convert.ToInt16(128S))
+        var_global.MemUndo.Write(128S)
         var_global.MemUndo.Write(CShort(CmdExternalData.ThpFinCAD))
         var_global.MemUndo.Write(conta_lay) 'mi porto sempre i layer nuovi, non costa nulla
         var_global.MemUndo.Close()
@@ -62,7 +62,7 @@ Friend Class Cmd_autobound
             conta_contorni = .GetCount
             '...x undo
             var_global.ReindirFileUndo()
-            var_global.MemUndo.Write(Convert.ToInt16(41S))
+            var_global.MemUndo.Write(41S)
             var_global.MemUndo.Write(CShort(CmdExternalData.ThpFinCAD))
             var_global.MemUndo.Write(conta_contorni)
             var_global.MemUndo.Close()
@@ -645,7 +645,7 @@ Friend Class Cmd_autobound
                         If CompoN Then
                             Dim IndEntImage As Integer = 0
                             var_global.ReindirFileUndo()
-                            var_global.MemUndo.Write(Convert.ToInt16(7S))
+                            var_global.MemUndo.Write(7S)
                             var_global.MemUndo.Write(CShort(CmdExternalData.ThpFinCAD))
                             ' Reserves 4 bytes for IndEntImage, which is filled in after
                             ' MemorizzaDatiUndoCAD sets it. Offset 4 is right after the two Int16
@@ -658,7 +658,7 @@ Friend Class Cmd_autobound
                             ' The layer count is taken before HidePolyline may be added below.
                             Dim contalay As Short = myLayers.GetCount
                             var_global.ReindirFileUndo()
-                            var_global.MemUndo.Write(Convert.ToInt16(128S))
+                            var_global.MemUndo.Write(128S)
                             var_global.MemUndo.Write(CShort(CmdExternalData.ThpFinCAD))
                             var_global.MemUndo.Write(contalay) 'mi porto sempre i layer nuovi, non costa nulla
                             var_global.MemUndo.Close()

@@ -18,7 +18,7 @@ Friend Module Cmd_backorder
             End If
             'UNDO
             var_global.ReindirFileUndo()
-            var_global.MemUndo.Write(Convert.ToInt16(28S))
+            var_global.MemUndo.Write(28S)
             var_global.MemUndo.Write(CShort(1))
             ' Reserves 4 bytes for the number of swapped pairs, written at the end once the count
             ' is known.

@@ -60,7 +60,7 @@ Class Cmd_copyprop
                     ' 4, which is where the closing block seeks back to. Changing the header sizes
                     ' means changing that offset too.
                     var_global.ReindirFileUndo()
-                    var_global.MemUndo.Write(Convert.ToInt16(CShort(37)))
+                    var_global.MemUndo.Write(CShort(37))
                     var_global.MemUndo.Write(CShort(ThpFinCAD))          ' salva ThpFinCAD
                     ' The 4 bytes are left blank here and filled after the loop with idEntUndo,
                     ' because its final value is only known once every target has been stored.

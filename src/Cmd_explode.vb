@@ -136,7 +136,7 @@ Inherits CmdBaseClass
             ' window type and this count. The loop below also stops at this count, so new lines
             ' are never split again.
             CubeOfficeAppCore.var_global.ReindirFileUndo()
-            CubeOfficeAppCore.var_global.MemUndo.Write(Convert.ToInt16(40))
+            CubeOfficeAppCore.var_global.MemUndo.Write(40S)
             CubeOfficeAppCore.var_global.MemUndo.Write(CType(ThpFinCAD, Short))
             CubeOfficeAppCore.var_global.MemUndo.Write(Ne)
             ' Only this header is written. The stream is closed before any entity is added.

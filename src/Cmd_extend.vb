@@ -101,7 +101,7 @@ Inherits CmdBaseClass
             ' skipped. The skipped bytes are the Integer count at offset 4, written once the loop
             ' has finished.
             CubeOfficeAppCore.var_global.ReindirFileUndo()
-            CubeOfficeAppCore.var_global.MemUndo.Write(Convert.ToInt16(7))
+            CubeOfficeAppCore.var_global.MemUndo.Write(7S)
             CubeOfficeAppCore.var_global.MemUndo.Write(CType(ThpFinCAD, Short))
             CubeOfficeAppCore.var_global.MemUndo.Seek(4, SeekOrigin.Current)
 

@@ -68,7 +68,7 @@ Friend Class Cmd_mirror
                 ' loops below never go past it.
                 EntQt = entGrafiche.GetCount()
                 var_global.ReindirFileUndo()
-                var_global.MemUndo.Write(Convert.ToInt16(8S))
+                var_global.MemUndo.Write(8S)
                 var_global.MemUndo.Write(CType(ThpFinCAD, Short))
                 var_global.MemUndo.Write(EntQt)
                 var_global.MemUndo.Close()

@@ -59,7 +59,7 @@ Friend Class Cmd_move
                     DeltaZ = TmpPunto.z - P1Click.z
 
                     var_global.ReindirFileUndo()
-                    var_global.MemUndo.Write(Convert.ToInt16(3S))
+                    var_global.MemUndo.Write(3S)
                     var_global.MemUndo.Write(CType(ThpFinCAD, Short))
                     ' Both header values are 2-byte shorts, so the 4 bytes skipped here start at
                     ' offset 4. The entity count is written there after the loop, once it is
@@ -89,7 +89,7 @@ Friend Class Cmd_move
                         ' separate undo record with the same layout. No only deselects them.
                         If MessageBox.Show(MsgLoader.GetMsg(1574), MsgLoader.GetMsg(1575), MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                             var_global.ReindirFileUndo()
-                            var_global.MemUndo.Write(Convert.ToInt16(32S))
+                            var_global.MemUndo.Write(32S)
                             var_global.MemUndo.Write(CType(ThpFinCAD, Short))
                             var_global.MemUndo.Seek(4, IO.SeekOrigin.Current)
                             i = 0

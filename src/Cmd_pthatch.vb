@@ -49,7 +49,7 @@ Friend Class Cmd_pthatch
                 ReindirFileUndo()
 
                 'memorizza dati in file di undo x contenere op.
-                MemUndo.Write(System.Convert.ToInt16(1))
+                MemUndo.Write(1S)
                 MemUndo.Write(ThpFinCAD)
                 MemUndo.Write(Count)
 

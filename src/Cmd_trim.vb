@@ -87,7 +87,7 @@ Friend Class Cmd_trim
                         ' offset 4. Only the trimmed entity is stored, and it is stored before any
                         ' vertex moves.
                         Call ReindirFileUndo()
-                        MemUndo.Write(Convert.ToInt16(27S))
+                        MemUndo.Write(27S)
                         MemUndo.Write(CShort(ThpFinCAD))
                         'SCRITTURA DIMENSIONE UNDO
                         MemUndo.Seek(4, IO.SeekOrigin.Current)

@@ -17,7 +17,7 @@ Module Cmd_ungroup
                 Exit Sub
             Else
                 ReindirFileUndo()
-                MemUndo.Write(Convert.ToInt16(24S))
+                MemUndo.Write(24S)
                 MemUndo.Write(CShort(ThpFinCAD))
                 ' Header is an Int16 code 24 plus an Int16 window, so this 4-byte gap sits at
                 ' offset 4 and receives the element count after the loop.

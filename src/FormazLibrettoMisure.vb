@@ -114,7 +114,7 @@ Module FormazLibrettoMisure
             ' Undo record layout: Int16 code 50, Short active window, Integer point count, then
             ' one coordinate and origin block per existing point. Whatever reads this back depends
             ' on this exact order and these widths.
-            var_global.MemUndo.Write(System.Convert.ToInt16(50S))
+            var_global.MemUndo.Write(50S)
             var_global.MemUndo.Write(CType(aw, Short))
             var_global.MemUndo.Write(CType(totpt, Integer))
 

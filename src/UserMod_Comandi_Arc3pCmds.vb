@@ -121,7 +121,7 @@ Class Cmd_arcbe
                 ' Int32 count, in that order.
                 RigaCorrenteEntita = entGrafiche.GetCount()
                 Call var_global.ReindirFileUndo()
-                var_global.MemUndo.Write(System.Convert.ToInt16(1S))
+                var_global.MemUndo.Write(1S)
                 var_global.MemUndo.Write(CShort(CmdExternalData.ThpFinCAD))
                 var_global.MemUndo.Write(RigaCorrenteEntita)
                 var_global.MemUndo.Close()
@@ -240,7 +240,7 @@ Class Cmd_arcce
 
                 RigaCorrenteEntita = entGrafiche.GetCount()
                 Call var_global.ReindirFileUndo()
-                var_global.MemUndo.Write(System.Convert.ToInt16(1S))
+                var_global.MemUndo.Write(1S)
                 var_global.MemUndo.Write(CShort(CmdExternalData.ThpFinCAD))
                 var_global.MemUndo.Write(RigaCorrenteEntita)
                 var_global.MemUndo.Close()
