@@ -61,7 +61,7 @@ Friend Class Cmd_pasteclipboard
 				Call ReindirFileUndo()
 				' The import can add entities, topographic points and layers, so all three counts
 				' are recorded for undo.
-				MemUndo.Write(System.Convert.ToInt16(36))
+				MemUndo.Write(System.Convert.ToInt16(CubeUndoOpCode.UNDO_UNDOGROUP))
 				MemUndo.Write(CShort(ThpFinCAD))
 				CodEnt = entGrafiche.GetCount
 				MemUndo.Write(CodEnt)
