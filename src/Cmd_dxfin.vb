@@ -12,7 +12,7 @@ Public Class Cmd_dxfin
 
         ' The active window is read before the dialog and the command reset. Only ARCHPTS and
         ' PLANIMETRY go on to import.
-        Dim whereIstrullovariableGlobal As AppWindowIDs.ActiveWindowEnum = rito.getActiveWindow
+        Dim activeWindow As AppWindowIDs.ActiveWindowEnum = rito.getActiveWindow
 
         Dim CubeDoc As CubeDocument = var_global.getActiveDocument
 
@@ -87,7 +87,7 @@ Public Class Cmd_dxfin
                 Rito_ResettaComandi.ResettaComandi()
                 rito.ResetSelezione()
 
-                If (whereIstrullovariableGlobal = AppWindowIDs.ActiveWindowEnum.ARCHPTS Or whereIstrullovariableGlobal = AppWindowIDs.ActiveWindowEnum.PLANIMETRY) Then
+                If (activeWindow = AppWindowIDs.ActiveWindowEnum.ARCHPTS Or activeWindow = AppWindowIDs.ActiveWindowEnum.PLANIMETRY) Then
                     Dim th As CubeOfficeAppCore.DXFImporter.ResultOfLoadDXF
 
                     ' The undo group stores the window and the entity, point and layer counts as
@@ -95,7 +95,7 @@ Public Class Cmd_dxfin
                     ' when the load fails or is canceled.
                     var_global.ReindirFileUndo()
                     var_global.MemUndo.Write(Convert.ToInt16(CubeUndoOpCode.UNDO_UNDOGROUP))
-                    var_global.MemUndo.Write(CType(whereIstrullovariableGlobal, Short))
+                    var_global.MemUndo.Write(CType(activeWindow, Short))
                     no = CubeEntGrafiche.GetCount
                     var_global.MemUndo.Write(no)
                     no = CubePunti.GetCount()
