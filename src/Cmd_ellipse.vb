@@ -13,7 +13,7 @@ Class Cmd_ellipse
 
         Dim numdis As Int32
         Dim TempVert As CubeDoc.Types.co3d
-        Dim TempFreddo As Double
+        Dim TempDist As Double
         Dim TempTipomouse As Int16
         Dim i As Int32
         Dim vx() As Double
@@ -25,15 +25,15 @@ Class Cmd_ellipse
                 SetLblIstruz(MsgLoader.GetMsg(1521))
             End If
         ElseIf CmdIS.VarCmdS = 2 Then
-            EstraiCoordinate(StriCmd, TempVert, TempTipomouse, TempFreddo, "")
+            EstraiCoordinate(StriCmd, TempVert, TempTipomouse, TempDist, "")
             If TempTipomouse = 0 Then
                 ControlloDirezione(P1Click.x, P1Click.y, P1Click.z, TempVert.x, TempVert.y, TempVert.z, 0)
             End If
             ' A point on the centre is ignored and the step does not advance.
             If (Not CubeOfficeAppCore.ThpCAD.PuntiCoincidenti(P1Click.x, P1Click.y, TempVert.x, TempVert.y)) Then
                 P2Click = TempVert
-                If TempFreddo <> 0 Then
-                    LocalVarDouble(0) = TempFreddo
+                If TempDist <> 0 Then
+                    LocalVarDouble(0) = TempDist
                 Else
                     ' Horizontal distance only: centre (10, 5) and point (14, 8) give 4.
                     LocalVarDouble(0) = Math.Abs(P1Click.x - TempVert.x)
@@ -42,14 +42,14 @@ Class Cmd_ellipse
                 SetLblIstruz(MsgLoader.GetMsg(1520))
             End If
         ElseIf CmdIS.VarCmdS = 3 Then
-            EstraiCoordinate(StriCmd, TempVert, TempTipomouse, TempFreddo, "")
+            EstraiCoordinate(StriCmd, TempVert, TempTipomouse, TempDist, "")
             If TempTipomouse = 0 Then
                 ControlloDirezione(P1Click.x, P1Click.y, P1Click.z, TempVert.x, TempVert.y, TempVert.z, 0)
             End If
             If (Not CubeOfficeAppCore.ThpCAD.PuntiCoincidenti(P1Click.x, P1Click.y, TempVert.x, TempVert.y)) Then
-                If TempFreddo = 0 Then
+                If TempDist = 0 Then
                     ' Vertical distance only: the same points give 3.
-                    TempFreddo = Math.Abs(P1Click.y - TempVert.y)
+                    TempDist = Math.Abs(P1Click.y - TempVert.y)
                 End If
                 numdis = entGrafiche.GetCount
                 ' The undo record stores the entity count before the ellipse is added, and is
@@ -61,7 +61,7 @@ Class Cmd_ellipse
                 CubeOfficeAppCore.Var_global.MemUndo.Close()
                 ReDim vx(0)
                 ReDim vy(0)
-                fCAD.CalcolaPuntiEllisse(TempFreddo, LocalVarDouble(0), 0, P1Click.x, P1Click.y, vx, vy)
+                fCAD.CalcolaPuntiEllisse(TempDist, LocalVarDouble(0), 0, P1Click.x, P1Click.y, vx, vy)
                 'SEMPRE senza riempimento
                 If vx.GetUpperBound(0) > 0 Then
                     numdis = entGrafiche.GetCount()
