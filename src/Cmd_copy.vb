@@ -11,8 +11,7 @@ Friend Class Cmd_copy
     ''' </summary>
     Public Shared Sub CopiaCAD(ByVal StriCmd As String, ByVal entGrafiche As CubeDoc.CubeEntDisPianta)
         Dim mCurDocument As CubeDoc.CubeDocument = var_global.getActiveDocument
-        Dim dummmy_GrLayers As CubeDoc.CubeLayers = CType(mCurDocument, CubeDoc.CubeBaseDocument).GetLayers()
-        Dim dummmy_PuntiTopo As CubeDoc.CubePuntiTopo = CType(mCurDocument, CubeDoc.CubeBaseDocument).GetPuntiTopo()
+        Dim dummmy_PuntiTopo As CubeDoc.CubePuntiTopo = mCurDocument.GetPuntiTopo()
         Dim i As Integer
         Dim IReaderCAD As Integer
         Dim mCoord As CubeDoc.Types.co3d
