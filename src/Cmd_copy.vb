@@ -11,7 +11,7 @@ Friend Class Cmd_copy
     ''' </summary>
     Public Shared Sub CopiaCAD(ByVal StriCmd As String, ByVal entGrafiche As CubeDoc.CubeEntDisPianta)
         Dim mCurDocument As CubeDoc.CubeDocument = var_global.getActiveDocument
-        Dim dummmy_PuntiTopo As CubeDoc.CubePuntiTopo = mCurDocument.GetPuntiTopo()
+        Dim PuntiTopo As CubeDoc.CubePuntiTopo = mCurDocument.GetPuntiTopo()
         Dim i As Integer
         Dim IReaderCAD As Integer
         Dim mCoord As CubeDoc.Types.co3d
@@ -113,7 +113,7 @@ Friend Class Cmd_copy
                         If SelezioneAttiva(CubeOfficeAppCore.SelezioneTypes.SelezioneTypeEnum.SelPTOPO_Only) = True Then
                             MessageBox.Show(MsgLoader.GetMsg(1815), MsgLoader.GetMsg(1816), MessageBoxButtons.OK, MessageBoxIcon.Warning)
 
-                            dummmy_PuntiTopo.UnselectAll()
+                            PuntiTopo.UnselectAll()
                         End If
                         SetLblIstruz(MsgLoader.GetMsg(1527))
                         If EstraiCoordinate(StriCmd, mCoord, mTipoInput) = True Then
