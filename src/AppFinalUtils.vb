@@ -13,7 +13,7 @@ Public Class AppFinalUtils
     ''' <summary>
     ''' The point-cloud feature is off in both debug and release builds.
     ''' </summary>
-    Public Shared Function HasFeaturePointClous() As Boolean
+    Public Shared Function HasFeaturePointClouds() As Boolean
         Return featPointClouds
     End Function
 
