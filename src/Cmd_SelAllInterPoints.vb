@@ -48,7 +48,7 @@ Public Class Cmd_SelAllInterPoints
                     If ((Contorno.Tipo > 0) And Contorno.sel) Then
                         If (Not (IsNothing(Contorno.vertex))) Then 'proviamo ad eliminare un eccezione
                             Dim ListOfContour As ListOfVertex = New ListOfVertex
-                            ListOfContour.EntType = 0
+                            ListOfContour.EntType = ListOfVertex.VertexType.Contorno
                             For jj = 1 To Contorno.NumV
                                 ListOfContour.ListOfVertices.Add(Contorno.vertex(jj))
                             Next
@@ -68,8 +68,8 @@ Public Class Cmd_SelAllInterPoints
 
                         If Not (EntGrafica.isDeleted) And (EntGrafica.Sel) Then
                             Dim ListOfSegment As ListOfVertex = New ListOfVertex
-                            If EntGrafica.EntityType = CubeDoc.Types.EntityTypeEnum.DE_POLI Then ListOfSegment.EntType = 1
-                            If EntGrafica.EntityType = CubeDoc.Types.EntityTypeEnum.DE_CIRCLE Then ListOfSegment.EntType = 2
+                            If EntGrafica.EntityType = CubeDoc.Types.EntityTypeEnum.DE_POLI Then ListOfSegment.EntType = ListOfVertex.VertexType.EntGraficaPoli
+                            If EntGrafica.EntityType = CubeDoc.Types.EntityTypeEnum.DE_CIRCLE Then ListOfSegment.EntType = ListOfVertex.VertexType.EntGraficaCerchio
                             For jj = 1 To EntGrafica.VertexCount
 
                                 ListOfSegment.ListOfVertices.Add(EntGrafica.VertexCoords(jj))
@@ -87,7 +87,7 @@ Public Class Cmd_SelAllInterPoints
                     Dim LocPoint = Punti.PointByIndex(ii)
                     For Each itemContorno As ListOfVertex In VerticedeiContorni
 
-                        If itemContorno.EntType = 2 Then
+                        If itemContorno.EntType = ListOfVertex.VertexType.EntGraficaCerchio Then
                             'Select the point if it is inside the circle mode
                             Dim distance As Double = itemContorno.ListOfVertices(1).x * itemContorno.ListOfVertices(1).x
                             If (Math.Abs(itemContorno.ListOfVertices(0).Dist2DSquared(LocPoint.Pos)) <= (distance + var_global.Teta / 10)) Then
