@@ -32,7 +32,7 @@ Friend Class Cmd_align
             SelezioneGenerale(StriCmd)
             Exit Sub
         ElseIf CmdIS.VarCmdS = 2 And StriCmd = MsgLoader.GetMsg(601) Then
-            SelOk = SelezioneAttiva(3)
+            SelOk = SelezioneAttiva(CubeOfficeAppCore.SelezioneTypes.SelezioneTypeEnum.SelSpecial_ONLY)
             If Not SelOk Then
                 System.Windows.Forms.MessageBox.Show(MsgLoader.GetMsg(1416), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 ' An empty selection returns the command to step 1 so the user can select again.
@@ -196,7 +196,7 @@ Friend Class Cmd_align
                 ' If the user answers Yes, the survey points go into a separate undo record with
                 ' tag 33. Every selected point in the collection is recorded, moved and deselected;
                 ' unselected points are skipped.
-                If SelezioneAttiva(2) Then
+                If SelezioneAttiva(CubeOfficeAppCore.SelezioneTypes.SelezioneTypeEnum.SelPTOPO_Only) Then
                     If System.Windows.Forms.MessageBox.Show(MsgLoader.GetMsg(1795), MsgLoader.GetMsg(1796), MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                         ReindirFileUndo()
 

@@ -11,7 +11,7 @@ Friend Module Cmd_backorder
             'ELABORA
         ElseIf rito.CmdIS.VarCmdS = 2 And
             StriCmd = MsgLoader.GetMsg(601) Then 'VarCmdOpDef
-            If Not rito.SelezioneAttiva(1) Then
+            If Not rito.SelezioneAttiva(CubeOfficeAppCore.SelezioneTypes.SelezioneTypeEnum.SelCAD_Only) Then
                 MessageBox.Show(MsgLoader.GetMsg(1430), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 rito.CmdIS.VarCmdS -= 1S
                 Exit Sub

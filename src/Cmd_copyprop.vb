@@ -449,7 +449,7 @@ Class Cmd_copyprop
                     var_global.MemUndo.Close()
 
                 ' ====================================================
-                If SelezioneAttiva(2) Then pt.UnselectAll()
+                If SelezioneAttiva(CubeOfficeAppCore.SelezioneTypes.SelezioneTypeEnum.SelPTOPO_Only) Then pt.UnselectAll()
                 RigeneraGrafica(False, False)
                 SetLblIstruz(MsgLoader.GetMsg(1172))
                 ' Going back to state 1 lets the user pick a new source without restarting the

@@ -17,7 +17,7 @@ Class Cmd_createblock
             SelezioneGenerale(StriCmd) ' effettua la selezione sul disegno CAD
             ' ======================================================
         ElseIf CmdIS.VarCmdS = 2 And StriCmd = MsgLoader.GetMsg(601) Then
-            If Not SelezioneAttiva(3) Then
+            If Not SelezioneAttiva(CubeOfficeAppCore.SelezioneTypes.SelezioneTypeEnum.SelSpecial_ONLY) Then
                 ' nessuna entita' grafica selezionata
                 MessageBox.Show(MsgLoader.GetMsg(1416), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 ' With nothing selected, the state drops back to 1 so the selection can start

@@ -22,7 +22,7 @@ Module Cmd_delete
         If rito.CmdIS.VarCmdS = 1 Then
             rito.SelezioneGenerale(StriCmd, CInt(1), CInt(0))
         ElseIf rito.CmdIS.VarCmdS = 2 And StriCmd = MsgLoader.GetMsg(601) Then
-            If Not rito.SelezioneAttiva(3) Then
+            If Not rito.SelezioneAttiva(CubeOfficeAppCore.SelezioneTypes.SelezioneTypeEnum.SelSpecial_ONLY) Then
                 If ThpFinCAD = ActiveWindowEnum.WSezwin Then
                     MessageBox.Show(MsgLoader.GetMsg(1430), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Else
@@ -64,7 +64,7 @@ Module Cmd_delete
             CubeOfficeAppCore.Var_global.MemUndo.Write(i)
             CubeOfficeAppCore.Var_global.MemUndo.Close()
             'Cancello i punti topo
-            If rito.SelezioneAttiva(2) Then
+            If rito.SelezioneAttiva(CubeOfficeAppCore.SelezioneTypes.SelezioneTypeEnum.SelPTOPO_Only) Then
                 ' Reached only when survey points are selected; the drawing items above are
                 ' deleted either way.
                 Dim dbOfb As CubeFieldbook = dbDoc.GetFieldbook()

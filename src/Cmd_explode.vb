@@ -259,9 +259,9 @@ Inherits CmdBaseClass
                 End If
             Next
 
-            ' When SelezioneAttiva(2) is true, a warning is shown and every topographic point is
+            ' When survey points are selected, a warning is shown and every topographic point is
             ' unselected. Points are not split by this command.
-            If SelezioneAttiva(2) Then
+            If SelezioneAttiva(CubeOfficeAppCore.SelezioneTypes.SelezioneTypeEnum.SelPTOPO_Only) Then
                 MessageBox.Show(AppShared.MsgLoader.GetMsg(1758), AppShared.MsgLoader.GetMsg(1759), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 pttopo.UnselectAll()
             End If

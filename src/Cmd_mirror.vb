@@ -24,7 +24,7 @@ Friend Class Cmd_mirror
 		If CmdIS.VarCmdS = 1 Then
 			SelezionaSoloCAD(StriCmd, entGrafiche, 0)
         ElseIf CmdIS.VarCmdS = 2 And StriCmd = MsgLoader.GetMsg(601) Then
-            If Not SelezioneAttiva(1) Then
+            If Not SelezioneAttiva(CubeOfficeAppCore.SelezioneTypes.SelezioneTypeEnum.SelCAD_Only) Then
                 MessageBox.Show(MsgLoader.GetMsg(1430), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 ' With nothing selected, going back one step returns to entity selection instead
                 ' of asking for points.
@@ -169,7 +169,7 @@ Friend Class Cmd_mirror
                     Next p
                     ' Selected survey points are never mirrored; after the warning they are
                     ' deselected.
-                    If SelezioneAttiva(2) Then
+                    If SelezioneAttiva(CubeOfficeAppCore.SelezioneTypes.SelezioneTypeEnum.SelPTOPO_Only) Then
                         MessageBox.Show(MsgLoader.GetMsg(1806), MsgLoader.GetMsg(1807), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                         Dati.UnselectAll()
                     End If

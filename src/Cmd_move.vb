@@ -25,7 +25,7 @@ Friend Class Cmd_move
 		If CmdIS.VarCmdS = 1 Then 
 			SelezioneGenerale(StriCmd)
         ElseIf CmdIS.VarCmdS = 2 And StriCmd = MsgLoader.GetMsg(601) Then
-            If Not SelezioneAttiva(3) Then
+            If Not SelezioneAttiva(CubeOfficeAppCore.SelezioneTypes.SelezioneTypeEnum.SelSpecial_ONLY) Then
                 MessageBox.Show(MsgLoader.GetMsg(1416), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 ' With nothing selected, going back one step returns to selection.
                 CmdIS.VarCmdS = CmdIS.VarCmdS - 1
@@ -84,7 +84,7 @@ Friend Class Cmd_move
                     var_global.MemUndo.Write(i)
                     var_global.MemUndo.Close()
 
-                    If SelezioneAttiva(2) Then
+                    If SelezioneAttiva(CubeOfficeAppCore.SelezioneTypes.SelezioneTypeEnum.SelPTOPO_Only) Then
                         ' Yes moves the selected survey points by the same displacement, under a
                         ' separate undo record with the same layout. No only deselects them.
                         If MessageBox.Show(MsgLoader.GetMsg(1574), MsgLoader.GetMsg(1575), MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then

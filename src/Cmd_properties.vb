@@ -20,7 +20,7 @@ Module Cmd_properties
 			rito.SelezionaSoloCAD(StriCmd, EntGrafiche, 0)
 		ElseIf rito.CmdIS.VarCmdS() = 2 And StriCmd = AppShared.MsgLoader.GetMsg(601) Then
 
-			If rito.SelezioneAttiva(1) = False Then
+			If rito.SelezioneAttiva(CubeOfficeAppCore.SelezioneTypes.SelezioneTypeEnum.SelCAD_Only) = False Then
 				MessageBox.Show(AppShared.MsgLoader.GetMsg(1430), AppShared.MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
 				' Steps back to state 1 and skips the reset, so the command stays in selection.
 				rito.CmdIS.VarCmdS = rito.CmdIS.VarCmdS - 1 'almeno un entita' deve essera selezionato
@@ -45,7 +45,7 @@ Module Cmd_properties
 
 			FrmProp.Dispose()
 
-			If rito.SelezioneAttiva(2) = True Then
+			If rito.SelezioneAttiva(CubeOfficeAppCore.SelezioneTypes.SelezioneTypeEnum.SelPTOPO_Only) = True Then
 				'termina selezione
 				PuntTopo.UnselectAll()
 			End If

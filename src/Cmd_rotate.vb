@@ -41,7 +41,7 @@ Class Cmd_rotate
             Exit Sub
         ElseIf CmdExternalData.CmdIS.VarCmdS = 2 And StriCmd = MsgLoader.GetMsg(601) Then
             'secondo click per eventuale opz "Fine"
-            If SelezioneAttiva(3) = False Then
+            If SelezioneAttiva(CubeOfficeAppCore.SelezioneTypes.SelezioneTypeEnum.SelSpecial_ONLY) = False Then
                 MessageBox.Show(MsgLoader.GetMsg(1416), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 ' Stepping back to 1 sends the next input to selection again rather than leaving
                 ' the command waiting on the confirm step.
@@ -239,7 +239,7 @@ Class Cmd_rotate
                     MemUndo.Close()
 
                     'rotazione Punti Topografici
-                    If SelezioneAttiva(2) = True Then
+                    If SelezioneAttiva(CubeOfficeAppCore.SelezioneTypes.SelezioneTypeEnum.SelPTOPO_Only) = True Then
                         ' Survey points get their own undo record (code 32), and only when the
                         ' user agrees. If the user declines, their selection is cleared and they
                         ' stay where they are.

@@ -27,7 +27,7 @@ Class Cmd_scale
             Exit Sub
         ElseIf CmdExternalData.CmdIS.VarCmdS = 2 And StriCmd = MsgLoader.GetMsg(601) Then
             'secondo click per eventuale opz "Fine"
-            If SelezioneAttiva(1) = False Then
+            If SelezioneAttiva(CubeOfficeAppCore.SelezioneTypes.SelezioneTypeEnum.SelCAD_Only) = False Then
                 MessageBox.Show(MsgLoader.GetMsg(1430), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 ' Stepping back to 1 returns the next input to selection.
                 CmdExternalData.CmdIS.VarCmdS = CmdExternalData.CmdIS.VarCmdS - 1
