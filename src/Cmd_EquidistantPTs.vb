@@ -159,7 +159,7 @@ Public Class Cmd_EquidistantPTs
                             ' Positions that overlap an existing point are skipped and counted.
                             ' Every new point is stored under strName, forced unique.
                             If Not ptop.PuntoSovrapposto(pos, fCAD) Then
-                                ptop.MemorizzaNuovoPuntoEForzaNomeUnivoco(0, 0, pos, strName.ToString(), "", "", 1)
+                                ptop.MemorizzaNuovoPuntoEForzaNomeUnivoco(0, 0, pos, strName, "", "", 1)
                             Else
                                 skipped = skipped + 1
                             End If
@@ -176,7 +176,7 @@ Public Class Cmd_EquidistantPTs
                             Dim ptop As New PtiTopo
                             Dim point As co3d = ParamsCreate.points(i)
                             If Not ptop.PuntoSovrapposto(point, fCAD) Then 'memorizzazione punto e forza nome univoco a meno che sia stato introdotto un prefisso
-                                ptop.MemorizzaNuovoPuntoEForzaNomeUnivoco(0, 0, point, strName.ToString(), "", "", 1)
+                                ptop.MemorizzaNuovoPuntoEForzaNomeUnivoco(0, 0, point, strName, "", "", 1)
                             Else
                                 skipped = skipped + 1
                             End If
