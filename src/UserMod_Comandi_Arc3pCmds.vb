@@ -16,7 +16,7 @@ Class Cmd_arcbe
         Dim P3Click As CubeDoc.Types.co3d
         Dim RigaCorrenteEntita As Integer
         Dim codice As Short
-        Dim Bulge, angarc As Double
+        Dim Raggio, angarc As Double
         Dim CentroArco As CubeDoc.Types.co2d
         Dim DX, DY As Double
         Dim TrePunti As Boolean
@@ -43,14 +43,14 @@ Class Cmd_arcbe
             End If
             '---------------------------------------------------------------------
         ElseIf (CmdExternalData.CmdIS.VarCmdS = 3) Then
-            ' A nonzero Bulge means a radius was typed, and zero means a third point was given.
-            If (EstraiCoordinate(StriCmd, P3Click, codice, Bulge)) Then
-                If (Bulge = 0) Then
+            ' A nonzero Raggio means a radius was typed, and zero means a third point was given.
+            If (EstraiCoordinate(StriCmd, P3Click, codice, Raggio)) Then
+                If (Raggio = 0) Then
                     'acquisito Punto 3 (arco è definito attraverso 3 punti)
                     TrePunti = True
-                    Call CmdExternalData.fCAD.CerchioPer3Pti(CmdExternalData.P1Click.x, CmdExternalData.P1Click.y, P3Click.x, P3Click.y, CmdExternalData.P2Click.x, CmdExternalData.P2Click.y, CentroArco.x, CentroArco.y, Bulge)
+                    Call CmdExternalData.fCAD.CerchioPer3Pti(CmdExternalData.P1Click.x, CmdExternalData.P1Click.y, P3Click.x, P3Click.y, CmdExternalData.P2Click.x, CmdExternalData.P2Click.y, CentroArco.x, CentroArco.y, Raggio)
                 Else 'noto raggio e secondo punto
-                    'HP: P1Click->punto inziale arco|P2Click->punto finale arco|Bulge->raggio arco
+                    'HP: P1Click->punto inziale arco|P2Click->punto finale arco|Raggio->raggio arco
                     DX = CmdExternalData.P2Click.x - CmdExternalData.P1Click.x
                     DY = CmdExternalData.P2Click.y - CmdExternalData.P1Click.y
                     Call ThpCAD.Azimut(DX, DY, angarc)
@@ -58,7 +58,7 @@ Class Cmd_arcbe
 
                     ' The chord must be shorter than the diameter, otherwise Acos would get a
                     ' ratio of 1 or more. A zero or negative radius is also stopped here.
-                    If d >= 2 * Bulge Then
+                    If d >= 2 * Raggio Then
                         MessageBox.Show(MsgLoader.GetMsg(1696), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                         Return
                     End If
@@ -66,17 +66,17 @@ Class Cmd_arcbe
                     ' Beta is the angle at P1 between the chord and the line to the centre. With
                     ' chord 6 and radius 5, Acos(6/10) is about 0.927 rad, and the centre lies one
                     ' radius from P1 at the chord azimuth plus Beta.
-                    Dim Beta As Double = Math.Acos((d / (2 * Bulge)))
+                    Dim Beta As Double = Math.Acos((d / (2 * Raggio)))
                     angarc = angarc + Beta
                     ' This keeps the centre azimuth within one turn after Beta is added.
                     If angarc > 2 * Math.PI Then angarc = angarc - 2 * Math.PI
-                    CentroArco.x = CmdExternalData.P1Click.x + Bulge * Math.Sin(angarc)
-                    CentroArco.y = CmdExternalData.P1Click.y + Bulge * Math.Cos(angarc)
+                    CentroArco.x = CmdExternalData.P1Click.x + Raggio * Math.Sin(angarc)
+                    CentroArco.y = CmdExternalData.P1Click.y + Raggio * Math.Cos(angarc)
                 End If
 
-                ' Bulge now holds the radius from either branch. A value not above zero stops
+                ' Raggio now holds the radius from either branch. A value not above zero stops
                 ' here, before anything is written to undo or to the drawing.
-                If Bulge <= 0 Then
+                If Raggio <= 0 Then
                     MessageBox.Show(MsgLoader.GetMsg(1696), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                     Exit Sub
                 End If
@@ -139,7 +139,7 @@ Class Cmd_arcbe
 
                     ' Vertex 2 is not a point: X holds the radius, Y the start angle and Z the
                     ' sweep.
-                    .SetVertexX(2, Bulge)
+                    .SetVertexX(2, Raggio)
                     .SetVertexY(2, angarc)
                     .SetVertexZ(2, angArc2)
                     CmdBaseClass.UpgradeBuffer(nuovaEntita)
