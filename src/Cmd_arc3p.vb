@@ -17,18 +17,18 @@ Friend Class Cmd_arc3p
     Dim UnDisegno As CubeDoc.Types.Disegno
 
     Dim Raggio, ang1, ang2, ang3, angMed As Double
-    Dim direz As Short
+    Dim SnapT As Short
 
     If CmdExternalData.CmdIS.VarCmdS = 1 Then
-      If EstraiCoordinate(StriCmd, UnPuntoA, direz, 0, "") Then
+      If EstraiCoordinate(StriCmd, UnPuntoA, SnapT, 0, "") Then
         CmdExternalData.P1Click = UnPuntoA
         CmdExternalData.CmdIS.VarCmdS = 2
         SetLblIstruz(AppShared.MsgLoader.GetMsg(834))
       End If
     ElseIf CmdExternalData.CmdIS.VarCmdS = 2 Then
-      If EstraiCoordinate(StriCmd, UnPuntoA, direz, 0, "") Then
-        ' Only runs when EstraiCoordinate reports direz = 0, relative to the previous point.
-        If direz = 0 Then ControlloDirezione(CmdExternalData.P1Click.x, _
+      If EstraiCoordinate(StriCmd, UnPuntoA, SnapT, 0, "") Then
+        ' Only runs when EstraiCoordinate reports SnapT = 0, relative to the previous point.
+        If SnapT = 0 Then ControlloDirezione(CmdExternalData.P1Click.x, _
                                              CmdExternalData.P1Click.y, _
                                              CmdExternalData.P1Click.z, _
                                              UnPuntoA.x, _
@@ -41,9 +41,9 @@ Friend Class Cmd_arc3p
       End If
 
     ElseIf CmdExternalData.CmdIS.VarCmdS = 3 Then
-      If EstraiCoordinate(StriCmd, UnPuntoA, direz, 0, "") Then
+      If EstraiCoordinate(StriCmd, UnPuntoA, SnapT, 0, "") Then
 
-        If direz = 0 Then ControlloDirezione(CmdExternalData.P2Click.x, _
+        If SnapT = 0 Then ControlloDirezione(CmdExternalData.P2Click.x, _
                                              CmdExternalData.P2Click.y, _
                                              CmdExternalData.P2Click.z, _
                                              UnPuntoA.x, _
