@@ -104,7 +104,7 @@ Friend Class Cmd_circlettr
                 P2Click = mCoord
                 ' The radius is the plan distance between the two points, and Z is ignored.
                 ' For example, (0,0) to (3,4) gives 5.
-                Raggio = CDbl(Math.Sqrt((P2Click.x - P1Click.x) ^ 2 + (P2Click.y - P1Click.y) ^ 2))
+                Raggio = Math.Sqrt((P2Click.x - P1Click.x) ^ 2 + (P2Click.y - P1Click.y) ^ 2)
                 ' Two identical points give no radius, so the command restarts from the first
                 ' pick.
                 If Raggio = 0 Then
