@@ -219,7 +219,7 @@ Friend Class Cmd_circlettr
             Call var_global.ReindirFileUndo()
             Call var_global.MemUndo.Write(CShort(1))
             Call var_global.MemUndo.Write(CShort(ThpFinCAD))
-            Call var_global.MemUndo.Write(CLng(i))
+            Call var_global.MemUndo.Write(i)
             Call var_global.MemUndo.Close()
             i = i + 1
             Dim ent As CubeDoc.Types.Disegno = entGrafiche.AddNewEntityOfType_AutoUID(CubeDoc.Types.EntityTypeEnum.cube_Circle)

@@ -79,7 +79,7 @@ Friend Class Cmd_copy
                     Call var_global.ReindirFileUndo()
                     Call var_global.MemUndo.Write(CShort(4))
                     Call var_global.MemUndo.Write(CShort(ThpFinCAD))
-                    Call var_global.MemUndo.Write(CInt(NumEntGraphicCheck))
+                    Call var_global.MemUndo.Write(NumEntGraphicCheck)
                     Call var_global.MemUndo.Close()
                     ' The loops stop at the count taken before copying. Copies appended during
                     ' the loop are therefore never visited or copied again.

@@ -20,7 +20,7 @@ Module Cmd_delete
         Dim indice As Integer
         Dim indice2 As Integer
         If rito.CmdIS.VarCmdS = 1 Then
-            rito.SelezioneGenerale(StriCmd, CInt(1), CInt(0))
+            rito.SelezioneGenerale(StriCmd, 1, 0)
         ElseIf rito.CmdIS.VarCmdS = 2 And StriCmd = MsgLoader.GetMsg(601) Then
             If Not rito.SelezioneAttiva(CubeOfficeAppCore.SelezioneTypes.SelezioneTypeEnum.SelSpecial_ONLY) Then
                 If ThpFinCAD = ActiveWindowEnum.WSezwin Then

@@ -19,8 +19,8 @@ Friend Class Cmd_move
 		Dim AppoggioLayers As CubeLayers
 		
         Disegno_Renamed = var_global.getActiveDocument
-        AppoggioLayers = CType(Disegno_Renamed, CubeBaseDocument).GetLayers()
-		Dati = CType(Disegno_Renamed, CubeBaseDocument).GetPuntiTopo()
+        AppoggioLayers = Disegno_Renamed.GetLayers()
+		Dati = Disegno_Renamed.GetPuntiTopo()
 		
 		If CmdIS.VarCmdS = 1 Then 
 			SelezioneGenerale(StriCmd)

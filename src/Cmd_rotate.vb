@@ -123,7 +123,7 @@ Class Cmd_rotate
                     MemUndo.Seek(4, 1)
                     TotUndoByteCAD = 0
                     For c = 1 To entGrafiche.GetCount
-                        Dim entita As CubeDoc.Types.Disegno = entGrafiche.EntDisPiantaByIndex(CType(c, Integer))
+                        Dim entita As CubeDoc.Types.Disegno = entGrafiche.EntDisPiantaByIndex(c)
                         With entita
                             ' Undo data is stored before any vertex moves, so the record keeps the
                             ' original coordinates. Rotating first would make undo restore the
@@ -138,7 +138,7 @@ Class Cmd_rotate
                                         ' With base (0,0), vertex (0,10) and A = π/2 the result is
                                         ' (10,0), so a positive angle turns clockwise. Z is left
                                         ' unchanged.
-                                        For i = 1 To CType(.Num, Integer)
+                                        For i = 1 To .Num
                                             Xo = .get_VertexCoords(i).x - CmdExternalData.P1Click.x
                                             Yo = .get_VertexCoords(i).y - CmdExternalData.P1Click.y
                                             ThpCAD.Azimut(Xo, Yo, apS)
@@ -176,7 +176,7 @@ Class Cmd_rotate
                                         ' 0, -1 and -2 walk Num. Any other TipoLin keeps its
                                         ' vertices but is still written to undo and deselected.
                                         If .TipoLin > 0 Then
-                                            For i = 1 To CType(.GetVertexCount, Integer)
+                                            For i = 1 To .GetVertexCount
                                                 Xo = .get_VertexCoords(i).x - CmdExternalData.P1Click.x
                                                 Yo = .get_VertexCoords(i).y - CmdExternalData.P1Click.y
                                                 ThpCAD.Azimut(Xo, Yo, apS)
@@ -184,7 +184,7 @@ Class Cmd_rotate
                                                 .SetVertexY(i, CmdExternalData.P1Click.y + (Math.Sqrt((Xo * Xo + Yo * Yo))) * Math.Cos(apS + AngRad))
                                             Next i
                                         ElseIf .TipoLin = 0 Or .TipoLin = -1 Or .TipoLin = -2 Then
-                                            For i = 1 To CType(.Num, Integer)
+                                            For i = 1 To .Num
                                                 Xo = .get_VertexCoords(i).x - CmdExternalData.P1Click.x
                                                 Yo = .get_VertexCoords(i).y - CmdExternalData.P1Click.y
                                                 ThpCAD.Azimut(Xo, Yo, apS)
@@ -251,7 +251,7 @@ Class Cmd_rotate
                             MemUndo.Seek(4, 1)
                             TotUndoByteCAD = 0
                             For c = 1 To puntiTopo.GetCount
-                                Dim punto As CubeDoc.CubePuntoTopo = puntiTopo.PointByIndex(CType(c, Integer))
+                                Dim punto As CubeDoc.CubePuntoTopo = puntiTopo.PointByIndex(c)
                                 With punto
                                     If .Sel = True Then
                                         'inserisco i dati nello stream e effettuo rotazione

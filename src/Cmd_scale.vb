@@ -80,13 +80,13 @@ Class Cmd_scale
             Dim TotUndoByteCAD As Integer = 0
             'scala CAD
             For c = 1 To entGrafiche.GetCount
-                Dim entita As CubeDoc.Types.Disegno = entGrafiche.EntDisPiantaByIndex(CType(c, Integer))
+                Dim entita As CubeDoc.Types.Disegno = entGrafiche.EntDisPiantaByIndex(c)
                 With entita
                     If .Sel = True Then
                         MemorizzaDatiUndoCAD(TotUndoByteCAD, entita, c)
                         Select Case .EntityType
                             Case CubeDoc.Types.EntityTypeEnum.Corda, CubeDoc.Types.EntityTypeEnum.Caratt, CubeDoc.Types.EntityTypeEnum.Etichetta, CubeDoc.Types.EntityTypeEnum.RigaMisura
-                                For i = 1 To CType(.Num, Integer)
+                                For i = 1 To .Num
                                     .SetVertexX(i, .get_VertexCoords(i).x * R - Xo)
                                     .SetVertexY(i, .get_VertexCoords(i).y * R - Yo)
                                     .SetVertexZ(i, .get_VertexCoords(i).z * R - Zo)
@@ -104,13 +104,13 @@ Class Cmd_scale
                                 .SetVertexZ(1, .get_VertexCoords(1).z * R - Zo)
                             Case CubeDoc.Types.EntityTypeEnum.HATCH
                                 If .TipoLin > 0 Then
-                                    For i = 1 To CType(.GetVertexCount, Integer)
+                                    For i = 1 To .GetVertexCount
                                         .SetVertexX(i, .get_VertexCoords(i).x * R - Xo)
                                         .SetVertexY(i, .get_VertexCoords(i).y * R - Yo)
                                         .SetVertexZ(i, .get_VertexCoords(i).z * R - Zo)
                                     Next i
                                 ElseIf .TipoLin = 0 Or .TipoLin = -1 Or .TipoLin = -2 Then
-                                    For i = 1 To CType(.Num, Integer)
+                                    For i = 1 To .Num
                                         .SetVertexX(i, .get_VertexCoords(i).x * R - Xo)
                                         .SetVertexY(i, .get_VertexCoords(i).y * R - Yo)
                                         .SetVertexZ(i, .get_VertexCoords(i).z * R - Zo)
@@ -122,7 +122,7 @@ Class Cmd_scale
                                 .SetVertexZ(1, .get_VertexCoords(1).z * R - Zo)
                                 .SetVertexX(2, .get_VertexCoords(2).x * R)
                             Case CubeDoc.Types.EntityTypeEnum.GrafoArcoRich, CubeDoc.Types.EntityTypeEnum.GrafoScivRich, CubeDoc.Types.EntityTypeEnum.EtichettaLibera
-                                For i = 1 To CType(.Num, Integer)
+                                For i = 1 To .Num
                                     .SetVertexX(i, .get_VertexCoords(i).x * R - Xo)
                                     .SetVertexY(i, .get_VertexCoords(i).y * R - Yo)
                                     .SetVertexZ(i, .get_VertexCoords(i).z * R - Zo)

@@ -11,7 +11,7 @@ Module DisParametratura
     ''' </summary>
     Sub unused_DisegnaParametratura(ByVal gr As System.Drawing.Graphics)
 
-        Dim ldet As CubeDoc.CubeLayers = CType(var_global.getActiveDocument(), CubeDoc.CubeBaseDocument).GetLayers()
+        Dim ldet As CubeDoc.CubeLayers = var_global.getActiveDocument().GetLayers()
 
         'Dichiarazione variabili
         Dim R2S As CalcR2S2D

@@ -116,7 +116,7 @@ Module FormazLibrettoMisure
             ' on this exact order and these widths.
             var_global.MemUndo.Write(50S)
             var_global.MemUndo.Write(CType(aw, Short))
-            var_global.MemUndo.Write(CType(totpt, Integer))
+            var_global.MemUndo.Write(totpt)
 
             For i = 1 To totpt
                 points.PointByIndex(i).WriteCoordsOriginDataToUndoStream(var_global.MemUndo)
