@@ -15,10 +15,8 @@ Friend Class Cmd_mirror
 		Dim TmpDirez As Short
         Dim Disegno_Renamed As CubeDocument
 		Dim Dati As CubePuntiTopo
-		Dim AppoggioLayers As CubeLayers
 		
         Disegno_Renamed = var_global.getActiveDocument
-        AppoggioLayers = Disegno_Renamed.GetLayers()
 		Dati = Disegno_Renamed.GetPuntiTopo()
 		
 		If CmdIS.VarCmdS = 1 Then

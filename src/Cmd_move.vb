@@ -16,10 +16,8 @@ Friend Class Cmd_move
 		Dim Stato As Boolean
         Dim Disegno_Renamed As CubeDocument
 		Dim Dati As CubePuntiTopo
-		Dim AppoggioLayers As CubeLayers
 		
         Disegno_Renamed = var_global.getActiveDocument
-        AppoggioLayers = Disegno_Renamed.GetLayers()
 		Dati = Disegno_Renamed.GetPuntiTopo()
 		
 		If CmdIS.VarCmdS = 1 Then 
