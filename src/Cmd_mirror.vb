@@ -12,12 +12,12 @@ Friend Class Cmd_mirror
 	''' </summary>
 	Public Shared Sub SpecchioCAD(ByVal StriCmd As String, ByVal entGrafiche As CubeEntDisPianta)
 		Dim TmpPunto As Types.co3d
-		Dim TmpDirez As Short
-        Dim Disegno_Renamed As CubeDocument
-		Dim Dati As CubePuntiTopo
+		Dim TmpSnapT As Short
+        Dim Documento As CubeDocument
+		Dim PuntiTopo As CubePuntiTopo
 		
-        Disegno_Renamed = var_global.getActiveDocument
-		Dati = Disegno_Renamed.GetPuntiTopo()
+        Documento = var_global.getActiveDocument
+		PuntiTopo = Documento.GetPuntiTopo()
 		
 		If CmdIS.VarCmdS = 1 Then
 			SelezionaSoloCAD(StriCmd, entGrafiche, 0)
@@ -34,7 +34,7 @@ Friend Class Cmd_mirror
         ElseIf CmdIS.VarCmdS = 3 Then
             SetLblIstruz(MsgLoader.GetMsg(1805))
             ' The step advances only when a point is read; otherwise it stays at 3 and asks again.
-            If EstraiCoordinate(StriCmd, TmpPunto, TmpDirez, 0, "") Then
+            If EstraiCoordinate(StriCmd, TmpPunto, TmpSnapT, 0, "") Then
                 P1Click = TmpPunto
                 CmdIS.VarCmdS = 4
             End If
@@ -49,11 +49,11 @@ Friend Class Cmd_mirror
                 Dim Copia As Types.Disegno
 
                 Cursor.Current = Cursors.WaitCursor
-                If Not EstraiCoordinate(StriCmd, TmpPunto, TmpDirez, Scostamento, "") Then
+                If Not EstraiCoordinate(StriCmd, TmpPunto, TmpSnapT, Scostamento, "") Then
                     Cursor.Current = Cursors.Default
                     Exit Sub
                 End If
-                If TmpDirez = 0 Then
+                If TmpSnapT = 0 Then
                     ControlloDirezione(P1Click.x, P1Click.y, P1Click.z, TmpPunto.x, TmpPunto.y, TmpPunto.z, 0)
                 End If
                 ' Both block tables start with one element and are handed to MemoryBlock;
@@ -169,7 +169,7 @@ Friend Class Cmd_mirror
                     ' deselected.
                     If SelezioneAttiva(CubeOfficeAppCore.SelezioneTypes.SelezioneTypeEnum.SelPTOPO_Only) Then
                         MessageBox.Show(MsgLoader.GetMsg(1806), MsgLoader.GetMsg(1807), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                        Dati.UnselectAll()
+                        PuntiTopo.UnselectAll()
                     End If
                     SetLblIstruz(MsgLoader.GetMsg(1157))
                     ' Back to step 1 with message 601 as the default input, so the command starts

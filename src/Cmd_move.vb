@@ -11,14 +11,14 @@ Friend Class Cmd_move
 	''' </summary>
 	Public Shared Sub SpostaCAD(ByVal StriCmd As String, ByVal entGrafiche As CubeEntDisPianta)
 		Dim TmpPunto, Scost As Types.co3d
-		Dim TmpDirez As Short
+		Dim TmpSnapT As Short
 		Dim EntQt, p, i As Integer
 		Dim Stato As Boolean
-        Dim Disegno_Renamed As CubeDocument
-		Dim Dati As CubePuntiTopo
+        Dim Documento As CubeDocument
+		Dim PuntiTopo As CubePuntiTopo
 		
-        Disegno_Renamed = var_global.getActiveDocument
-		Dati = Disegno_Renamed.GetPuntiTopo()
+        Documento = var_global.getActiveDocument
+		PuntiTopo = Documento.GetPuntiTopo()
 		
 		If CmdIS.VarCmdS = 1 Then 
 			SelezioneGenerale(StriCmd)
@@ -35,7 +35,7 @@ Friend Class Cmd_move
             SetLblIstruz(MsgLoader.GetMsg(1526))
             Dim Intero As Double
             Dim Stringa As String = ""
-            If EstraiCoordinate(StriCmd, TmpPunto, TmpDirez, Intero, Stringa) Then
+            If EstraiCoordinate(StriCmd, TmpPunto, TmpSnapT, Intero, Stringa) Then
                 P1Click = TmpPunto
                 CmdIS.VarCmdS = 4
             End If
@@ -48,8 +48,8 @@ Friend Class Cmd_move
                 Cursor.Current = Cursors.WaitCursor
                 ' If the destination can't be read, the step stays at 4 and waits for another
                 ' point.
-                If EstraiCoordinate(StriCmd, TmpPunto, TmpDirez, Intero, Stringa) Then
-                    If TmpDirez = 0 Then ControlloDirezione(P1Click.x, P1Click.y, P1Click.z, TmpPunto.x, TmpPunto.y, TmpPunto.z, 0)
+                If EstraiCoordinate(StriCmd, TmpPunto, TmpSnapT, Intero, Stringa) Then
+                    If TmpSnapT = 0 Then ControlloDirezione(P1Click.x, P1Click.y, P1Click.z, TmpPunto.x, TmpPunto.y, TmpPunto.z, 0)
                     ' The displacement is the destination minus the base point; for example, base
                     ' (10,5,0) to (13,1,2) gives (3,-4,2).
                     DeltaX = TmpPunto.x - P1Click.x
@@ -92,10 +92,10 @@ Friend Class Cmd_move
                             var_global.MemUndo.Seek(4, IO.SeekOrigin.Current)
                             i = 0
                             Stato = False
-                            For p = 1 To Dati.GetCount()
-                                With Dati.PointByIndex(p)
+                            For p = 1 To PuntiTopo.GetCount()
+                                With PuntiTopo.PointByIndex(p)
                                     If .Sel Then
-                                        MemorizzaDatiUndoPuntiTopo(i, Dati.PointByIndex(p), p)
+                                        MemorizzaDatiUndoPuntiTopo(i, PuntiTopo.PointByIndex(p), p)
                                         Scost.x = .Pos.x + DeltaX
                                         Scost.y = .Pos.y + DeltaY
                                         Scost.z = .Pos.z + DeltaZ
@@ -110,7 +110,7 @@ Friend Class Cmd_move
                             ElaboraTuttiContorni()
                             If Stato Then MessageBox.Show(MsgLoader.GetMsg(1801), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Else
-                            Dati.UnselectAll()
+                            PuntiTopo.UnselectAll()
                         End If
                     End If
                     ' Back to step 1 with message 601 as the default input.
