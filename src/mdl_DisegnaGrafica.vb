@@ -94,8 +94,8 @@ Public Module mdl_DisegnaGrafica
         Dim dimFont As SizeF
         Dim FontT As Font
 
-        Dim brennaurgbSolidBG As New SolidBrush(params.surface.BackColor)
-        Dim brennaurgbSolid As New SolidBrush(Color.FromArgb(64, Color.White))
+        Dim pennelloSolidBG As New SolidBrush(params.surface.BackColor)
+        Dim pennelloSolid As New SolidBrush(Color.FromArgb(64, Color.White))
         Dim path As New Drawing2D.GraphicsPath
         Dim pathSel As New Drawing2D.GraphicsPath
         ' Selected entities are redrawn with this wide dotted pen in the background colour, which
@@ -103,15 +103,15 @@ Public Module mdl_DisegnaGrafica
         Dim pennaSel As New Pen(params.surface.BackColor) With {.Width = 5, .DashStyle = Drawing2D.DashStyle.Dot}
         Dim pennaCentro As New Pen(Color.Gray) With {.Width = 1, .DashStyle = Drawing2D.DashStyle.Dot}
         Dim penna As New Pen(GlobalColorTable.ColorTable(6)) With {.Width = 1}
-        Dim brennaurgb As New SolidBrush(GlobalColorTable.ColorTable(6))
+        Dim pennello As New SolidBrush(GlobalColorTable.ColorTable(6))
         Dim pennaTesto As New Pen(GlobalColorTable.ColorTable(6))
 
 
         'DISEGNO LE AREE
-        If pointClouds.GetCount() > 0 Then GrafPianta.DisegnaPointClouds(params.BufferGraphic, brennaurgb, params.Fast)
+        If pointClouds.GetCount() > 0 Then GrafPianta.DisegnaPointClouds(params.BufferGraphic, pennello, params.Fast)
 
         'DISEGNO LE DEM
-        If dems.GetCount() > 0 Then GrafPianta.DisegnaDEM(params.BufferGraphic, brennaurgb, params.Fast)
+        If dems.GetCount() > 0 Then GrafPianta.DisegnaDEM(params.BufferGraphic, pennello, params.Fast)
 
 
         'DISEGNO LE MAPPE
@@ -142,8 +142,8 @@ Public Module mdl_DisegnaGrafica
                 Next
 
                 If enter Then
-                    brennaurgb.Color = mappaTerreno.Colore
-                    params.BufferGraphic.FillPolygon(brennaurgb, ptArray)
+                    pennello.Color = mappaTerreno.Colore
+                    params.BufferGraphic.FillPolygon(pennello, ptArray)
 
                 End If
             Next
@@ -268,7 +268,7 @@ Public Module mdl_DisegnaGrafica
                                 End If
 
                                 If pwSpessorePrec <> pwSpessore Or pwColorePrec <> pwColore Or pwTipoLinPrec <> pwTipoLin Then
-                                    params.rito.mCAD2DWindow.MakePenBrush(penna, brennaurgb, ent, NumLin, tipoLinIdx, pwSpessorePrec, pwColorePrec, pwTipoLinPrec)
+                                    params.rito.mCAD2DWindow.MakePenBrush(penna, pennello, ent, NumLin, tipoLinIdx, pwSpessorePrec, pwColorePrec, pwTipoLinPrec)
                                 End If
 
                                 ' Patterned line types are drawn by DisegnaLineeConMotivo from the
@@ -297,7 +297,7 @@ Public Module mdl_DisegnaGrafica
                                 If Not params.Fast Then params.ElemVista += 1
 
                                 If pwSpessorePrec <> pwSpessore Or pwColorePrec <> pwColore Or pwTipoLinPrec <> pwTipoLin Then
-                                    params.rito.mCAD2DWindow.MakePenBrush(penna, brennaurgb, ent, NumLin, tipoLinIdx, pwSpessorePrec, pwColorePrec, pwTipoLinPrec)
+                                    params.rito.mCAD2DWindow.MakePenBrush(penna, pennello, ent, NumLin, tipoLinIdx, pwSpessorePrec, pwColorePrec, pwTipoLinPrec)
                                 End If
 
                                 If tabLin.LineTypeByIndex(tipoLinIdx).MultiCaps Then
@@ -332,7 +332,7 @@ Public Module mdl_DisegnaGrafica
                                 If Not params.Fast Then params.ElemVista = params.ElemVista + 1
 
                                 If pwSpessorePrec <> pwSpessore Or pwColorePrec <> pwColore Or pwTipoLinPrec <> pwTipoLin Then
-                                    params.rito.mCAD2DWindow.MakePenBrush(penna, brennaurgb, ent, NumLin, tipoLinIdx, pwSpessorePrec, pwColorePrec, pwTipoLinPrec)
+                                    params.rito.mCAD2DWindow.MakePenBrush(penna, pennello, ent, NumLin, tipoLinIdx, pwSpessorePrec, pwColorePrec, pwTipoLinPrec)
                                 End If
 
                                 If tabLin.LineTypeByIndex(tipoLinIdx).MultiCaps Then
@@ -386,7 +386,7 @@ Public Module mdl_DisegnaGrafica
                                 If Not params.Fast Then params.ElemVista += 1
 
                                 If pwSpessorePrec <> pwSpessore Or pwColorePrec <> pwColore Or pwTipoLinPrec <> pwTipoLin Then
-                                    params.rito.mCAD2DWindow.MakePenBrush(penna, brennaurgb, ent, NumLin, tipoLinIdx, pwSpessorePrec, pwColorePrec, pwTipoLinPrec)
+                                    params.rito.mCAD2DWindow.MakePenBrush(penna, pennello, ent, NumLin, tipoLinIdx, pwSpessorePrec, pwColorePrec, pwTipoLinPrec)
                                 End If
 
                                 ' Points are always solid. The cache is updated so the next
@@ -394,7 +394,7 @@ Public Module mdl_DisegnaGrafica
                                 penna.DashStyle = Drawing2D.DashStyle.Solid
                                 pwTipoLinPrec = 0
 
-                                params.BufferGraphic.FillRectangle(brennaurgb, xT, yT, 2, 2)
+                                params.BufferGraphic.FillRectangle(pennello, xT, yT, 2, 2)
                                 If ent.Sel Then
                                     params.BufferGraphic.DrawLine(pennaSel, params.R2S.RealToScreenX(ent.VertexCoords(1).x), params.R2S.RealToScreenY(ent.VertexCoords(1).y), params.R2S.RealToScreenX(ent.VertexCoords(1).x) + 1, params.R2S.RealToScreenY(ent.VertexCoords(1).y) + 1)
                                     If params.rito.CmdIS.VarCmdP = "" Then GrafPianta.PuntiNotevoliEnt(i, params.BufferGraphic)
@@ -421,7 +421,7 @@ Public Module mdl_DisegnaGrafica
                                 If Not params.Fast Then params.ElemVista = params.ElemVista + 1
 
                                 If pwSpessorePrec <> pwSpessore Or pwColorePrec <> pwColore Or pwTipoLinPrec <> pwTipoLin Then
-                                    params.rito.mCAD2DWindow.MakePenBrush(penna, brennaurgb, ent, NumLin, tipoLinIdx, pwSpessorePrec, pwColorePrec, pwTipoLinPrec)
+                                    params.rito.mCAD2DWindow.MakePenBrush(penna, pennello, ent, NumLin, tipoLinIdx, pwSpessorePrec, pwColorePrec, pwTipoLinPrec)
                                 End If
 
                                 If tabLin.LineTypeByIndex(tipoLinIdx).MultiCaps Then
@@ -473,7 +473,7 @@ Public Module mdl_DisegnaGrafica
                             If Not params.Fast Then params.ElemVista = params.ElemVista + 1
 
                             If pwSpessorePrec <> pwSpessore Or pwColorePrec <> pwColore Or pwTipoLinPrec <> pwTipoLin Then
-                                params.rito.mCAD2DWindow.MakePenBrush(penna, brennaurgb, ent, NumLin, tipoLinIdx, pwSpessorePrec, pwColorePrec, pwTipoLinPrec)
+                                params.rito.mCAD2DWindow.MakePenBrush(penna, pennello, ent, NumLin, tipoLinIdx, pwSpessorePrec, pwColorePrec, pwTipoLinPrec)
                             End If
 
                             ' Here ent.TipoLin is read directly, not through the layer fallback,
@@ -520,7 +520,7 @@ Public Module mdl_DisegnaGrafica
                                 ' VertexCoords(0).y differs from the last filled entity's value,
                                 ' not through the normal cache.
                                 If pwColorePrecOld <> ent.VertexCoords(0).y Then
-                                    params.rito.mCAD2DWindow.MakePenBrush(penna, brennaurgb, ent, NumLin, tipoLinIdx, pwSpessorePrec, pwColorePrec, pwTipoLinPrec)
+                                    params.rito.mCAD2DWindow.MakePenBrush(penna, pennello, ent, NumLin, tipoLinIdx, pwSpessorePrec, pwColorePrec, pwTipoLinPrec)
                                 End If
 
                                 pwColorePrecOld = ent.VertexCoords(0).y
@@ -531,7 +531,7 @@ Public Module mdl_DisegnaGrafica
                                     puntiEnt(vc - 1).Y = params.R2S.RealToScreenY(ent.VertexCoords(vc).y)
                                 Next
                                 'Coloro la faccia del solido
-                                params.BufferGraphic.FillPolygon(brennaurgb, puntiEnt)
+                                params.BufferGraphic.FillPolygon(pennello, puntiEnt)
 
                                 'disegno il bordo del solido in selezione
                                 If ent.Sel Then
@@ -546,7 +546,7 @@ Public Module mdl_DisegnaGrafica
 
                             ElseIf ent.TipoLin = -1 Then
                                 If pwColorePrecOld <> ent.VertexCoords(0).y Then
-                                    params.rito.mCAD2DWindow.MakePenBrush(penna, brennaurgb, ent, NumLin, tipoLinIdx, pwSpessorePrec, pwColorePrec, pwTipoLinPrec)
+                                    params.rito.mCAD2DWindow.MakePenBrush(penna, pennello, ent, NumLin, tipoLinIdx, pwSpessorePrec, pwColorePrec, pwTipoLinPrec)
                                 End If
 
                                 pwColorePrecOld = ent.VertexCoords(0).y
@@ -570,7 +570,7 @@ Public Module mdl_DisegnaGrafica
                                 Dim surr() As Color = {GlobalColorTable.ColorTable(vc)}
                                 ' Radial gradient: the entity colour sits at the centre and the
                                 ' VertexCoords(0).z colour at the outline.
-                                PGB.CenterColor = brennaurgb.Color
+                                PGB.CenterColor = pennello.Color
                                 PGB.SurroundColors = surr
                                 params.BufferGraphic.FillPolygon(PGB, puntiEnt)
 
@@ -586,7 +586,7 @@ Public Module mdl_DisegnaGrafica
                                 End If
                             ElseIf ent.TipoLin = -2 Then
                                 If pwColorePrecOld <> ent.VertexCoords(0).y Then
-                                    params.rito.mCAD2DWindow.MakePenBrush(penna, brennaurgb, ent, NumLin, tipoLinIdx, pwSpessorePrec, pwColorePrec, pwTipoLinPrec)
+                                    params.rito.mCAD2DWindow.MakePenBrush(penna, pennello, ent, NumLin, tipoLinIdx, pwSpessorePrec, pwColorePrec, pwTipoLinPrec)
                                 End If
 
                                 pwColorePrecOld = ent.VertexCoords(0).y
@@ -610,7 +610,7 @@ Public Module mdl_DisegnaGrafica
                                 'Definisce poi un oggetto gradiente che ha un colore proporzionale alla 
                                 '		larghezza dell'oggetto che deve essere colorato.
 
-                                Dim LGB As New Drawing2D.LinearGradientBrush(params.rito.RettangoloPoli(puntiEnt), brennaurgb.Color, colore2, CSng(ent.VertexCoords(0).x), False)
+                                Dim LGB As New Drawing2D.LinearGradientBrush(params.rito.RettangoloPoli(puntiEnt), pennello.Color, colore2, CSng(ent.VertexCoords(0).x), False)
 
                                 params.BufferGraphic.FillPolygon(LGB, puntiEnt)
                                 LGB.Dispose()
@@ -661,7 +661,7 @@ Public Module mdl_DisegnaGrafica
                                 If Not params.Fast Then params.ElemVista += 1
 
                                 If pwSpessorePrec <> pwSpessore Or pwColorePrec <> pwColore Or pwTipoLinPrec <> pwTipoLin Then
-                                    params.rito.mCAD2DWindow.MakePenBrush(penna, brennaurgb, ent, NumLin, tipoLinIdx, pwSpessorePrec, pwColorePrec, pwTipoLinPrec)
+                                    params.rito.mCAD2DWindow.MakePenBrush(penna, pennello, ent, NumLin, tipoLinIdx, pwSpessorePrec, pwColorePrec, pwTipoLinPrec)
                                 End If
 
                                 If Not tabLin.LineTypeByIndex(tipoLinIdx).MultiCaps Then
@@ -703,7 +703,7 @@ Public Module mdl_DisegnaGrafica
                                     If Not params.Fast Then params.ElemVista = params.ElemVista + 1
 
                                     If pwSpessorePrec <> pwSpessore Or pwColorePrec <> pwColore Or pwTipoLinPrec <> pwTipoLin Then
-                                        params.rito.mCAD2DWindow.MakePenBrush(penna, brennaurgb, ent, NumLin, tipoLinIdx, pwSpessorePrec, pwColorePrec, pwTipoLinPrec)
+                                        params.rito.mCAD2DWindow.MakePenBrush(penna, pennello, ent, NumLin, tipoLinIdx, pwSpessorePrec, pwColorePrec, pwTipoLinPrec)
                                     End If
 
                                     If tabLin.LineTypeByIndex(tipoLinIdx).MultiCaps Then
@@ -715,8 +715,8 @@ Public Module mdl_DisegnaGrafica
                                     If params.rito.TriangleFill Then
                                         ' The fill reuses the outline colour at alpha 64, so faces
                                         ' below stay visible.
-                                        brennaurgbSolid.Color = Color.FromArgb(64, penna.Color)
-                                        params.BufferGraphic.FillPolygon(brennaurgbSolid, penetPunti)
+                                        pennelloSolid.Color = Color.FromArgb(64, penna.Color)
+                                        params.BufferGraphic.FillPolygon(pennelloSolid, penetPunti)
                                     End If
 
                                     If ent.Sel Then
@@ -745,7 +745,7 @@ Public Module mdl_DisegnaGrafica
                             Dim ent2 As TextEntity = CType(ent, Types.TextEntity)
 
                             If pwSpessorePrec <> pwSpessore Or pwColorePrec <> pwColore Or pwTipoLinPrec <> pwTipoLin Then
-                                params.rito.mCAD2DWindow.MakePenBrush(penna, brennaurgb, ent2, NumLin, tipoLinIdx, pwSpessorePrec, pwColorePrec, pwTipoLinPrec)
+                                params.rito.mCAD2DWindow.MakePenBrush(penna, pennello, ent2, NumLin, tipoLinIdx, pwSpessorePrec, pwColorePrec, pwTipoLinPrec)
                             End If
 
 
@@ -788,7 +788,7 @@ Public Module mdl_DisegnaGrafica
                                             puntiEnt(u - 1).Y = params.R2S.RealToScreenY(Loop1(u).y)
                                         Next
                                         puntiEnt(4) = puntiEnt(0)
-                                        params.BufferGraphic.FillPolygon(brennaurgbSolidBG, puntiEnt)
+                                        params.BufferGraphic.FillPolygon(pennelloSolidBG, puntiEnt)
                                     End If
 
                                     ' DrawString lays the text out below its origin, so the origin
@@ -797,7 +797,7 @@ Public Module mdl_DisegnaGrafica
                                     ' Y axis.
                                     params.BufferGraphic.TranslateTransform(params.R2S.RealToScreenX(CType(ent, Types.TextEntity).VertexCoords(1).x + (((TextSize / params.R2S.FattScreen) * 1.2) * Math.Sin(angolo))), params.R2S.RealToScreenY(CType(ent, Types.TextEntity).VertexCoords(1).y + (((TextSize / params.R2S.FattScreen) * 1.2) * Math.Cos(angolo))))
                                     params.BufferGraphic.RotateTransform(CSng(angolo * 180 / Math.PI))
-                                    params.BufferGraphic.DrawString(CType(ent, Types.TextEntity).Stri, FontT, brennaurgb, 0, 0)
+                                    params.BufferGraphic.DrawString(CType(ent, Types.TextEntity).Stri, FontT, pennello, 0, 0)
                                     ' The transform must be reset after every string. Otherwise
                                     ' the translation and rotation would add up and shift every
                                     ' later entity.
@@ -835,7 +835,7 @@ Public Module mdl_DisegnaGrafica
                                 If Not params.Fast Then params.ElemVista += 1
 
                                 If pwSpessorePrec <> pwSpessore Or pwColorePrec <> pwColore Or pwTipoLinPrec <> pwTipoLin Then
-                                    params.rito.mCAD2DWindow.MakePenBrush(penna, brennaurgb, ent, NumLin, tipoLinIdx, pwSpessorePrec, pwColorePrec, pwTipoLinPrec)
+                                    params.rito.mCAD2DWindow.MakePenBrush(penna, pennello, ent, NumLin, tipoLinIdx, pwSpessorePrec, pwColorePrec, pwTipoLinPrec)
                                 End If
 
                                 If Not tabLin.LineTypeByIndex(tipoLinIdx).MultiCaps Then
@@ -868,7 +868,7 @@ Public Module mdl_DisegnaGrafica
                                     ' before being turned into degrees for RotateTransform.
                                     ThpCAD.AzimutToDirez(angolo)
                                     params.BufferGraphic.RotateTransform(CSng(angolo * 180 / Math.PI))
-                                    params.BufferGraphic.DrawString(ent.Stri, FontT, brennaurgb, 0, 0)
+                                    params.BufferGraphic.DrawString(ent.Stri, FontT, pennello, 0, 0)
                                     params.BufferGraphic.ResetTransform()
                                     FontT.Dispose()
 
@@ -881,7 +881,7 @@ Public Module mdl_DisegnaGrafica
                                 ThpCAD.Azimut(equivx, equivy, angolo)
 
 
-                                brennaurgbSolid.Color = penna.Color
+                                pennelloSolid.Color = penna.Color
 
                                 ReDim puntiEnt(3)
 
@@ -899,7 +899,7 @@ Public Module mdl_DisegnaGrafica
                                 puntiEnt(2).Y = params.R2S.RealToScreenY(ent.VertexCoords(1).y + ent.VertexCoords(0).z * CharFact * 1.5 * Math.Cos(angolo) + ent.VertexCoords(0).z * CharFact * 1.5 * Math.Cos(angolo + Math.PI * 2 / 3))
 
                                 puntiEnt(3) = puntiEnt(0)
-                                params.BufferGraphic.FillPolygon(brennaurgbSolid, puntiEnt)
+                                params.BufferGraphic.FillPolygon(pennelloSolid, puntiEnt)
 
                                 ' The far end uses the reversed direction, wrapped back into
                                 ' 0..2π, with the 60° and 120° turns mirrored.
@@ -916,7 +916,7 @@ Public Module mdl_DisegnaGrafica
                                 puntiEnt(2).Y = params.R2S.RealToScreenY(ent.VertexCoords(2).y + ent.VertexCoords(0).z * CharFact * 1.5 * Math.Cos(angolo) + ent.VertexCoords(0).z * CharFact * 1.5 * Math.Cos(angolo - Math.PI / 3))
 
                                 puntiEnt(3) = puntiEnt(0)
-                                params.BufferGraphic.FillPolygon(brennaurgbSolid, puntiEnt)
+                                params.BufferGraphic.FillPolygon(pennelloSolid, puntiEnt)
 
                                 If ent.Sel Then
                                     If Not params.rito.OutOfScreen(xT, yT, rX, rY, True) Then params.BufferGraphic.DrawLine(pennaSel, xT, yT, rX, rY)
@@ -931,7 +931,7 @@ Public Module mdl_DisegnaGrafica
                             ' Line type is not part of this check, so the pen keeps whatever dash
                             ' pattern the previous entity left on it.
                             If pwSpessorePrec <> pwSpessore Or pwColorePrec <> pwColore Then
-                                params.rito.mCAD2DWindow.MakePenBrush(penna, brennaurgb, ent, NumLin, tipoLinIdx, pwSpessorePrec, pwColorePrec, pwTipoLinPrec)
+                                params.rito.mCAD2DWindow.MakePenBrush(penna, pennello, ent, NumLin, tipoLinIdx, pwSpessorePrec, pwColorePrec, pwTipoLinPrec)
                             End If
                             Dim visibile As Boolean = False
 
@@ -949,7 +949,7 @@ Public Module mdl_DisegnaGrafica
                             Next vc
 
                             If visibile Then
-                                params.rito.DisegnaTerminazioniQuotatura(ent, brennaurgb, penna, params.BufferGraphic)
+                                params.rito.DisegnaTerminazioniQuotatura(ent, pennello, penna, params.BufferGraphic)
 
                                 ' Text height is in VertexCoords(10).x and its anchor in 9. The
                                 ' angle is in 11.x, and 11.y = 1 asks for a background box. The
@@ -968,12 +968,12 @@ Public Module mdl_DisegnaGrafica
                                             puntiEnt(u - 1).Y = params.R2S.RealToScreenY(Loop1(u).y)
                                         Next
                                         puntiEnt(4) = puntiEnt(0)
-                                        params.BufferGraphic.FillPolygon(brennaurgbSolidBG, puntiEnt)
+                                        params.BufferGraphic.FillPolygon(pennelloSolidBG, puntiEnt)
                                     End If
 
                                     params.BufferGraphic.TranslateTransform(params.R2S.RealToScreenX(CType(ent, Types.DimEntity).VertexCoords(9).x), params.R2S.RealToScreenY(CType(ent, Types.DimEntity).VertexCoords(9).y))
                                     params.BufferGraphic.RotateTransform(CSng(CType(ent, Types.DimEntity).VertexCoords(11).x * 180 / Math.PI))
-                                    params.BufferGraphic.DrawString(params.rito.StringaQuotatura(ent), FontT, brennaurgb, 0, 0)
+                                    params.BufferGraphic.DrawString(params.rito.StringaQuotatura(ent), FontT, pennello, 0, 0)
                                     params.BufferGraphic.ResetTransform()
                                     FontT.Dispose()
                                 Else
@@ -1016,7 +1016,7 @@ Public Module mdl_DisegnaGrafica
                                 If Not params.Fast Then params.ElemVista += 1
 
                                 If pwSpessorePrec <> pwSpessore Or pwColorePrec <> pwColore Or pwTipoLinPrec <> pwTipoLin Then
-                                    params.rito.mCAD2DWindow.MakePenBrush(penna, brennaurgb, ent, NumLin, tipoLinIdx, pwSpessorePrec, pwColorePrec, pwTipoLinPrec)
+                                    params.rito.mCAD2DWindow.MakePenBrush(penna, pennello, ent, NumLin, tipoLinIdx, pwSpessorePrec, pwColorePrec, pwTipoLinPrec)
                                 End If
 
                                 If Not tabLin.LineTypeByIndex(tipoLinIdx).MultiCaps Then
@@ -1049,7 +1049,7 @@ Public Module mdl_DisegnaGrafica
                                     End If
                                     ThpCAD.AzimutToDirez(angolo)
                                     params.BufferGraphic.RotateTransform(CSng(angolo * 180 / Math.PI))
-                                    params.BufferGraphic.DrawString(ent.Stri, FontT, brennaurgb, 0, 0)
+                                    params.BufferGraphic.DrawString(ent.Stri, FontT, pennello, 0, 0)
                                     params.BufferGraphic.ResetTransform()
                                     FontT.Dispose()
 
@@ -1077,7 +1077,7 @@ Public Module mdl_DisegnaGrafica
                                 equivy = ent.VertexCoords(2).y - ent.VertexCoords(1).y
                                 ThpCAD.Azimut(equivx, equivy, angolo)
 
-                                brennaurgbSolid.Color = penna.Color
+                                pennelloSolid.Color = penna.Color
 
                                 ReDim puntiEnt(3)
 
@@ -1091,7 +1091,7 @@ Public Module mdl_DisegnaGrafica
                                 puntiEnt(2).Y = params.R2S.RealToScreenY(ent.VertexCoords(1).y + ent.VertexCoords(0).z * CharFact * 1.5 * Math.Cos(angolo) + ent.VertexCoords(0).z * CharFact * 1.5 * Math.Cos(angolo + Math.PI * 2 / 3))
 
                                 puntiEnt(3) = puntiEnt(0)
-                                params.BufferGraphic.FillPolygon(brennaurgbSolid, puntiEnt)
+                                params.BufferGraphic.FillPolygon(pennelloSolid, puntiEnt)
 
                                 ' The second arrow sits on the last vertex, pointing back along
                                 ' the last segment. The first arrow uses the first segment.
@@ -1112,7 +1112,7 @@ Public Module mdl_DisegnaGrafica
                                 puntiEnt(2).Y = params.R2S.RealToScreenY(ent.VertexCoords(ent.Num).y + ent.VertexCoords(0).z * CharFact * 1.5 * Math.Cos(angolo) + ent.VertexCoords(0).z * CharFact * 1.5 * Math.Cos(angolo - Math.PI / 3))
 
                                 puntiEnt(3) = puntiEnt(0)
-                                params.BufferGraphic.FillPolygon(brennaurgbSolid, puntiEnt)
+                                params.BufferGraphic.FillPolygon(pennelloSolid, puntiEnt)
                             Else
                             End If
 
@@ -1121,7 +1121,7 @@ Public Module mdl_DisegnaGrafica
                             ' As with dimensions, only thickness and colour are compared. The dash
                             ' is forced to solid just below, whatever the cached line type says.
                             If pwSpessorePrec <> pwSpessore Or pwColorePrec <> pwColore Then
-                                params.rito.mCAD2DWindow.MakePenBrush(penna, brennaurgb, ent, NumLin, tipoLinIdx, pwSpessorePrec, pwColorePrec, pwTipoLinPrec)
+                                params.rito.mCAD2DWindow.MakePenBrush(penna, pennello, ent, NumLin, tipoLinIdx, pwSpessorePrec, pwColorePrec, pwTipoLinPrec)
                             End If
                             Dim visibile As Boolean = False
                             penna.DashStyle = Drawing2D.DashStyle.Solid
@@ -1148,7 +1148,7 @@ Public Module mdl_DisegnaGrafica
                                     params.BufferGraphic.DrawLine(penna, params.R2S.RealToScreenX(ent.VertexCoords(2).x), params.R2S.RealToScreenY(ent.VertexCoords(2).y), params.R2S.RealToScreenX(ent.VertexCoords(4).x), params.R2S.RealToScreenY(ent.VertexCoords(4).y))
                                 ElseIf ent.TipoLin = 2 Then
                                     ' Type 2 fills the triangle formed by vertices 2, 3 and 4.
-                                    brennaurgbSolid.Color = penna.Color
+                                    pennelloSolid.Color = penna.Color
                                     ReDim puntiEnt(2)
                                     puntiEnt(0).X = params.R2S.RealToScreenX(ent.VertexCoords(2).x)
                                     puntiEnt(0).Y = params.R2S.RealToScreenY(ent.VertexCoords(2).y)
@@ -1156,7 +1156,7 @@ Public Module mdl_DisegnaGrafica
                                     puntiEnt(1).Y = params.R2S.RealToScreenY(ent.VertexCoords(3).y)
                                     puntiEnt(2).X = params.R2S.RealToScreenX(ent.VertexCoords(4).x)
                                     puntiEnt(2).Y = params.R2S.RealToScreenY(ent.VertexCoords(4).y)
-                                    params.BufferGraphic.FillPolygon(brennaurgbSolid, puntiEnt)
+                                    params.BufferGraphic.FillPolygon(pennelloSolid, puntiEnt)
                                 ElseIf ent.TipoLin = 3 Then
                                     ' Circle diameter is 1.5 × VertexCoords(0).y, drawn only when
                                     ' that value is over 3 px on screen.
@@ -1166,11 +1166,11 @@ Public Module mdl_DisegnaGrafica
                                 ElseIf ent.TipoLin = 4 Then
                                     If ent.VertexCoords(0).y * params.R2S.FattScreen > 3 And ent.VertexCoords(0).y * params.R2S.FattScreen < 100000 Then
                                         params.BufferGraphic.DrawEllipse(penna, params.R2S.RealToScreenX(ent.VertexCoords(2).x - ent.VertexCoords(0).y * 0.75), params.R2S.RealToScreenY(ent.VertexCoords(2).y + ent.VertexCoords(0).y * 0.75), ent.VertexCoords(0).y * 1.5 * params.R2S.FattScreen, ent.VertexCoords(0).y * 1.5 * params.R2S.FattScreen)
-                                        brennaurgbSolid.Color = penna.Color
+                                        pennelloSolid.Color = penna.Color
                                         ' Filling the 0–90° and 180–270° sectors shades two
                                         ' opposite quarters of the circle.
-                                        params.BufferGraphic.FillPie(brennaurgbSolid, params.R2S.RealToScreenX(ent.VertexCoords(2).x - ent.VertexCoords(0).y * 0.75), params.R2S.RealToScreenY(ent.VertexCoords(2).y + ent.VertexCoords(0).y * 0.75), CSng(ent.VertexCoords(0).y * 1.5 * params.R2S.FattScreen), CSng(ent.VertexCoords(0).y * 1.5 * params.R2S.FattScreen), 0.0F, 90.0F)
-                                        params.BufferGraphic.FillPie(brennaurgbSolid, params.R2S.RealToScreenX(ent.VertexCoords(2).x - ent.VertexCoords(0).y * 0.75), params.R2S.RealToScreenY(ent.VertexCoords(2).y + ent.VertexCoords(0).y * 0.75), CSng(ent.VertexCoords(0).y * 1.5 * params.R2S.FattScreen), CSng(ent.VertexCoords(0).y * 1.5 * params.R2S.FattScreen), 180.0F, 90.0F)
+                                        params.BufferGraphic.FillPie(pennelloSolid, params.R2S.RealToScreenX(ent.VertexCoords(2).x - ent.VertexCoords(0).y * 0.75), params.R2S.RealToScreenY(ent.VertexCoords(2).y + ent.VertexCoords(0).y * 0.75), CSng(ent.VertexCoords(0).y * 1.5 * params.R2S.FattScreen), CSng(ent.VertexCoords(0).y * 1.5 * params.R2S.FattScreen), 0.0F, 90.0F)
+                                        params.BufferGraphic.FillPie(pennelloSolid, params.R2S.RealToScreenX(ent.VertexCoords(2).x - ent.VertexCoords(0).y * 0.75), params.R2S.RealToScreenY(ent.VertexCoords(2).y + ent.VertexCoords(0).y * 0.75), CSng(ent.VertexCoords(0).y * 1.5 * params.R2S.FattScreen), CSng(ent.VertexCoords(0).y * 1.5 * params.R2S.FattScreen), 180.0F, 90.0F)
                                     End If
                                 End If
 
@@ -1178,7 +1178,7 @@ Public Module mdl_DisegnaGrafica
                                 If TextSize > 0.8 And TextSize < 3000 Then
                                     FontT = New Font(ent.StriNomi, TextSize, FontStyle.Regular)
                                     ' Symbol text is drawn at vertex 7 without rotation.
-                                    params.BufferGraphic.DrawString(ent.Stri, FontT, brennaurgb, params.R2S.RealToScreenX(ent.VertexCoords(7).x), params.R2S.RealToScreenY(ent.VertexCoords(7).y))
+                                    params.BufferGraphic.DrawString(ent.Stri, FontT, pennello, params.R2S.RealToScreenX(ent.VertexCoords(7).x), params.R2S.RealToScreenY(ent.VertexCoords(7).y))
                                     FontT.Dispose()
                                 End If
 
@@ -1216,7 +1216,7 @@ Public Module mdl_DisegnaGrafica
                                 If Not params.Fast Then params.ElemVista += 1
 
                                 If pwSpessorePrec <> pwSpessore Or pwColorePrec <> pwColore Or pwTipoLinPrec <> pwTipoLin Then
-                                    params.rito.mCAD2DWindow.MakePenBrush(penna, brennaurgb, ent, NumLin, tipoLinIdx, pwSpessorePrec, pwColorePrec, pwTipoLinPrec)
+                                    params.rito.mCAD2DWindow.MakePenBrush(penna, pennello, ent, NumLin, tipoLinIdx, pwSpessorePrec, pwColorePrec, pwTipoLinPrec)
                                 End If
 
                                 If Not tabLin.LineTypeByIndex(tipoLinIdx).MultiCaps Then
@@ -1240,7 +1240,7 @@ Public Module mdl_DisegnaGrafica
                                     params.BufferGraphic.TranslateTransform(params.R2S.RealToScreenX(ent.VertexCoords(1).x + ent.VertexCoords(0).x), params.R2S.RealToScreenY(ent.VertexCoords(1).y + ent.VertexCoords(0).y))
                                     ThpCAD.AzimutToDirez(angolo)
                                     params.BufferGraphic.RotateTransform(CSng(angolo * 180 / Math.PI))
-                                    params.BufferGraphic.DrawString(ent.Stri, FontT, brennaurgb, 0, 0)
+                                    params.BufferGraphic.DrawString(ent.Stri, FontT, pennello, 0, 0)
 
                                     params.BufferGraphic.ResetTransform()
 
@@ -1279,7 +1279,7 @@ Public Module mdl_DisegnaGrafica
                                 equivy2 = ent.VertexCoords(2).y - ent.VertexCoords(1).y
                                 ThpCAD.Azimut(equivx2, equivy2, angolo)
 
-                                brennaurgbSolid.Color = penna.Color
+                                pennelloSolid.Color = penna.Color
 
                                 ReDim puntiEnt(3)
 
@@ -1296,7 +1296,7 @@ Public Module mdl_DisegnaGrafica
                                 puntiEnt(2).Y = params.R2S.RealToScreenY(ent.VertexCoords(1).y + ent.VertexCoords(0).z * CharFact * 0.75 * Math.Cos(angolo + (Math.PI / 2)))
 
                                 puntiEnt(3) = puntiEnt(0)
-                                params.BufferGraphic.FillPolygon(brennaurgbSolid, puntiEnt)
+                                params.BufferGraphic.FillPolygon(pennelloSolid, puntiEnt)
 
                             End If
                     End Select
@@ -1321,14 +1321,14 @@ Public Module mdl_DisegnaGrafica
             '*****FINE CICLO SULLE ENTITA'*****
         Next
 
-        brennaurgbSolidBG.Dispose()
-        brennaurgbSolid.Dispose()
+        pennelloSolidBG.Dispose()
+        pennelloSolid.Dispose()
         path.Dispose()
         pathSel.Dispose()
         pennaSel.Dispose()
         pennaCentro.Dispose()
         penna.Dispose()
-        brennaurgb.Dispose()
+        pennello.Dispose()
         pennaTesto.Dispose()
     End Sub
 
