@@ -12,7 +12,7 @@ Friend Class Cmd_line
         Dim UID As Integer
         Dim P2Pini As CubeDoc.Types.co3d
         Dim flag, flagN As Short
-        Dim RQ, AngL As Double
+        Dim RQ As Double
         Dim ntesto As String
 
         'Richiesta del primo punto

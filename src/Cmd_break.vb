@@ -11,13 +11,12 @@ Friend Class Cmd_break
     ''' </summary>
     Shared Sub SpezzaCAD(StriCmd As String, entGrafiche As CubeDoc.CubeEntDisPianta)
         Dim P0right As CubeDoc.Types.co3d
-        Dim snumcoord, lato As Short
-        Dim ea, oldea, ea2, k As Integer
+        Dim snumcoord As Short
+        Dim ea, oldea As Integer
         Dim dx, dy As Double
-        Dim cc As CubeDoc.Types.co2d
         Dim GLDis As CubeDoc.Types.Disegno
 
-        Dim cor, oldla, la As Double
+        Dim cor As Double
         Dim cont, c As Integer
         Dim dist1, dist2, coefa As Double
 

@@ -8,7 +8,7 @@ Friend Class Cmd_circle2p
     ''' Step 1 takes the first point and step 2 the second; the circle is drawn only in step 2.
     ''' </summary>
     Shared Sub DisegnaCerchio2P(StriCmd As String, ByVal entGrafiche As CubeDoc.CubeEntDisPianta)
-        Dim c, CountDraw, dimSelCAD As Integer
+        Dim CountDraw As Integer
         Dim P0right As CubeDoc.Types.co3d
         Dim laItem0 As Double
         Dim CentroCerchio As CubeDoc.Types.co2d

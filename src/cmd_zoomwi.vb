@@ -10,7 +10,7 @@ Friend Class Cmd_zoomwi
     ''' unchanged, so the user can retry.
     ''' </summary>
     Public Shared Sub ZoomFinestra(ByVal StriCmd As String)
-        Dim pt As co3d, tipo As Int16, dist As Double, Dato As String
+        Dim pt As co3d, tipo As Int16
         If CmdIS.VarCmdS = 1 Then
             If EstraiCoordinate(StriCmd, pt, tipo, 0, "") = True Then
                 ' Z is stored but not used for framing.
