@@ -32,14 +32,14 @@ Friend Class Cmd_autobound
     ''' Returns True when the (entity, side) pair is not among the first ContaContorno entries,
     ''' meaning the side is still free to use.
     ''' </summary>
-    Private Shared Function ElementoFatto(IndAttuale_1 As Integer, IndAttuale_2 As Integer, ContaContorno As Integer) As Boolean
+    Private Shared Function ElementoLibero(IndAttuale_1 As Integer, IndAttuale_2 As Integer, ContaContorno As Integer) As Boolean
         For x As Integer = ContaContorno To 1 Step -1
             If ListaContorno(x - 1).ind_1 = IndAttuale_1 And ListaContorno(x - 1).ind_2 = IndAttuale_2 Then
-                ElementoFatto = False
+                ElementoLibero = False
                 Exit Function
             End If
         Next
-        ElementoFatto = True
+        ElementoLibero = True
     End Function
     ''' <summary>
     ''' Writes two undo records holding the layer count and the contour count as they were before
@@ -444,7 +444,7 @@ Friend Class Cmd_autobound
                         Select Case DatoPolimeno.Tipo
                             Case 1  'segmento
 
-                                If ElementoFatto(n, 0, ContaLati) Then
+                                If ElementoLibero(n, 0, ContaLati) Then
                                     IsSavedNearPoint = False
                                     Xpartenza = DatoPolimeno.VertexCoords(1).x
                                     Ypartenza = DatoPolimeno.VertexCoords(1).y
@@ -515,7 +515,7 @@ Friend Class Cmd_autobound
 
                                     If I_vertex > 1 Then
 
-                                        If ElementoFatto(n, I_vertex, ContaLati) Then
+                                        If ElementoLibero(n, I_vertex, ContaLati) Then
                                             IsSavedNearPoint = False
                                             If Xpartenza = xold And Ypartenza = yold Then
                                                 ContaVicini += 1
