@@ -262,14 +262,14 @@ Friend Class Cmd_autobound
         Dim thetapartenzasav, ThetaArrivoSav, XMMsav, YMMsav, ZMMsav As Double
         Dim ContaVicini As Integer
 
-        Dim conta_punti As Integer = entGrafiche.GetCount
+        Dim conta_entita As Integer = entGrafiche.GetCount
 
         Dim conteggio_intersezioni As Integer = 0
         Dim distanza_intersezione As Double
         Dim i_entità_valida As Integer = 0
         Dim i_vertice_valido As Integer = 0
         'PASSO 1 TROVO ENTITA'
-        For I_ent = 1 To conta_punti
+        For I_ent = 1 To conta_entita
             DatoPolimeno = entGrafiche.EntDisPiantaByIndex(I_ent)
             If myLayers.LayerByIndex(DatoPolimeno.Layer).Visibile And DatoPolimeno.Tipo > 0 Then
                 Try
@@ -437,7 +437,7 @@ Friend Class Cmd_autobound
         Do
             raystart = 0
             ContaVicini = 0
-            For n As Integer = 1 To conta_punti
+            For n As Integer = 1 To conta_entita
                 DatoPolimeno = entGrafiche.EntDisPiantaByIndex(n)
                 If myLayers.LayerByIndex(DatoPolimeno.Layer).Visibile And DatoPolimeno.Tipo > 0 Then
                     Try
@@ -621,7 +621,7 @@ Friend Class Cmd_autobound
         Dim PropManual As Boolean
         ProprietaContorni(MsgLoaderImp.GetMsg(601), PropManual)
         If PropManual Then
-            For n As Integer = 1 To conta_punti
+            For n As Integer = 1 To conta_entita
                 DatoPolimeno = entGrafiche.EntDisPiantaByIndex(n)
                 If myLayers.LayerByIndex(DatoPolimeno.Layer).Visibile Then
                     If DatoPolimeno.Tipo = 8 Or DatoPolimeno.Tipo = 1 Then   'polimeno or segmento 
