@@ -13,10 +13,10 @@ Friend Class Cmd_trim
     ''' </summary>
     Public Shared Sub TagliaCAD(ByVal StriCmd As String, ByVal entGrafiche As CubeDoc.CubeEntDisPianta)
         Dim PuntoSelez As CubeDoc.Types.co3d
-        Dim InteseczioneJo(4) As CubeDoc.Types.co2d
+        Dim VerticesInter(4) As CubeDoc.Types.co2d
         Dim AppPunto As CubeDoc.Types.co2d
 
-        Dim Citta As Short
+        Dim SnapT As Short
         Dim Ent As Integer
         Dim VertInt As Integer
         Dim Coord0 As Double
@@ -26,7 +26,7 @@ Friend Class Cmd_trim
 
 
         If CmdIS.VarCmdS = 1 Then
-            If SelezionaSingolaEntCAD(entGrafiche, StriCmd, Citta, Ent, VertInt, PuntoSelez) = True Then
+            If SelezionaSingolaEntCAD(entGrafiche, StriCmd, SnapT, Ent, VertInt, PuntoSelez) = True Then
                 P1Click = PuntoSelez
 
                 If Ent > 0 Then
@@ -66,7 +66,7 @@ Friend Class Cmd_trim
 
                 Exit Sub
             Else
-                If SelezionaSingolaEntCAD(entGrafiche, StriCmd, Citta, Ent, VertInt, PuntoSelez) = True AndAlso Ent > 0 Then
+                If SelezionaSingolaEntCAD(entGrafiche, StriCmd, SnapT, Ent, VertInt, PuntoSelez) = True AndAlso Ent > 0 Then
                     ' Picking the cutting entity again is ignored and step 2 keeps waiting.
                     If Ent <> LocalVarInteger(0) Then
 
@@ -102,30 +102,30 @@ Friend Class Cmd_trim
 
                             If (otherEntity.EntityType = CubeDoc.Types.EntityTypeEnum.Linea Or otherEntity.EntityType = CubeDoc.Types.EntityTypeEnum.TextMultiline) Then
 
-                                InteseczioneJo(0).x = otherEntity.get_VertexCoords(1).x
-                                InteseczioneJo(0).y = otherEntity.get_VertexCoords(1).y
-                                InteseczioneJo(1).x = otherEntity.get_VertexCoords(2).x
-                                InteseczioneJo(1).y = otherEntity.get_VertexCoords(2).y
-                                InteseczioneJo(2).x = ThisEntity.get_VertexCoords(1).x
-                                InteseczioneJo(2).y = ThisEntity.get_VertexCoords(1).y
-                                InteseczioneJo(3).x = ThisEntity.get_VertexCoords(2).x
-                                InteseczioneJo(3).y = ThisEntity.get_VertexCoords(2).y
+                                VerticesInter(0).x = otherEntity.get_VertexCoords(1).x
+                                VerticesInter(0).y = otherEntity.get_VertexCoords(1).y
+                                VerticesInter(1).x = otherEntity.get_VertexCoords(2).x
+                                VerticesInter(1).y = otherEntity.get_VertexCoords(2).y
+                                VerticesInter(2).x = ThisEntity.get_VertexCoords(1).x
+                                VerticesInter(2).y = ThisEntity.get_VertexCoords(1).y
+                                VerticesInter(3).x = ThisEntity.get_VertexCoords(2).x
+                                VerticesInter(3).y = ThisEntity.get_VertexCoords(2).y
 
-                                If ThpCAD.real_intersection(InteseczioneJo(0).x, InteseczioneJo(0).y, InteseczioneJo(1).x, InteseczioneJo(1).y, InteseczioneJo(2).x, InteseczioneJo(2).y, InteseczioneJo(3).x, InteseczioneJo(3).y, InteseczioneJo(4).x, InteseczioneJo(4).y) Then
+                                If ThpCAD.real_intersection(VerticesInter(0).x, VerticesInter(0).y, VerticesInter(1).x, VerticesInter(1).y, VerticesInter(2).x, VerticesInter(2).y, VerticesInter(3).x, VerticesInter(3).y, VerticesInter(4).x, VerticesInter(4).y) Then
                                     ' A crossing on either endpoint of the trimmed line leaves it
                                     ' unchanged.
-                                    If (Not ((ThpCAD.PuntiCoincidenti(InteseczioneJo(2).x, InteseczioneJo(2).y, InteseczioneJo(4).x, InteseczioneJo(4).y))) And Not ((ThpCAD.PuntiCoincidenti(InteseczioneJo(3).x, InteseczioneJo(3).y, InteseczioneJo(4).x, InteseczioneJo(4).y)))) Then
+                                    If (Not ((ThpCAD.PuntiCoincidenti(VerticesInter(2).x, VerticesInter(2).y, VerticesInter(4).x, VerticesInter(4).y))) And Not ((ThpCAD.PuntiCoincidenti(VerticesInter(3).x, VerticesInter(3).y, VerticesInter(4).x, VerticesInter(4).y)))) Then
 
                                         ' The segment from vertex 1 to the pick point is tested
                                         ' against the cutter. No crossing means the pick lies on
                                         ' vertex 1's side, so vertex 1 moves to the crossing and
                                         ' the picked part is cut away. Otherwise vertex 2 moves.
-                                        If (ThpCAD.real_intersection(InteseczioneJo(0).x, InteseczioneJo(0).y, InteseczioneJo(1).x, InteseczioneJo(1).y, InteseczioneJo(2).x, InteseczioneJo(2).y, PuntoSelez.x, PuntoSelez.y, appEuc1, appEuc2) = False) Then
-                                            ThisEntity.SetVertexX(1, InteseczioneJo(4).x)
-                                            ThisEntity.SetVertexY(1, InteseczioneJo(4).y)
+                                        If (ThpCAD.real_intersection(VerticesInter(0).x, VerticesInter(0).y, VerticesInter(1).x, VerticesInter(1).y, VerticesInter(2).x, VerticesInter(2).y, PuntoSelez.x, PuntoSelez.y, appEuc1, appEuc2) = False) Then
+                                            ThisEntity.SetVertexX(1, VerticesInter(4).x)
+                                            ThisEntity.SetVertexY(1, VerticesInter(4).y)
                                         Else
-                                            ThisEntity.SetVertexX(2, InteseczioneJo(4).x)
-                                            ThisEntity.SetVertexY(2, InteseczioneJo(4).y)
+                                            ThisEntity.SetVertexX(2, VerticesInter(4).x)
+                                            ThisEntity.SetVertexY(2, VerticesInter(4).y)
                                         End If
                                     End If
                                 Else
@@ -137,25 +137,25 @@ Friend Class Cmd_trim
                             ' later crossings are ignored.
                             If (otherEntity.EntityType = CubeDoc.Types.EntityTypeEnum.PolylineNonRegistrata Or otherEntity.EntityType = CubeDoc.Types.EntityTypeEnum.Sviluppo Or otherEntity.EntityType = CubeDoc.Types.EntityTypeEnum.TrattoVario Or otherEntity.EntityType = CubeDoc.Types.EntityTypeEnum.Polilinea) Then
 
-                                InteseczioneJo(2).x = ThisEntity.get_VertexCoords(1).x
-                                InteseczioneJo(2).y = ThisEntity.get_VertexCoords(1).y
-                                InteseczioneJo(3).x = ThisEntity.get_VertexCoords(2).x
-                                InteseczioneJo(3).y = ThisEntity.get_VertexCoords(2).y
+                                VerticesInter(2).x = ThisEntity.get_VertexCoords(1).x
+                                VerticesInter(2).y = ThisEntity.get_VertexCoords(1).y
+                                VerticesInter(3).x = ThisEntity.get_VertexCoords(2).x
+                                VerticesInter(3).y = ThisEntity.get_VertexCoords(2).y
 
                                 For i = 1 To otherEntity.Num - 1
-                                    If ThpCAD.real_intersection(otherEntity.get_VertexCoords(i).x, otherEntity.get_VertexCoords(i).y, otherEntity.get_VertexCoords(i + 1).x, otherEntity.get_VertexCoords(i + 1).y, InteseczioneJo(2).x, InteseczioneJo(2).y, InteseczioneJo(3).x, InteseczioneJo(3).y, InteseczioneJo(4).x, InteseczioneJo(4).y) Then
-                                        If Not ((ThpCAD.PuntiCoincidenti(InteseczioneJo(2).x, InteseczioneJo(2).y, InteseczioneJo(4).x, InteseczioneJo(4).y))) And Not ((ThpCAD.PuntiCoincidenti(InteseczioneJo(3).x, InteseczioneJo(3).y, InteseczioneJo(4).x, InteseczioneJo(4).y))) Then
-                                            InteseczioneJo(0).x = otherEntity.get_VertexCoords(i).x
-                                            InteseczioneJo(0).y = otherEntity.get_VertexCoords(i).y
-                                            InteseczioneJo(1).x = otherEntity.get_VertexCoords(i + 1).x
-                                            InteseczioneJo(1).y = otherEntity.get_VertexCoords(i + 1).y
+                                    If ThpCAD.real_intersection(otherEntity.get_VertexCoords(i).x, otherEntity.get_VertexCoords(i).y, otherEntity.get_VertexCoords(i + 1).x, otherEntity.get_VertexCoords(i + 1).y, VerticesInter(2).x, VerticesInter(2).y, VerticesInter(3).x, VerticesInter(3).y, VerticesInter(4).x, VerticesInter(4).y) Then
+                                        If Not ((ThpCAD.PuntiCoincidenti(VerticesInter(2).x, VerticesInter(2).y, VerticesInter(4).x, VerticesInter(4).y))) And Not ((ThpCAD.PuntiCoincidenti(VerticesInter(3).x, VerticesInter(3).y, VerticesInter(4).x, VerticesInter(4).y))) Then
+                                            VerticesInter(0).x = otherEntity.get_VertexCoords(i).x
+                                            VerticesInter(0).y = otherEntity.get_VertexCoords(i).y
+                                            VerticesInter(1).x = otherEntity.get_VertexCoords(i + 1).x
+                                            VerticesInter(1).y = otherEntity.get_VertexCoords(i + 1).y
 
-                                            If Not (ThpCAD.real_intersection(InteseczioneJo(0).x, InteseczioneJo(0).y, InteseczioneJo(1).x, InteseczioneJo(1).y, InteseczioneJo(2).x, InteseczioneJo(2).y, PuntoSelez.x, PuntoSelez.y, appEuc1, appEuc2)) Then
-                                                ThisEntity.SetVertexX(1, InteseczioneJo(4).x)
-                                                ThisEntity.SetVertexY(1, InteseczioneJo(4).y)
+                                            If Not (ThpCAD.real_intersection(VerticesInter(0).x, VerticesInter(0).y, VerticesInter(1).x, VerticesInter(1).y, VerticesInter(2).x, VerticesInter(2).y, PuntoSelez.x, PuntoSelez.y, appEuc1, appEuc2)) Then
+                                                ThisEntity.SetVertexX(1, VerticesInter(4).x)
+                                                ThisEntity.SetVertexY(1, VerticesInter(4).y)
                                             Else
-                                                ThisEntity.SetVertexX(2, InteseczioneJo(4).x)
-                                                ThisEntity.SetVertexY(2, InteseczioneJo(4).y)
+                                                ThisEntity.SetVertexX(2, VerticesInter(4).x)
+                                                ThisEntity.SetVertexY(2, VerticesInter(4).y)
                                             End If
                                             Exit For
 
@@ -169,52 +169,52 @@ Friend Class Cmd_trim
                             ' x of vertex 2. Only these two values reach intersection_line_circle.
                             If (otherEntity.EntityType = CubeDoc.Types.EntityTypeEnum.Cerchio Or otherEntity.EntityType = CubeDoc.Types.EntityTypeEnum.Arco) Then
 
-                                InteseczioneJo(0).x = ThisEntity.get_VertexCoords(1).x
-                                InteseczioneJo(0).y = ThisEntity.get_VertexCoords(1).y
-                                InteseczioneJo(1).x = ThisEntity.get_VertexCoords(2).x
-                                InteseczioneJo(1).y = ThisEntity.get_VertexCoords(2).y
-                                InteseczioneJo(2).x = otherEntity.get_VertexCoords(1).x
-                                InteseczioneJo(2).y = otherEntity.get_VertexCoords(1).y
+                                VerticesInter(0).x = ThisEntity.get_VertexCoords(1).x
+                                VerticesInter(0).y = ThisEntity.get_VertexCoords(1).y
+                                VerticesInter(1).x = ThisEntity.get_VertexCoords(2).x
+                                VerticesInter(1).y = ThisEntity.get_VertexCoords(2).y
+                                VerticesInter(2).x = otherEntity.get_VertexCoords(1).x
+                                VerticesInter(2).y = otherEntity.get_VertexCoords(1).y
                                 Coord0 = otherEntity.get_VertexCoords(2).x
 
-                                If (fCAD.intersection_line_circle(InteseczioneJo(0).x, InteseczioneJo(0).y, InteseczioneJo(1).x, InteseczioneJo(1).y, InteseczioneJo(2).x, InteseczioneJo(2).y, (Coord0), InteseczioneJo(3).x, InteseczioneJo(3).y, InteseczioneJo(4).x, InteseczioneJo(4).y)) Then
+                                If (fCAD.intersection_line_circle(VerticesInter(0).x, VerticesInter(0).y, VerticesInter(1).x, VerticesInter(1).y, VerticesInter(2).x, VerticesInter(2).y, (Coord0), VerticesInter(3).x, VerticesInter(3).y, VerticesInter(4).x, VerticesInter(4).y)) Then
                                     ' Of the two crossings, the one nearer the pick point is used.
-                                    appEuc1 = Math.Sqrt(Math.Pow(InteseczioneJo(3).x - PuntoSelez.x, 2) + Math.Pow(InteseczioneJo(3).y - PuntoSelez.y, 2))
-                                    appEuc2 = Math.Sqrt(Math.Pow(InteseczioneJo(4).x - PuntoSelez.x, 2) + Math.Pow(InteseczioneJo(4).y - PuntoSelez.y, 2))
+                                    appEuc1 = Math.Sqrt(Math.Pow(VerticesInter(3).x - PuntoSelez.x, 2) + Math.Pow(VerticesInter(3).y - PuntoSelez.y, 2))
+                                    appEuc2 = Math.Sqrt(Math.Pow(VerticesInter(4).x - PuntoSelez.x, 2) + Math.Pow(VerticesInter(4).y - PuntoSelez.y, 2))
 
                                     If (appEuc1 <= appEuc2) Then
-                                        AppPunto.x = InteseczioneJo(3).x
-                                        AppPunto.y = InteseczioneJo(3).y
+                                        AppPunto.x = VerticesInter(3).x
+                                        AppPunto.y = VerticesInter(3).y
                                     Else
-                                        AppPunto.x = InteseczioneJo(4).x
-                                        AppPunto.y = InteseczioneJo(4).y
+                                        AppPunto.x = VerticesInter(4).x
+                                        AppPunto.y = VerticesInter(4).y
                                     End If
 
                                     'controllo se punto inteseczione appartiene al primo
-                                    appEuc1 = Math.Sqrt(Math.Pow(InteseczioneJo(0).x - AppPunto.x, 2) + Math.Pow(InteseczioneJo(0).y - AppPunto.y, 2))
+                                    appEuc1 = Math.Sqrt(Math.Pow(VerticesInter(0).x - AppPunto.x, 2) + Math.Pow(VerticesInter(0).y - AppPunto.y, 2))
                                     ' Both distances are taken before the sort below, so they
                                     ' refer to the line's original vertex 1 and vertex 2.
-                                    appEuc2 = Math.Sqrt(Math.Pow(InteseczioneJo(1).x - AppPunto.x, 2) + Math.Pow(InteseczioneJo(1).y - AppPunto.y, 2))
+                                    appEuc2 = Math.Sqrt(Math.Pow(VerticesInter(1).x - AppPunto.x, 2) + Math.Pow(VerticesInter(1).y - AppPunto.y, 2))
 
                                     ' The endpoints are sorted into a min and max per axis. Slot 2
                                     ' serves as the swap temporary because the centre is no longer
                                     ' needed.
-                                    If InteseczioneJo(0).x > InteseczioneJo(1).x Then
-                                        InteseczioneJo(2).x = InteseczioneJo(0).x
-                                        InteseczioneJo(0).x = InteseczioneJo(1).x
-                                        InteseczioneJo(1).x = InteseczioneJo(2).x
+                                    If VerticesInter(0).x > VerticesInter(1).x Then
+                                        VerticesInter(2).x = VerticesInter(0).x
+                                        VerticesInter(0).x = VerticesInter(1).x
+                                        VerticesInter(1).x = VerticesInter(2).x
                                     End If
 
-                                    If InteseczioneJo(0).y > InteseczioneJo(1).y Then
-                                        InteseczioneJo(2).y = InteseczioneJo(0).y
-                                        InteseczioneJo(0).y = InteseczioneJo(1).y
-                                        InteseczioneJo(1).y = InteseczioneJo(2).y
+                                    If VerticesInter(0).y > VerticesInter(1).y Then
+                                        VerticesInter(2).y = VerticesInter(0).y
+                                        VerticesInter(0).y = VerticesInter(1).y
+                                        VerticesInter(1).y = VerticesInter(2).y
                                     End If
 
                                     ' The crossing must lie within the line's bounding box widened
                                     ' by Teta, or the line is left as is. Otherwise the endpoint
                                     ' nearer the crossing moves to it, whichever side was picked.
-                                    If AppPunto.x < InteseczioneJo(0).x - Teta Or AppPunto.x > (InteseczioneJo(1).x) + Teta Or AppPunto.y < (InteseczioneJo(0).y) - Teta Or AppPunto.y > (InteseczioneJo(1).y) + Teta Then
+                                    If AppPunto.x < VerticesInter(0).x - Teta Or AppPunto.x > (VerticesInter(1).x) + Teta Or AppPunto.y < (VerticesInter(0).y) - Teta Or AppPunto.y > (VerticesInter(1).y) + Teta Then
                                         Exit Sub
                                     ElseIf appEuc1 <= appEuc2 Then
                                         ThisEntity.SetVertexX(1, AppPunto.x)
@@ -234,29 +234,29 @@ Friend Class Cmd_trim
                             ' polyline cutter uses the segment from the vertex picked in step 1 to
                             ' the next vertex.
                             If (otherEntity.EntityType = CubeDoc.Types.EntityTypeEnum.Linea Or otherEntity.EntityType = CubeDoc.Types.EntityTypeEnum.TextMultiline) Then
-                                InteseczioneJo(0).x = otherEntity.get_VertexCoords(1).x
-                                InteseczioneJo(0).y = otherEntity.get_VertexCoords(1).y
-                                InteseczioneJo(1).x = otherEntity.get_VertexCoords(2).x
-                                InteseczioneJo(1).y = otherEntity.get_VertexCoords(2).y
+                                VerticesInter(0).x = otherEntity.get_VertexCoords(1).x
+                                VerticesInter(0).y = otherEntity.get_VertexCoords(1).y
+                                VerticesInter(1).x = otherEntity.get_VertexCoords(2).x
+                                VerticesInter(1).y = otherEntity.get_VertexCoords(2).y
                             Else
-                                InteseczioneJo(0).x = otherEntity.get_VertexCoords(LocalVarInteger(1)).x
-                                InteseczioneJo(0).y = otherEntity.get_VertexCoords(LocalVarInteger(1)).y
-                                InteseczioneJo(1).x = otherEntity.get_VertexCoords(LocalVarInteger(1) + 1).x
-                                InteseczioneJo(1).y = otherEntity.get_VertexCoords(LocalVarInteger(1) + 1).y
+                                VerticesInter(0).x = otherEntity.get_VertexCoords(LocalVarInteger(1)).x
+                                VerticesInter(0).y = otherEntity.get_VertexCoords(LocalVarInteger(1)).y
+                                VerticesInter(1).x = otherEntity.get_VertexCoords(LocalVarInteger(1) + 1).x
+                                VerticesInter(1).y = otherEntity.get_VertexCoords(LocalVarInteger(1) + 1).y
                             End If
                             For i = 1 To ThisEntity.Num - 1
                                 ' The first segment of the trimmed polyline that crosses the
                                 ' cutter is the one cut. The inner test asks whether vertex i to
                                 ' the pick also crosses, which means the pick lies past the
                                 ' crossing.
-                                If (ThpCAD.real_intersection(InteseczioneJo(0).x, InteseczioneJo(0).y, InteseczioneJo(1).x, InteseczioneJo(1).y, ThisEntity.get_VertexCoords(i).x, ThisEntity.get_VertexCoords(i).y, ThisEntity.get_VertexCoords(i + 1).x, ThisEntity.get_VertexCoords(i + 1).y, InteseczioneJo(4).x, InteseczioneJo(4).y)) Then
-                                    If (ThpCAD.real_intersection(InteseczioneJo(0).x, InteseczioneJo(0).y, InteseczioneJo(1).x, InteseczioneJo(1).y, ThisEntity.get_VertexCoords(i).x, ThisEntity.get_VertexCoords(i).y, PuntoSelez.x, PuntoSelez.y, InteseczioneJo(3).x, InteseczioneJo(3).y)) Then
+                                If (ThpCAD.real_intersection(VerticesInter(0).x, VerticesInter(0).y, VerticesInter(1).x, VerticesInter(1).y, ThisEntity.get_VertexCoords(i).x, ThisEntity.get_VertexCoords(i).y, ThisEntity.get_VertexCoords(i + 1).x, ThisEntity.get_VertexCoords(i + 1).y, VerticesInter(4).x, VerticesInter(4).y)) Then
+                                    If (ThpCAD.real_intersection(VerticesInter(0).x, VerticesInter(0).y, VerticesInter(1).x, VerticesInter(1).y, ThisEntity.get_VertexCoords(i).x, ThisEntity.get_VertexCoords(i).y, PuntoSelez.x, PuntoSelez.y, VerticesInter(3).x, VerticesInter(3).y)) Then
                                         ' Keeps vertices 1 to i and puts the crossing in slot i+1
                                         ' with the z of vertex i. For example, 5 vertices with a
                                         ' crossing on segment 2-3 become 3 vertices.
                                         ThisEntity.SetVertexCount(i + 1, True)
-                                        ThisEntity.SetVertexX(i + 1, InteseczioneJo(4).x)
-                                        ThisEntity.SetVertexY(i + 1, InteseczioneJo(4).y)
+                                        ThisEntity.SetVertexX(i + 1, VerticesInter(4).x)
+                                        ThisEntity.SetVertexY(i + 1, VerticesInter(4).y)
                                         ThisEntity.SetVertexZ(i + 1, ThisEntity.get_VertexCoords(i).z)
                                         ' If only two coinciding vertices remain, the entity is
                                         ' retyped Cancellazione.
@@ -274,8 +274,8 @@ Friend Class Cmd_trim
 
                                         ThisEntity.CopyVerticesTo(i + 1, AppVertici, 2, (ThisEntity.Num - i))
 
-                                        AppVertici(1).x = InteseczioneJo(4).x
-                                        AppVertici(1).y = InteseczioneJo(4).y
+                                        AppVertici(1).x = VerticesInter(4).x
+                                        AppVertici(1).y = VerticesInter(4).y
                                         AppVertici(1).z = ThisEntity.get_VertexCoords(i).z
 
                                         ThisEntity.SetVertexCount(ThisEntity.Num - i + 1, True)
