@@ -40,30 +40,30 @@ Inherits CmdBaseClass
 
                     ' Only these types are accepted as a boundary. Any other type shows a message
                     ' and leaves without storing anything.
-                    Dim EntitaVida As Boolean = False
+                    Dim EntitaValida As Boolean = False
 
                     If th.EntityType = CubeDoc.Types.EntityTypeEnum.arco Then
-                        EntitaVida = True
+                        EntitaValida = True
                     End If
                     If th.EntityType = CubeDoc.Types.EntityTypeEnum.cerchio Then
-                        EntitaVida = True
+                        EntitaValida = True
                     End If
                     If th.EntityType = CubeDoc.Types.EntityTypeEnum.linea Then
-                        EntitaVida = True
+                        EntitaValida = True
                     End If
                     If th.EntityType = CubeDoc.Types.EntityTypeEnum.polilinea Then
-                        EntitaVida = True
+                        EntitaValida = True
                     End If
                     If th.EntityType = CubeDoc.Types.EntityTypeEnum.scarpata Then
-                        EntitaVida = True
+                        EntitaValida = True
                     End If
                     If th.EntityType = CubeDoc.Types.EntityTypeEnum.spline Then
-                        EntitaVida = True
+                        EntitaValida = True
                     End If
                     If th.EntityType = CubeDoc.Types.EntityTypeEnum.ellisse Then
-                        EntitaVida = True
+                        EntitaValida = True
                     End If
-                    If Not EntitaVida Then
+                    If Not EntitaValida Then
                         MessageBox.Show(AppShared.MsgLoader.GetMsg(1760), AppShared.MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                         Exit Sub
                     End If
