@@ -18,9 +18,6 @@ Class Cmd_rotate
 
         dwgDoc = var_global.getActiveDocument
 
-        Dim G As CubeDoc.CubeLayers 'Dichiarazione Array di Layer
-        G = dwgDoc.GetLayers()
-
         Dim puntiTopo As CubePuntiTopo = dwgDoc.GetPuntiTopo()
 
         Dim i As Integer
