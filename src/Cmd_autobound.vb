@@ -160,7 +160,6 @@ Friend Class Cmd_autobound
     ''' </summary>
     Private Shared Sub DisegnaSingoloContornoProvvisorio(doc As CubeDoc.CubeDocument, R2S As CubeOfficeAppCore.CalcR2S2D, Numero As Integer, vv As Boolean)
         'disegna Vertici e numero di vertici
-        Dim Lay As CubeDoc.CubeLayers = doc.GetLayers
         Dim co As CubeDoc.CubeContorni = doc.GetContorni
         Dim myPen As New Pen(AppShared.GlobalColorTable.GlobalColorTable.ColorTable(40))
 

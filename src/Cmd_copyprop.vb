@@ -21,7 +21,6 @@ Class Cmd_copyprop
         '----------------------------------------------
         Dim Doc As CubeDoc.CubeDocument
             Doc = var_global.getActiveDocument()
-        Dim lay As CubeLayers = Doc.GetLayers()
         Dim pt As CubePuntiTopo = Doc.GetPuntiTopo()
         If CmdIS.VarCmdS = 1 Then
             If SelezionaSingolaEntCAD(entGrafiche, StriCmd, z, idEnt, idVert, punto) Then

@@ -14,10 +14,6 @@ Friend Class Cmd_zoompt
 
         thisDocument = CubeOfficeAppCore.var_global.getActiveDocument()
 
-        Dim Layers_A As CubeDoc.CubeLayers
-
-        Layers_A = thisDocument.GetLayers()
-
         Dim Pt_CDBA As CubeDoc.CubePuntiTopo
 
         Pt_CDBA = thisDocument.GetPuntiTopo()

@@ -68,7 +68,6 @@ Public Module mdl_DisegnaGrafica
 
         Dim doc As CubeDocument = getActiveDocument()
         Dim layers As CubeLayers = doc.GetLayers()
-        Dim puntiTopo As CubePuntiTopo = doc.GetPuntiTopo()
         Dim tabLin As CubeLineTable = doc.GetLineTable()
         Dim entDP As CubeEntDisPianta = doc.GetEntDisPianta()
         Dim dems As CubeDEMs = doc.GetDEMs()
@@ -482,8 +481,6 @@ Public Module mdl_DisegnaGrafica
                             If ent.TipoLin > 0 Then
                                 penna.DashStyle = Drawing2D.DashStyle.Solid
                                 pwTipoLinPrec = 0
-
-                                Dim evc As Integer = ent.GetVertexCount()
 
                                 path.Reset()
 
