@@ -14,15 +14,15 @@ Friend Class Cmd_zoompt
 
         thisDocument = CubeOfficeAppCore.var_global.getActiveDocument()
 
-        Dim Pt_CDBA As CubeDoc.CubePuntiTopo
+        Dim PuntiTopo As CubeDoc.CubePuntiTopo
 
-        Pt_CDBA = thisDocument.GetPuntiTopo()
+        PuntiTopo = thisDocument.GetPuntiTopo()
         If CmdIS.VarCmdS = 1 Then
             ' Point indices start at 1. If no name matches, the view, prompt and command state
             ' stay unchanged.
-            For ipt = 1 To Pt_CDBA.GetCount()
+            For ipt = 1 To PuntiTopo.GetCount()
                 Dim itempt As CubeDoc.CubePuntoTopo
-                itempt = Pt_CDBA.PointByIndex(ipt)
+                itempt = PuntiTopo.PointByIndex(ipt)
                 ' Points with no name are skipped.
                 If Not IsNothing(itempt.Nome) AndAlso (String.Compare(itempt.Nome, StriCmd.Trim, True) = 0) Then
                     If ThpFinCAD = AppWindowIDs.ActiveWindowEnum.RilievoPlanoAltimetrico Then
