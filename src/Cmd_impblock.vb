@@ -271,13 +271,13 @@ Friend Class Cmd_impblock
                                                     p = p + 1
                                                     Dim NPto As CubePuntoTopo = colP.AddNewPointWithUniqueName(stri, True, -1L)
                                                     NPto.Tipo = PuntoTopoTypeEnum.Osservazione
-                                                    Dim co999 As Types.co3d
+                                                    Dim posPto As Types.co3d
                                                     ' File coordinates shifted by the same insertion
                                                     ' offset as the entities.
-                                                    co999.x = Val(StrEstr(3)) + P2Click.x - P1Click.x
-                                                    co999.y = Val(StrEstr(4)) + P2Click.y - P1Click.y
-                                                    co999.z = Val(StrEstr(5)) + P2Click.z - P1Click.z
-                                                    NPto.AddFixedCoords(False, co999)
+                                                    posPto.x = Val(StrEstr(3)) + P2Click.x - P1Click.x
+                                                    posPto.y = Val(StrEstr(4)) + P2Click.y - P1Click.y
+                                                    posPto.z = Val(StrEstr(5)) + P2Click.z - P1Click.z
+                                                    NPto.AddFixedCoords(False, posPto)
                                                     NPto.OffsetX = Val(StrEstr(6))
                                                     NPto.OffsetY = Val(StrEstr(7))
                                                     NPto.Simbolo = Convert.ToInt16(StrEstr(8))
