@@ -97,7 +97,7 @@ Public Class Frm_Calcolo7Parametri
     Sub Testiref()
         ' Fills the panel from the active document's reference system. Translations and false
         ' origins are shown in the local distance unit, rotations in arcseconds and scale in ppm.
-        Dim varRefSys As CubeRefSys = CType(CubeOfficeAppCore.var_global.getActiveDocument(), CubeBaseDocument).GetRefSys()
+        Dim varRefSys As CubeRefSys = CubeOfficeAppCore.var_global.getActiveDocument().GetRefSys()
         Dim rp As CubeRefSys.RefSysParams = varRefSys.GetRefSysParams(True)
         txt_info.Text = rp.gps_predef.NomePaese + " - " + rp.gps_predef.Proiezione + " - " + rp.gps_predef.Datum
         cmb_ellissoide.Text = rp.gps_predef.Ellissoide
@@ -388,7 +388,7 @@ Public Class Frm_Calcolo7Parametri
 
         If AnalisiPunti() = False Then Exit Sub
 
-        varRefSys = CType(CubeOfficeAppCore.var_global.getActiveDocument(), CubeBaseDocument).GetRefSys
+        varRefSys = CubeOfficeAppCore.var_global.getActiveDocument().GetRefSys
         rp = varRefSys.GetRefSysParams(True)
 
         Select Case Tipo
@@ -881,7 +881,7 @@ Public Class Frm_Calcolo7Parametri
         Dim Frm_AggSist As New Frm_AggiungeSistema
 
         Frm_AggSist.DadoveViene = "calcolo7parametri"
-        Dim varRefSys As CubeRefSys = CType(CubeOfficeAppCore.var_global.getActiveDocument(), CubeBaseDocument).GetRefSys()
+        Dim varRefSys As CubeRefSys = CubeOfficeAppCore.var_global.getActiveDocument().GetRefSys()
         Dim rp As CubeRefSys.RefSysParams = varRefSys.GetRefSysParams(True)
         Frm_AggSist.txt_info.Text = rp.gps_predef.NomePaese + " - " + rp.gps_predef.Proiezione + " - " + rp.gps_predef.Datum
 

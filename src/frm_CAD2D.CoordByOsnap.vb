@@ -108,10 +108,10 @@ Partial Class frm_CAD2D
                         ' .y the start angle and .z the sweep. Each end is centre + r·(sin(a +
                         ' π/2), cos(a + π/2)). With centre (0,0), r = 10 and a = 0, the start end
                         ' is (10, 0).
-                        Vertici(2).x = disEdited.VertexCoords(1).x + disEdited.VertexCoords(2).x * CDbl(Math.Sin(disEdited.VertexCoords(2).y + Math.PI / 2))
-                        Vertici(2).y = disEdited.VertexCoords(1).y + disEdited.VertexCoords(2).x * CDbl(Math.Cos(disEdited.VertexCoords(2).y + Math.PI / 2))
-                        Vertici(3).x = disEdited.VertexCoords(1).x + disEdited.VertexCoords(2).x * CDbl(Math.Sin(disEdited.VertexCoords(2).y + disEdited.VertexCoords(2).z + Math.PI / 2))
-                        Vertici(3).y = disEdited.VertexCoords(1).y + disEdited.VertexCoords(2).x * CDbl(Math.Cos(disEdited.VertexCoords(2).y + disEdited.VertexCoords(2).z + Math.PI / 2))
+                        Vertici(2).x = disEdited.VertexCoords(1).x + disEdited.VertexCoords(2).x * Math.Sin(disEdited.VertexCoords(2).y + Math.PI / 2)
+                        Vertici(2).y = disEdited.VertexCoords(1).y + disEdited.VertexCoords(2).x * Math.Cos(disEdited.VertexCoords(2).y + Math.PI / 2)
+                        Vertici(3).x = disEdited.VertexCoords(1).x + disEdited.VertexCoords(2).x * Math.Sin(disEdited.VertexCoords(2).y + disEdited.VertexCoords(2).z + Math.PI / 2)
+                        Vertici(3).y = disEdited.VertexCoords(1).y + disEdited.VertexCoords(2).x * Math.Cos(disEdited.VertexCoords(2).y + disEdited.VertexCoords(2).z + Math.PI / 2)
 
                         Vertici(4).x = Math.Sqrt((Vertici(1).x - Vertici(2).x) ^ 2 + (Vertici(1).y - Vertici(2).y) ^ 2)
                         Vertici(5).x = Math.Sqrt((Vertici(1).x - Vertici(3).x) ^ 2 + (Vertici(1).y - Vertici(3).y) ^ 2)
@@ -423,8 +423,8 @@ Partial Class frm_CAD2D
                     ReDim Preserve vSnapEntIndex(iPSnapPT)
                     ReDim Preserve vSnapTipo(iPSnapPT)
                     vSnapTipo(iPSnapPT) = CubeDoc.Types.SnapTypeEnum.Perpendicolare
-                    vSnap(iPSnapPT).x = disEdited.VertexCoords(1).x + Vertici(2).y * CDbl(Math.Sin(DmpVer))
-                    vSnap(iPSnapPT).y = disEdited.VertexCoords(1).y + Vertici(2).y * CDbl(Math.Cos(DmpVer))
+                    vSnap(iPSnapPT).x = disEdited.VertexCoords(1).x + Vertici(2).y * Math.Sin(DmpVer)
+                    vSnap(iPSnapPT).y = disEdited.VertexCoords(1).y + Vertici(2).y * Math.Cos(DmpVer)
                     ' z is interpolated by the ratio of Vertici(2).y to the segment length, and
                     ' Teta keeps a near-zero length out of the division. For example, end z values
                     ' of 10 and 20, a length of 50 and a cursor 25 from vertex 1 give z = 15.
@@ -449,8 +449,8 @@ Partial Class frm_CAD2D
                     ReDim Preserve vSnapEntIndex(iPSnapPT)
                     ReDim Preserve vSnapTipo(iPSnapPT)
                     vSnapTipo(iPSnapPT) = CubeDoc.Types.SnapTypeEnum.Perpendicolare
-                    vSnap(iPSnapPT).x = disEdited.VertexCoords(1).x + disEdited.VertexCoords(2).x * CDbl(Math.Sin(DmpVer))
-                    vSnap(iPSnapPT).y = disEdited.VertexCoords(1).y + disEdited.VertexCoords(2).x * CDbl(Math.Cos(DmpVer))
+                    vSnap(iPSnapPT).x = disEdited.VertexCoords(1).x + disEdited.VertexCoords(2).x * Math.Sin(DmpVer)
+                    vSnap(iPSnapPT).y = disEdited.VertexCoords(1).y + disEdited.VertexCoords(2).x * Math.Cos(DmpVer)
                     vSnap(iPSnapPT).z = disEdited.VertexCoords(1).z
                     vSnapEntIndex(iPSnapPT) = entityOnSnapIndex
 
@@ -472,8 +472,8 @@ Partial Class frm_CAD2D
                     ReDim Preserve vSnapEntIndex(iPSnapPT)
                     ReDim Preserve vSnapTipo(iPSnapPT)
                     vSnapTipo(iPSnapPT) = CubeDoc.Types.SnapTypeEnum.Perpendicolare
-                    vSnap(iPSnapPT).x = disEdited.VertexCoords(Snap_Sub_i).x + Vertici(2).y * CDbl(Math.Sin(DmpVer))
-                    vSnap(iPSnapPT).y = disEdited.VertexCoords(Snap_Sub_i).y + Vertici(2).y * CDbl(Math.Cos(DmpVer))
+                    vSnap(iPSnapPT).x = disEdited.VertexCoords(Snap_Sub_i).x + Vertici(2).y * Math.Sin(DmpVer)
+                    vSnap(iPSnapPT).y = disEdited.VertexCoords(Snap_Sub_i).y + Vertici(2).y * Math.Cos(DmpVer)
                     If Math.Abs(Vertici(2).x) > var_global.Teta Then
                         vSnap(iPSnapPT).z = disEdited.VertexCoords(Snap_Sub_i).z + (disEdited.VertexCoords(Snap_Sub_i + 1).z - disEdited.VertexCoords(Snap_Sub_i).z) * Vertici(2).y / Vertici(2).x
                     Else
@@ -501,8 +501,8 @@ Partial Class frm_CAD2D
                     ReDim Preserve vSnapEntIndex(iPSnapPT)
                     ReDim Preserve vSnapTipo(iPSnapPT)
                     vSnapTipo(iPSnapPT) = CubeDoc.Types.SnapTypeEnum.Perpendicolare
-                    vSnap(iPSnapPT).x = disEdited.VertexCoords(Snap_Sub_i).x + Vertici(2).y * CDbl(Math.Sin(DmpVer))
-                    vSnap(iPSnapPT).y = disEdited.VertexCoords(Snap_Sub_i).y + Vertici(2).y * CDbl(Math.Cos(DmpVer))
+                    vSnap(iPSnapPT).x = disEdited.VertexCoords(Snap_Sub_i).x + Vertici(2).y * Math.Sin(DmpVer)
+                    vSnap(iPSnapPT).y = disEdited.VertexCoords(Snap_Sub_i).y + Vertici(2).y * Math.Cos(DmpVer)
                     If Math.Abs(Vertici(2).x) > var_global.Teta Then
                         vSnap(iPSnapPT).z = disEdited.VertexCoords(Snap_Sub_i).z + (disEdited.VertexCoords(i5).z - disEdited.VertexCoords(Snap_Sub_i).z) * Vertici(2).y / Vertici(2).x
                     Else
@@ -623,10 +623,10 @@ Partial Class frm_CAD2D
                             ' the bearing ± atan(r / L). For example, d = 10 and r = 6 give L = 8
                             ' and an offset of about 36.87° either side of the bearing to the
                             ' centre.
-                            Vertici(3).x = CmdExternalData.P1Click.x + Vertici(2).y * CDbl(Math.Sin(DmpVer - Math.Atan(disEdited.VertexCoords(2).x / Vertici(2).y)))
-                            Vertici(3).y = CmdExternalData.P1Click.y + Vertici(2).y * CDbl(Math.Cos(DmpVer - Math.Atan(disEdited.VertexCoords(2).x / Vertici(2).y)))
-                            Vertici(4).x = CmdExternalData.P1Click.x + Vertici(2).y * CDbl(Math.Sin(DmpVer + Math.Atan(disEdited.VertexCoords(2).x / Vertici(2).y)))
-                            Vertici(4).y = CmdExternalData.P1Click.y + Vertici(2).y * CDbl(Math.Cos(DmpVer + Math.Atan(disEdited.VertexCoords(2).x / Vertici(2).y)))
+                            Vertici(3).x = CmdExternalData.P1Click.x + Vertici(2).y * Math.Sin(DmpVer - Math.Atan(disEdited.VertexCoords(2).x / Vertici(2).y))
+                            Vertici(3).y = CmdExternalData.P1Click.y + Vertici(2).y * Math.Cos(DmpVer - Math.Atan(disEdited.VertexCoords(2).x / Vertici(2).y))
+                            Vertici(4).x = CmdExternalData.P1Click.x + Vertici(2).y * Math.Sin(DmpVer + Math.Atan(disEdited.VertexCoords(2).x / Vertici(2).y))
+                            Vertici(4).y = CmdExternalData.P1Click.y + Vertici(2).y * Math.Cos(DmpVer + Math.Atan(disEdited.VertexCoords(2).x / Vertici(2).y))
                             DmpVer1 = Math.Sqrt((Vertici(3).x - Vertici(1).x) ^ 2 + (Vertici(3).y - Vertici(1).y) ^ 2)
                             DmpVer2 = Math.Sqrt((Vertici(4).x - Vertici(1).x) ^ 2 + (Vertici(4).y - Vertici(1).y) ^ 2)
                             ' The tangent point nearer the cursor wins, and a tie goes to the

@@ -36,7 +36,7 @@ Partial Public Class frm_CAD2D
         Dim Azimuth As Double
         Dim font As Font
         ' Alpha 125 of 255 makes filled areas and text roughly half transparent over the drawing.
-        Dim Brush As New SolidBrush(System.Drawing.Color.FromArgb(CInt(125), CInt(96), CInt(96), CInt(96)))
+        Dim Brush As New SolidBrush(System.Drawing.Color.FromArgb(125, 96, 96, 96))
         Dim NewWidth As Single
         ' The drag offset in real coordinates, from the first click P1Click to the cursor. Every
         ' vertex below is moved by it, so the preview is a translated copy of the entity.
@@ -133,12 +133,12 @@ Partial Public Class frm_CAD2D
                     ThpCAD.Azimut(EntCAD.VertexCoords(2).x - EntCAD.VertexCoords(1).x, EntCAD.VertexCoords(2).y - EntCAD.VertexCoords(1).y, Azimuth)
                     ' For directions in the first half-turn, the label sits past vertex 2 by the
                     ' offset in slot 0.
-                    If (Azimuth >= 0 And Azimuth < CDbl(Math.PI)) Then
+                    If (Azimuth >= 0 And Azimuth < Math.PI) Then
                         gr.TranslateTransform(R2S2D.RealToScreenX(EntCAD.VertexCoords(2).x + EntCAD.VertexCoords(0).x + dX), R2S2D.RealToScreenY(EntCAD.VertexCoords(2).y + EntCAD.VertexCoords(0).y + dY))
                     Else
                         ' For directions in the other half-turn, the angle is turned by π and the
                         ' label is anchored at vertex 1 with the offset subtracted instead.
-                        Azimuth = Azimuth - CDbl(Math.PI)
+                        Azimuth = Azimuth - Math.PI
                         gr.TranslateTransform(R2S2D.RealToScreenX(EntCAD.VertexCoords(1).x - EntCAD.VertexCoords(0).x + dX), R2S2D.RealToScreenY(EntCAD.VertexCoords(1).y - EntCAD.VertexCoords(0).y + dY))
                     End If
                     ThpCAD.AzimutToDirez(Azimuth)
@@ -162,13 +162,13 @@ Partial Public Class frm_CAD2D
                     ' The direction is taken from the last segment, between vertices Num-1 and
                     ' Num, so Num must be at least 2.
                     ThpCAD.Azimut(EntCAD.VertexCoords(EntCAD.Num).x - EntCAD.VertexCoords(EntCAD.Num - 1).x, EntCAD.VertexCoords(EntCAD.Num).y - EntCAD.VertexCoords(EntCAD.Num - 1).y, Azimuth)
-                    If (Azimuth >= 0 And Azimuth < CDbl(Math.PI)) Then
+                    If (Azimuth >= 0 And Azimuth < Math.PI) Then
                         gr.TranslateTransform(R2S2D.RealToScreenX(EntCAD.VertexCoords(EntCAD.Num).x + EntCAD.VertexCoords(0).x + dX), R2S2D.RealToScreenY(EntCAD.VertexCoords(EntCAD.Num).y + EntCAD.VertexCoords(0).y + dY))
                     Else
                         ' On this branch the direction and anchor come from the first segment
                         ' instead of the last.
                         ThpCAD.Azimut(EntCAD.VertexCoords(2).x - EntCAD.VertexCoords(1).x, EntCAD.VertexCoords(2).y - EntCAD.VertexCoords(1).y, Azimuth)
-                        Azimuth = Azimuth - CDbl(Math.PI)
+                        Azimuth = Azimuth - Math.PI
                         gr.TranslateTransform(R2S2D.RealToScreenX(EntCAD.VertexCoords(1).x - EntCAD.VertexCoords(0).x + dX), R2S2D.RealToScreenY(EntCAD.VertexCoords(1).y - EntCAD.VertexCoords(0).y + dY))
                     End If
                     ThpCAD.AzimutToDirez(Azimuth)
@@ -338,7 +338,7 @@ Partial Public Class frm_CAD2D
         pen = New Pen(Brushes.Gray)
         pen.DashStyle = Drawing2D.DashStyle.Solid
         pen.Width = 1
-        Brush = New SolidBrush(System.Drawing.Color.FromArgb(CInt(125), CInt(96), CInt(96), CInt(96)))
+        Brush = New SolidBrush(System.Drawing.Color.FromArgb(125, 96, 96, 96))
         If Not SoloTesto Then
             DisegnaSimboloPunto(Punto, pen, mouseX, mouseY, BufferGr)
             Posiz.X = R2S2D.RealToScreenX(mouseX + Punto.OffsetX)

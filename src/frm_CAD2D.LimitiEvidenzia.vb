@@ -287,7 +287,7 @@ Esci:
                                 ' Closed curves drop the last point; DrawClosedCurve joins the
                                 ' last point to the first by itself.
                                 ReDim Preserve PuntiPDF(PuntiPDF.GetUpperBound(0) - 1)
-                                g.DrawClosedCurve(crossPen, PuntiPDF, TempEnt.VertexCoords(0).x, CType(Drawing.Drawing2D.FillMode.Alternate, Drawing.Drawing2D.FillMode))
+                                g.DrawClosedCurve(crossPen, PuntiPDF, TempEnt.VertexCoords(0).x, Drawing.Drawing2D.FillMode.Alternate)
                             End If
 
                         Case 7 'Tipo Linea o Puntini

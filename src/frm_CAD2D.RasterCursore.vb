@@ -372,7 +372,7 @@ Partial Public Class frm_CAD2D
 
         ' The area label is drawn only while the floor window is active.
         If rito.getActiveWindow = AppWindowIDs.ActiveWindowEnum.wFloor Then
-            Dim L As Disegno = CType(var_global.getActiveDocument, CubeBaseDocument).GetEntDisPianta.EntDisPiantaByIndex(idPoli)
+            Dim L As Disegno = var_global.getActiveDocument.GetEntDisPianta.EntDisPiantaByIndex(idPoli)
             Dim FontAreaTestoArea As New Font("Arial", 12, FontStyle.Regular)
             Dim BaricPoliline As co2d
             rito.BaricPoliline(L, BaricPoliline.x, BaricPoliline.y)

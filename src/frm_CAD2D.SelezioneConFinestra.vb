@@ -349,7 +349,7 @@ Partial Public Class frm_CAD2D
                     ' Undo record layout: Int16 code 35, then Int16 window mode, then a 4-byte
                     ' length slot, then the point data. The slot is skipped here and filled in
                     ' after the data is written.
-                    var_global.MemUndo.Write(Convert.ToInt16(35S))
+                    var_global.MemUndo.Write(35S)
                     var_global.MemUndo.Write(CShort(modo))
                     var_global.MemUndo.Seek(4, System.IO.SeekOrigin.Current)
                     Dim poi As Integer = 0
@@ -392,7 +392,7 @@ Partial Public Class frm_CAD2D
                 Case 102   'OFFSET
                     'UndoRedo
                     var_global.ReindirFileUndo()
-                    var_global.MemUndo.Write(Convert.ToInt16(35S))
+                    var_global.MemUndo.Write(35S)
                     var_global.MemUndo.Write(CShort(modo))
                     var_global.MemUndo.Seek(4, System.IO.SeekOrigin.Current)
 
@@ -412,7 +412,7 @@ Partial Public Class frm_CAD2D
                 Case 103
                     'UndoRedo
                     var_global.ReindirFileUndo()
-                    var_global.MemUndo.Write(Convert.ToInt16(35S))
+                    var_global.MemUndo.Write(35S)
                     var_global.MemUndo.Write(CShort(modo))
                     var_global.MemUndo.Seek(4, System.IO.SeekOrigin.Current)
 

@@ -36,7 +36,7 @@ Partial Class frm_CAD3D
 
         AWActive = rito.getActiveWindow()
         Dim Documento As CubeDoc.CubeDocument
-        Documento = CType(CubeOfficeAppCore.var_global.getActiveDocument(), CubeDoc.CubeDocument)
+        Documento = CubeOfficeAppCore.var_global.getActiveDocument()
         Documento.GetLayers()
         Dim PtiTopo As CubeDoc.CubePuntiTopo = Documento.GetPuntiTopo()
         Dim EntDis As CubeDoc.CubeEntDisPianta = Documento.GetEntDisPianta()

@@ -59,7 +59,7 @@ Partial Public Class frm_CAD3D
         Dim LineaAss As Pen
         Dim LineaAss2 As Pen
         Dim BrushLinea As SolidBrush
-        Dim FontEtic As Font = New Font("Arial", CSng(10), FontStyle.Regular)
+        Dim FontEtic As Font = New Font("Arial", 10, FontStyle.Regular)
         Dim EtichettaTrasf As String
         Dim NumLayerEnt As Integer
         Dim NumPuntiTopo As Integer

@@ -642,7 +642,7 @@ Partial Public Class frm_CAD3D
 
                             ' DisegnaCerchio3D receives PosFine, P1Click and P2Click plus a mode:
                             ' 0 here, 1 for message 1232 and 2 for message 1098.
-                            Vis3D.DisegnaCerchio3D(GBuffers.BufferGraphicTemp, PosFine.x, PosFine.y, PosFine.z, CmdExternalData.P1Click.x, CmdExternalData.P1Click.y, CmdExternalData.P1Click.z, CmdExternalData.P2Click.x, CmdExternalData.P2Click.y, CmdExternalData.P2Click.z, CShort(0))
+                            Vis3D.DisegnaCerchio3D(GBuffers.BufferGraphicTemp, PosFine.x, PosFine.y, PosFine.z, CmdExternalData.P1Click.x, CmdExternalData.P1Click.y, CmdExternalData.P1Click.z, CmdExternalData.P2Click.x, CmdExternalData.P2Click.y, CmdExternalData.P2Click.z, 0S)
 
                             'scritta quota asse
                             If rito.InfoCursore = 1 Or rito.InfoCursore = 4 Or rito.InfoCursore = 5 Or rito.InfoCursore = 6 Then
@@ -705,7 +705,7 @@ Partial Public Class frm_CAD3D
                             If Cod = 0 Then rito.mCAD2DWindow.ControlloDirezione(CmdExternalData.P2Click.x, CmdExternalData.P2Click.y, CmdExternalData.P2Click.z, PosFine.x, PosFine.y, PosFine.z, 0)
                             GBuffers.BufferGraphicTemp.DrawLine(gr, R2S3D.RealToScreenX3D(From3Dto2DX(R2S3D.DistPtoVis, x1, y1, cx1, cy1, CmdExternalData.P1Click.x - R2S3D.OrigineVista3D.x, CmdExternalData.P1Click.y - R2S3D.OrigineVista3D.y, CmdExternalData.P1Click.z - R2S3D.OrigineVista3D.z)), R2S3D.RealToScreenY3D(From3Dto2DY(R2S3D.DistPtoVis, x1, y1, cx1, cy1, CmdExternalData.P1Click.x - R2S3D.OrigineVista3D.x, CmdExternalData.P1Click.y - R2S3D.OrigineVista3D.y, CmdExternalData.P1Click.z - R2S3D.OrigineVista3D.z)), R2S3D.RealToScreenX3D(From3Dto2DX(R2S3D.DistPtoVis, x1, y1, cx1, cy1, CmdExternalData.P2Click.x - R2S3D.OrigineVista3D.x, CmdExternalData.P2Click.y - R2S3D.OrigineVista3D.y, CmdExternalData.P2Click.z - R2S3D.OrigineVista3D.z)), R2S3D.RealToScreenY3D(From3Dto2DY(R2S3D.DistPtoVis, x1, y1, cx1, cy1, CmdExternalData.P2Click.x - R2S3D.OrigineVista3D.x, CmdExternalData.P2Click.y - R2S3D.OrigineVista3D.y, CmdExternalData.P2Click.z - R2S3D.OrigineVista3D.z)))
                             GBuffers.BufferGraphicTemp.DrawLine(gr, R2S3D.RealToScreenX3D(From3Dto2DX(R2S3D.DistPtoVis, x1, y1, cx1, cy1, CmdExternalData.P2Click.x - R2S3D.OrigineVista3D.x, CmdExternalData.P2Click.y - R2S3D.OrigineVista3D.y, CmdExternalData.P2Click.z - R2S3D.OrigineVista3D.z)), R2S3D.RealToScreenY3D(From3Dto2DY(R2S3D.DistPtoVis, x1, y1, cx1, cy1, CmdExternalData.P2Click.x - R2S3D.OrigineVista3D.x, CmdExternalData.P2Click.y - R2S3D.OrigineVista3D.y, CmdExternalData.P2Click.z - R2S3D.OrigineVista3D.z)), R2S3D.RealToScreenX3D(From3Dto2DX(R2S3D.DistPtoVis, x1, y1, cx1, cy1, PosFine.x - R2S3D.OrigineVista3D.x, PosFine.y - R2S3D.OrigineVista3D.y, PosFine.z - R2S3D.OrigineVista3D.z)), R2S3D.RealToScreenY3D(From3Dto2DY(R2S3D.DistPtoVis, x1, y1, cx1, cy1, PosFine.x - R2S3D.OrigineVista3D.x, PosFine.y - R2S3D.OrigineVista3D.y, PosFine.z - R2S3D.OrigineVista3D.z)))
-                            Vis3D.DisegnaArco3D(GBuffers.BufferGraphicTemp, PosFine.x, PosFine.y, PosFine.z, CmdExternalData.P1Click.x, CmdExternalData.P1Click.y, CmdExternalData.P1Click.z, CmdExternalData.P2Click.x, CmdExternalData.P2Click.y, CmdExternalData.P2Click.z, CShort(0))
+                            Vis3D.DisegnaArco3D(GBuffers.BufferGraphicTemp, PosFine.x, PosFine.y, PosFine.z, CmdExternalData.P1Click.x, CmdExternalData.P1Click.y, CmdExternalData.P1Click.z, CmdExternalData.P2Click.x, CmdExternalData.P2Click.y, CmdExternalData.P2Click.z, 0S)
                         End If
 
                     Case MsgLoader.GetMsg(1098)
@@ -717,7 +717,7 @@ Partial Public Class frm_CAD3D
                             ' direction correction stays anchored at P1Click.
                             If rito.CmdIS.VarCmdS = 3 Then
                                 GBuffers.BufferGraphicTemp.DrawLine(gr, R2S3D.RealToScreenX3D(From3Dto2DX(R2S3D.DistPtoVis, x1, y1, cx1, cy1, CmdExternalData.P2Click.x - R2S3D.OrigineVista3D.x, CmdExternalData.P2Click.y - R2S3D.OrigineVista3D.y, CmdExternalData.P2Click.z - R2S3D.OrigineVista3D.z)), R2S3D.RealToScreenY3D(From3Dto2DY(R2S3D.DistPtoVis, x1, y1, cx1, cy1, CmdExternalData.P2Click.x - R2S3D.OrigineVista3D.x, CmdExternalData.P2Click.y - R2S3D.OrigineVista3D.y, CmdExternalData.P2Click.z - R2S3D.OrigineVista3D.z)), R2S3D.RealToScreenX3D(From3Dto2DX(R2S3D.DistPtoVis, x1, y1, cx1, cy1, PosFine.x - R2S3D.OrigineVista3D.x, PosFine.y - R2S3D.OrigineVista3D.y, PosFine.z - R2S3D.OrigineVista3D.z)), R2S3D.RealToScreenY3D(From3Dto2DY(R2S3D.DistPtoVis, x1, y1, cx1, cy1, PosFine.x - R2S3D.OrigineVista3D.x, PosFine.y - R2S3D.OrigineVista3D.y, PosFine.z - R2S3D.OrigineVista3D.z)))
-                                Vis3D.DisegnaCerchio3D(GBuffers.BufferGraphicTemp, PosFine.x, PosFine.y, PosFine.z, CmdExternalData.P1Click.x, CmdExternalData.P1Click.y, CmdExternalData.P1Click.z, CmdExternalData.P2Click.x, CmdExternalData.P2Click.y, CmdExternalData.P2Click.z, CShort(2))
+                                Vis3D.DisegnaCerchio3D(GBuffers.BufferGraphicTemp, PosFine.x, PosFine.y, PosFine.z, CmdExternalData.P1Click.x, CmdExternalData.P1Click.y, CmdExternalData.P1Click.z, CmdExternalData.P2Click.x, CmdExternalData.P2Click.y, CmdExternalData.P2Click.z, 2S)
                             End If
                         End If
 
@@ -730,7 +730,7 @@ Partial Public Class frm_CAD3D
                             ' direction correction stays anchored at P1Click.
                             If rito.CmdIS.VarCmdS = 3 Then
                                 GBuffers.BufferGraphicTemp.DrawLine(gr, R2S3D.RealToScreenX3D(From3Dto2DX(R2S3D.DistPtoVis, x1, y1, cx1, cy1, CmdExternalData.P2Click.x - R2S3D.OrigineVista3D.x, CmdExternalData.P2Click.y - R2S3D.OrigineVista3D.y, CmdExternalData.P2Click.z - R2S3D.OrigineVista3D.z)), R2S3D.RealToScreenY3D(From3Dto2DY(R2S3D.DistPtoVis, x1, y1, cx1, cy1, CmdExternalData.P2Click.x - R2S3D.OrigineVista3D.x, CmdExternalData.P2Click.y - R2S3D.OrigineVista3D.y, CmdExternalData.P2Click.z - R2S3D.OrigineVista3D.z)), R2S3D.RealToScreenX3D(From3Dto2DX(R2S3D.DistPtoVis, x1, y1, cx1, cy1, PosFine.x - R2S3D.OrigineVista3D.x, PosFine.y - R2S3D.OrigineVista3D.y, PosFine.z - R2S3D.OrigineVista3D.z)), R2S3D.RealToScreenY3D(From3Dto2DY(R2S3D.DistPtoVis, x1, y1, cx1, cy1, PosFine.x - R2S3D.OrigineVista3D.x, PosFine.y - R2S3D.OrigineVista3D.y, PosFine.z - R2S3D.OrigineVista3D.z)))
-                                Vis3D.DisegnaArco3D(GBuffers.BufferGraphicTemp, PosFine.x, PosFine.y, PosFine.z, CmdExternalData.P1Click.x, CmdExternalData.P1Click.y, CmdExternalData.P1Click.z, CmdExternalData.P2Click.x, CmdExternalData.P2Click.y, CmdExternalData.P2Click.z, CShort(1))
+                                Vis3D.DisegnaArco3D(GBuffers.BufferGraphicTemp, PosFine.x, PosFine.y, PosFine.z, CmdExternalData.P1Click.x, CmdExternalData.P1Click.y, CmdExternalData.P1Click.z, CmdExternalData.P2Click.x, CmdExternalData.P2Click.y, CmdExternalData.P2Click.z, 1S)
                             End If
                         End If
 

@@ -17,7 +17,7 @@ Partial Public Class frm_CAD3D
             Dim trovato As Boolean
 
             Dim Piano As CubeEntDisPianta
-            Piano = CType(var_global.getActiveDocument(), CubeBaseDocument).GetEntDisPianta
+            Piano = var_global.getActiveDocument().GetEntDisPianta
 
             'Prendo le coordinate reali della posizione del mouse in coordinate schermo
             CmdExternalData.P2Click.x = R2S3D.ScreenToRealX3D(e.X)

@@ -426,7 +426,7 @@ Public Class frm_selezionaRaster
         ReindirFileUndo()
 
         '----------------> Scrive il codice
-        MemUndo.Write(Convert.ToInt16(CodeUndo))
+        MemUndo.Write(CodeUndo)
 
         '----------------> Scrive il codice della finestra
         MemUndo.Write(CShort(AW))
@@ -451,7 +451,7 @@ Public Class frm_selezionaRaster
         If SiSalva Then
             SalvaRasterUndo(idImg)
         Else
-            MemUndo.Write(Convert.ToInt16(0S))
+            MemUndo.Write(0S)
         End If
 
         MemUndo.Close()
@@ -474,7 +474,7 @@ Public Class frm_selezionaRaster
             Do Until i > 2000
                 If Not File.Exists(mStrTempFolder & "pngtemp" & idimg.ToString.Trim & i.ToString.Trim & ".png") Then
                     rimget.Bmp.Save(mStrTempFolder & "pngtemp" & idimg.ToString.Trim & i.ToString.Trim & ".png", Drawing.Imaging.ImageFormat.Png)
-                    MemUndo.Write(Convert.ToInt16(1S))
+                    MemUndo.Write(1S)
                     MemUndo.Write(mStrTempFolder & "pngtemp" & idimg.ToString.Trim & i.ToString.Trim & ".png")
                     scritto = True
                     Exit Do
@@ -486,7 +486,7 @@ Public Class frm_selezionaRaster
             MessageBox.Show(MsgLoaderImp.GetMsg(1752) + vbCrLf + ex.Message, MsgLoaderImp.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
         If Not scritto Then
-            MemUndo.Write(Convert.ToInt16(0S))
+            MemUndo.Write(0S)
         End If
 
     End Sub
