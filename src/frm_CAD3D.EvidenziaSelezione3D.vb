@@ -545,8 +545,8 @@ Partial Public Class frm_CAD3D
     ''' </summary>
     Public Sub SelezionaContorno3D(ByVal cdsx As Single, ByVal cdsy As Single, ByRef Snap_i As Int32, ByRef Snap_Sub_i As Int32)
         Dim CadD As CubeDocument = CubeOfficeAppCore.var_global.getActiveDocument()
-        Dim reg_L As CubeLayers = CadD.GetLayers
-        Dim reg_Lnk As CubeContorni = CadD.GetContorni
+        Dim Layers As CubeLayers = CadD.GetLayers
+        Dim Contorni As CubeContorni = CadD.GetContorni
         Dim ris_scr As Int16
         Dim X As Single
         Dim Y As Single
@@ -594,7 +594,7 @@ Partial Public Class frm_CAD3D
         '///Controllo solo se il punto Y si trova entro la fascia immagine+ris_scr
 
 
-        Dim Num_r_con As Int32 = reg_Lnk.GetCount
+        Dim Num_r_con As Int32 = Contorni.GetCount
         ' These are the four corners of the pick square around the cursor, mapped back from screen
         ' to the view plane. pto(0) and pto(2) are opposite corners, as are pto(1) and pto(3), and
         ' only x and y are filled in. The segments below are compared as From3Dto2DX/From3Dto2DY
@@ -616,86 +616,86 @@ Partial Public Class frm_CAD3D
         For i As Int32 = Num_r_con To 1 Step -1
             ' Contours are scanned from the highest index down, and the first hit returns. Where
             ' contours overlap, the one with the higher index is picked.
-            With reg_Lnk.ContornoByIndex(i)
+            With Contorni.ContornoByIndex(i)
                 If (.Tipo = CubeDoc.Types.ContornoTypeEnum.CNT_UNDEF) Then
                 Else
 
-                    With reg_L.LayerByIndex(.layer)
+                    With Layers.LayerByIndex(.layer)
                         ' Contours on hidden or locked layers, and contours without a vertex
                         ' array, can't be picked.
-                        If (.Visibile = True And .Bloccato = False And Not IsNothing(reg_Lnk.ContornoByIndex(i).vertex)) Then
+                        If (.Visibile = True And .Bloccato = False And Not IsNothing(Contorni.ContornoByIndex(i).vertex)) Then
 
                             '///Sotto entita'
-                            For n_p As Int32 = 1 To (reg_Lnk.ContornoByIndex(i).NumV - 1)
+                            For n_p As Int32 = 1 To (Contorni.ContornoByIndex(i).NumV - 1)
 
                                 ' Segment n_p joins vertex n_p to vertex n_p + 1, counting from 1.
                                 ' A contour with NumV below 2 yields no segment.
                                 X = R2S3D.RealToScreenX3D(From3Dto2DX(R2S3D.DistPtoVis, sin_A_z, sin_A_h, cos_A_z, cos_A_h, _
-                                reg_Lnk.ContornoByIndex(i).vertex(n_p).x - R2S3D.OrigineVista3D.x, _
-                                reg_Lnk.ContornoByIndex(i).vertex(n_p).y - R2S3D.OrigineVista3D.y, _
-                                reg_Lnk.ContornoByIndex(i).vertex(n_p).z - R2S3D.OrigineVista3D.z))
+                                Contorni.ContornoByIndex(i).vertex(n_p).x - R2S3D.OrigineVista3D.x, _
+                                Contorni.ContornoByIndex(i).vertex(n_p).y - R2S3D.OrigineVista3D.y, _
+                                Contorni.ContornoByIndex(i).vertex(n_p).z - R2S3D.OrigineVista3D.z))
 
                                 Y = R2S3D.RealToScreenY3D(From3Dto2DY(R2S3D.DistPtoVis, sin_A_z, sin_A_h, cos_A_z, cos_A_h, _
-                                reg_Lnk.ContornoByIndex(i).vertex(n_p).x - R2S3D.OrigineVista3D.x, _
-                                reg_Lnk.ContornoByIndex(i).vertex(n_p).y - R2S3D.OrigineVista3D.y, _
-                                reg_Lnk.ContornoByIndex(i).vertex(n_p).z - R2S3D.OrigineVista3D.z))
+                                Contorni.ContornoByIndex(i).vertex(n_p).x - R2S3D.OrigineVista3D.x, _
+                                Contorni.ContornoByIndex(i).vertex(n_p).y - R2S3D.OrigineVista3D.y, _
+                                Contorni.ContornoByIndex(i).vertex(n_p).z - R2S3D.OrigineVista3D.z))
 
 
                                 X2 = R2S3D.RealToScreenX3D(From3Dto2DX(R2S3D.DistPtoVis, sin_A_z, sin_A_h, cos_A_z, cos_A_h, _
-                                reg_Lnk.ContornoByIndex(i).vertex(n_p + 1).x - R2S3D.OrigineVista3D.x, _
-                                reg_Lnk.ContornoByIndex(i).vertex(n_p + 1).y - R2S3D.OrigineVista3D.y, _
-                                reg_Lnk.ContornoByIndex(i).vertex(n_p + 1).z - R2S3D.OrigineVista3D.z))
+                                Contorni.ContornoByIndex(i).vertex(n_p + 1).x - R2S3D.OrigineVista3D.x, _
+                                Contorni.ContornoByIndex(i).vertex(n_p + 1).y - R2S3D.OrigineVista3D.y, _
+                                Contorni.ContornoByIndex(i).vertex(n_p + 1).z - R2S3D.OrigineVista3D.z))
 
 
                                 Y2 = R2S3D.RealToScreenY3D(From3Dto2DY(R2S3D.DistPtoVis, sin_A_z, sin_A_h, cos_A_z, cos_A_h, _
-                                reg_Lnk.ContornoByIndex(i).vertex(n_p + 1).x - R2S3D.OrigineVista3D.x, _
-                                reg_Lnk.ContornoByIndex(i).vertex(n_p + 1).y - R2S3D.OrigineVista3D.y, _
-                                reg_Lnk.ContornoByIndex(i).vertex(n_p + 1).z - R2S3D.OrigineVista3D.z))
+                                Contorni.ContornoByIndex(i).vertex(n_p + 1).x - R2S3D.OrigineVista3D.x, _
+                                Contorni.ContornoByIndex(i).vertex(n_p + 1).y - R2S3D.OrigineVista3D.y, _
+                                Contorni.ContornoByIndex(i).vertex(n_p + 1).z - R2S3D.OrigineVista3D.z))
 
                                 '///Controllo che 2 punti siano interni alla fascia di controllo
                                 If (OutOfScreen3D(X, Y, X2, Y2, False) = False) Then
 
                                     '///Controllo intersezione
 
-                                    Dim tmp_vow As Boolean = ThpCAD.real_intersection(From3Dto2DX(R2S3D.DistPtoVis, sin_A_z, sin_A_h, cos_A_z, cos_A_h, _
-                                                 reg_Lnk.ContornoByIndex(i).vertex(n_p).x - R2S3D.OrigineVista3D.x, _
-                                                 reg_Lnk.ContornoByIndex(i).vertex(n_p).y - R2S3D.OrigineVista3D.y, _
-                                                 reg_Lnk.ContornoByIndex(i).vertex(n_p).z - R2S3D.OrigineVista3D.z), _
+                                    Dim Intersecato As Boolean = ThpCAD.real_intersection(From3Dto2DX(R2S3D.DistPtoVis, sin_A_z, sin_A_h, cos_A_z, cos_A_h, _
+                                                 Contorni.ContornoByIndex(i).vertex(n_p).x - R2S3D.OrigineVista3D.x, _
+                                                 Contorni.ContornoByIndex(i).vertex(n_p).y - R2S3D.OrigineVista3D.y, _
+                                                 Contorni.ContornoByIndex(i).vertex(n_p).z - R2S3D.OrigineVista3D.z), _
                                                 From3Dto2DY(R2S3D.DistPtoVis, sin_A_z, sin_A_h, cos_A_z, cos_A_h, _
-                                                 reg_Lnk.ContornoByIndex(i).vertex(n_p).x - R2S3D.OrigineVista3D.x, _
-                                                 reg_Lnk.ContornoByIndex(i).vertex(n_p).y - R2S3D.OrigineVista3D.y, _
-                                                 reg_Lnk.ContornoByIndex(i).vertex(n_p).z - R2S3D.OrigineVista3D.z), _
+                                                 Contorni.ContornoByIndex(i).vertex(n_p).x - R2S3D.OrigineVista3D.x, _
+                                                 Contorni.ContornoByIndex(i).vertex(n_p).y - R2S3D.OrigineVista3D.y, _
+                                                 Contorni.ContornoByIndex(i).vertex(n_p).z - R2S3D.OrigineVista3D.z), _
                                                  From3Dto2DX(R2S3D.DistPtoVis, sin_A_z, sin_A_h, cos_A_z, cos_A_h, _
-                                                 reg_Lnk.ContornoByIndex(i).vertex(n_p + 1).x - R2S3D.OrigineVista3D.x, _
-                                                 reg_Lnk.ContornoByIndex(i).vertex(n_p + 1).y - R2S3D.OrigineVista3D.y, _
-                                                 reg_Lnk.ContornoByIndex(i).vertex(n_p + 1).z - R2S3D.OrigineVista3D.z), _
+                                                 Contorni.ContornoByIndex(i).vertex(n_p + 1).x - R2S3D.OrigineVista3D.x, _
+                                                 Contorni.ContornoByIndex(i).vertex(n_p + 1).y - R2S3D.OrigineVista3D.y, _
+                                                 Contorni.ContornoByIndex(i).vertex(n_p + 1).z - R2S3D.OrigineVista3D.z), _
                                                 From3Dto2DY(R2S3D.DistPtoVis, sin_A_z, sin_A_h, cos_A_z, cos_A_h, _
-                                                 reg_Lnk.ContornoByIndex(i).vertex(n_p + 1).x - R2S3D.OrigineVista3D.x, _
-                                                 reg_Lnk.ContornoByIndex(i).vertex(n_p + 1).y - R2S3D.OrigineVista3D.y, _
-                                                 reg_Lnk.ContornoByIndex(i).vertex(n_p + 1).z - R2S3D.OrigineVista3D.z), _
+                                                 Contorni.ContornoByIndex(i).vertex(n_p + 1).x - R2S3D.OrigineVista3D.x, _
+                                                 Contorni.ContornoByIndex(i).vertex(n_p + 1).y - R2S3D.OrigineVista3D.y, _
+                                                 Contorni.ContornoByIndex(i).vertex(n_p + 1).z - R2S3D.OrigineVista3D.z), _
                                                  pto(0).x, pto(0).y, pto(2).x, pto(2).y, Ris_intx, Ris_inty)
 
                                     ' A segment is a hit when it crosses either diagonal of the
                                     ' pick square. The first call tried pto(0)–pto(2), and this
                                     ' retry uses pto(1)–pto(3).
-                                    If (tmp_vow = False) Then
+                                    If (Intersecato = False) Then
                                         '///Riprovo Controllo intersezione
                                         If (ThpCAD.real_intersection(From3Dto2DX(R2S3D.DistPtoVis, sin_A_z, sin_A_h, cos_A_z, cos_A_h, _
-                                                     reg_Lnk.ContornoByIndex(i).vertex(n_p).x - R2S3D.OrigineVista3D.x, _
-                                                     reg_Lnk.ContornoByIndex(i).vertex(n_p).y - R2S3D.OrigineVista3D.y, _
-                                                     reg_Lnk.ContornoByIndex(i).vertex(n_p).z - R2S3D.OrigineVista3D.z), _
+                                                     Contorni.ContornoByIndex(i).vertex(n_p).x - R2S3D.OrigineVista3D.x, _
+                                                     Contorni.ContornoByIndex(i).vertex(n_p).y - R2S3D.OrigineVista3D.y, _
+                                                     Contorni.ContornoByIndex(i).vertex(n_p).z - R2S3D.OrigineVista3D.z), _
                                                     From3Dto2DY(R2S3D.DistPtoVis, sin_A_z, sin_A_h, cos_A_z, cos_A_h, _
-                                                     reg_Lnk.ContornoByIndex(i).vertex(n_p).x - R2S3D.OrigineVista3D.x, _
-                                                     reg_Lnk.ContornoByIndex(i).vertex(n_p).y - R2S3D.OrigineVista3D.y, _
-                                                     reg_Lnk.ContornoByIndex(i).vertex(n_p).z - R2S3D.OrigineVista3D.z), _
+                                                     Contorni.ContornoByIndex(i).vertex(n_p).x - R2S3D.OrigineVista3D.x, _
+                                                     Contorni.ContornoByIndex(i).vertex(n_p).y - R2S3D.OrigineVista3D.y, _
+                                                     Contorni.ContornoByIndex(i).vertex(n_p).z - R2S3D.OrigineVista3D.z), _
                                                      From3Dto2DX(R2S3D.DistPtoVis, sin_A_z, sin_A_h, cos_A_z, cos_A_h, _
-                                                     reg_Lnk.ContornoByIndex(i).vertex(n_p + 1).x - R2S3D.OrigineVista3D.x, _
-                                                     reg_Lnk.ContornoByIndex(i).vertex(n_p + 1).y - R2S3D.OrigineVista3D.y, _
-                                                     reg_Lnk.ContornoByIndex(i).vertex(n_p + 1).z - R2S3D.OrigineVista3D.z), _
+                                                     Contorni.ContornoByIndex(i).vertex(n_p + 1).x - R2S3D.OrigineVista3D.x, _
+                                                     Contorni.ContornoByIndex(i).vertex(n_p + 1).y - R2S3D.OrigineVista3D.y, _
+                                                     Contorni.ContornoByIndex(i).vertex(n_p + 1).z - R2S3D.OrigineVista3D.z), _
                                                     From3Dto2DY(R2S3D.DistPtoVis, sin_A_z, sin_A_h, cos_A_z, cos_A_h, _
-                                                     reg_Lnk.ContornoByIndex(i).vertex(n_p + 1).x - R2S3D.OrigineVista3D.x, _
-                                                     reg_Lnk.ContornoByIndex(i).vertex(n_p + 1).y - R2S3D.OrigineVista3D.y, _
-                                                     reg_Lnk.ContornoByIndex(i).vertex(n_p + 1).z - R2S3D.OrigineVista3D.z), _
+                                                     Contorni.ContornoByIndex(i).vertex(n_p + 1).x - R2S3D.OrigineVista3D.x, _
+                                                     Contorni.ContornoByIndex(i).vertex(n_p + 1).y - R2S3D.OrigineVista3D.y, _
+                                                     Contorni.ContornoByIndex(i).vertex(n_p + 1).z - R2S3D.OrigineVista3D.z), _
                                                      pto(1).x, pto(1).y, pto(3).x, pto(3).y, Ris_intx, Ris_inty)) Then
 
                                             '///Punto d'inserimento trovato
