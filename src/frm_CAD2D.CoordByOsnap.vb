@@ -34,7 +34,6 @@ Partial Class frm_CAD2D
         Dim ActiveWindow As AppWindowIDs.ActiveWindowEnum = rito.getActiveWindow()
         Dim oCubeDoc As CubeDoc.CubeDocument = var_global.getActiveDocument()
 
-        Dim flayer4 As CubeDoc.CubeLayers = oCubeDoc.GetLayers()
         Dim PuntiTopoLayer As CubeDoc.CubePuntiTopo = oCubeDoc.GetPuntiTopo()
         Dim ImgBackGround As CubeDoc.CubeEntRaster = oCubeDoc.GetEntRaster()
         Dim EntDisPianta As CubeDoc.CubeEntDisPianta = oCubeDoc.GetEntDisPianta()
