@@ -84,7 +84,7 @@ Public Class Frm_Calcolo7Parametri
         pnl_Separatore.Location = New Point(348, 57)
         btnMemoGeografiche.Visible = False
         btnMemoCartesiane.Visible = False
-        ' Enabled only when a Helmert or Molodensky run reaches its end (1913).
+        ' Enabled only when a Helmert or Molodensky run reaches its end.
         btn_creaSistema.Enabled = False
         ' Caricamento delle combobox ellissoide, trasformazione e meridiano 
         RefSystemDatum.RefSysDatumDB.EllipsoidList_LoadComboBox(cmb_ellissoide, True)
@@ -192,8 +192,8 @@ Public Class Frm_Calcolo7Parametri
                     Est = PuntiCalcolo(pp - 1).Cartesiane.x : Nord = PuntiCalcolo(pp - 1).Cartesiane.y
                     ' The grid coordinates of the first ticked point become the offset taken off
                     ' every point. This keeps the sums small and limits rounding in the products.
-                    ' TransEst and TransNord are added back at 1505, so both places must use the
-                    ' same offset.
+                    ' TransEst and TransNord are added back where the false origin is computed, so
+                    ' both places must use the same offset.
                     If ContaPuntiSelezionati = 1 Then
                         TransEst = Est : TransNord = Nord
                     End If
@@ -307,9 +307,9 @@ Public Class Frm_Calcolo7Parametri
 
             'calcola le false origini 
             Est = LatitudineUtente : Nord = LongitudineUtente
-            ' Evaluates the fitted affine model at the rounded origin and adds back the offset
-            ' from 1413. The result is the grid coordinate of the origin, used as false east and
-            ' north.
+            ' Evaluates the fitted affine model at the rounded origin and adds back the offset taken
+            ' off in the point loop. The result is the grid coordinate of the origin, used as false
+            ' east and north.
             EstUtente = (vettoreTermNoti(1) * Est + vettoreTermNoti(2) * Nord + _
                         vettoreTermNoti(5) + TransEst)
             NordUtente = (vettoreTermNoti(3) * Est + vettoreTermNoti(4) * Nord + _
@@ -476,10 +476,10 @@ Public Class Frm_Calcolo7Parametri
         Datum = rp.gps_predef.Datum
         rp.gps_predef.Proiezione = ""
         rp.gps_predef.Datum = ""
-        ' From here until 1911 the document's active reference system holds the user's local
-        ' projection and ellipsoid. ConvertGridToGPSLLH (1698, 1745) and ConvertGPSLLHToGrid
-        ' (1873) rely on that. The original values are saved in locals first and written back at
-        ' 1882-1911. Any exit between these points leaves the local system active.
+        ' From here until the restore at the end of this Sub the document's active reference system
+        ' holds the user's local projection and ellipsoid. ConvertGridToGPSLLH and
+        ' ConvertGPSLLHToGrid rely on that. The original values are saved in locals first and
+        ' written back at the end. Any exit between these points leaves the local system active.
         varRefSys.SetRefSysParams(rp)
         RefSystemDatum.Geodesia.SceltaProiezione(rp.gps_predef)
         ' si punta all'elissoide di riferimento e se ne determinano i parametri 
@@ -488,7 +488,7 @@ Public Class Frm_Calcolo7Parametri
         NumeroPiani = 7
         ' Geocentric coordinates of about 6.4e6 m become about 6.4. Normal-matrix entries are then
         ' near 40 rather than 4e13. Scale and rotations are unitless, so they are not affected.
-        ' The translations come out scaled and are divided by Scala at 1838.
+        ' The translations come out scaled and are divided by Scala when read back.
         Scala = 0.000001
         ' Uda and Udl are shared globals in LibrettoMisure. Each run redimensions them and
         ' overwrites any earlier contents.
@@ -527,7 +527,7 @@ Public Class Frm_Calcolo7Parametri
                         CalcoloHelmert(h - 1).GeocentricaG.x = Xs : CalcoloHelmert(h - 1).GeocentricaG.y = Ys
                         CalcoloHelmert(h - 1).GeocentricaG.z = Zs
                         ' The grid point is turned into geographic coordinates with the local
-                        ' system activated at 1662. The file height replaces the computed one.
+                        ' system activated above. The file height replaces the computed one.
                         Call varRefSys.ConvertGridToGPSLLH(PuntiCalcolo(h - 1).Cartesiane, PuntoGeodOUT, True)
                         FiW = PuntoGeodOUT.Lat * Math.PI / 180.0# : LamW = PuntoGeodOUT.Lon * Math.PI / 180.0# : ZiW = _
                             PuntiCalcolo(h - 1).Cartesiane.z
@@ -537,11 +537,12 @@ Public Class Frm_Calcolo7Parametri
                         CalcoloHelmert(h - 1).GeocentricaC.z = ZsW
                         Xs *= Scala : Ys *= Scala : Zs *= Scala
                         XsW *= Scala : YsW *= Scala : ZsW *= Scala
-                        ' Normal equations of the linearised Helmert model used at 1866, summed
-                        ' over the X, Y and Z equations of each point. Unknowns in order: 0 scale,
-                        ' 1 Rx, 2 Ry, 3 Rz, 4 Tx, 5 Ty, 6 Tz. Only the upper triangle is filled,
-                        ' and 1820 mirrors it. The (0,1) and (0,2) terms added here cancel with
-                        ' those at 1731 and 1732, so both entries sum to zero.
+                        ' Normal equations of the linearised Helmert model used for the residuals,
+                        ' summed over the X, Y and Z equations of each point. Unknowns in order: 0
+                        ' scale, 1 Rx, 2 Ry, 3 Rz, 4 Tx, 5 Ty, 6 Tz. Only the upper triangle is
+                        ' filled, and the copy after the point loop mirrors it. The (0,1) and (0,2)
+                        ' terms added here cancel with those of the Z equation below, so both
+                        ' entries sum to zero.
                         LibrettoMisure.VarGlobal.Uda(0, 0) += (Xs * Xs + Ys * Ys)
                         LibrettoMisure.VarGlobal.Uda(0, 1) += -Ys * Zs
                         LibrettoMisure.VarGlobal.Uda(0, 2) += Xs * Zs
@@ -618,7 +619,7 @@ Public Class Frm_Calcolo7Parametri
                         YsW = CayW - Fi0W
                         For pc1 = 0 To 6
                             ' Converts the coefficients from radians to arcseconds so they match
-                            ' YsW after 1772.
+                            ' YsW once it is converted below.
                             Coeff(pc1) *= RhoSec
                         Next
                         YsW *= RhoSec
@@ -676,7 +677,7 @@ Public Class Frm_Calcolo7Parametri
 
         ' Helmert fills only the upper triangle, so this copies it to the lower one. Because k
         ' runs first, each lower cell takes the upper value before its mirror is visited.
-        ' Molodensky mirrors as it accumulates (1778), so it needs nothing here.
+        ' Molodensky mirrors as it accumulates, so it needs nothing here.
         Select Case Tipo
             Case 0
                 For k = 1 To NumeroPiani
@@ -688,12 +689,12 @@ Public Class Frm_Calcolo7Parametri
         End Select
 
         ' Solves the shared Uda and Udl arrays. Udl is read back as the solution vector, so
-        ' nothing may touch the LibrettoMisure globals between this call and 1834.
+        ' nothing may touch the LibrettoMisure globals between this call and the read-back below.
         Call LibrettoMisure.VarGlobal.CalcoloMatrice(NumeroPiani)
 
-        ' The unknown order differs by method. Helmert: scale, three rotations, three
-        ' translations. Molodensky: three translations, three rotations, then scale. Molodensky
-        ' values are negated, and its scale is stored as 1 - Udl(6), so both end in the form 1866
+        ' The unknown order differs by method. Helmert: scale, three rotations, three translations.
+        ' Molodensky: three translations, three rotations, then scale. Molodensky values are
+        ' negated, and its scale is stored as 1 - Udl(6), so both end in the form the residual loop
         ' expects.
         Select Case Tipo
             Case 0
@@ -741,8 +742,8 @@ Public Class Frm_Calcolo7Parametri
                 Ys = YsW * FacsT + ZsW * Rx - XsW * Rz + Ty
                 Zs = ZsW * FacsT - YsW * Rx + XsW * Ry + Tz
 
-                ' GeografW.Alt receives the computed ellipsoidal height. 1874 uses it as the grid
-                ' height, so dQuota compares it with the file height.
+                ' GeografW.Alt receives the computed ellipsoidal height. PuntoGridOUT.z takes it as
+                ' the grid height, so dQuota compares it with the file height.
                 RefSystemDatum.Geodesia.Da_Geocentriche_a_Geografiche(Xs, Ys, Zs, Fi0W, Lam0W, GeografW.Alt, EllipseExc, AsseBAttivo, AsseAAttivo)
                 PuntoGeodIN.Lat = Fi0W * 180 / Math.PI
                 PuntoGeodIN.Lon = Lam0W * 180 / Math.PI
@@ -1163,7 +1164,7 @@ Public Class Frm_Calcolo7Parametri
                             ' The first point with the same name gets the grid coordinates, and a
                             ' later duplicate name in the geographic file is never matched. Grid
                             ' names with no geographic point are ignored. This load needs
-                            ' ContaLinee > 0 (checked at 2300).
+                            ' ContaLinee > 0 (checked in btn_confermaPuntiNoti_Click).
                             For k = 1 To ContaLinee
                                 If Nome = PuntiCalcolo(k - 1).Nome Then
                                     provv = k
