@@ -163,7 +163,7 @@ Partial Public Class frm_CAD2D
 
             ' Only outlines with a nonzero Tipo, on a visible and unlocked layer, with a vertex
             ' array, can be picked.
-            If ent.Tipo <> 0 Then
+            If ent.Tipo <> ContornoTypeEnum.CNT_UNDEF Then
                 Dim lay As Layer = Layers.LayerByIndex(ent.layer)
                 If lay.Visibile = True And lay.Bloccato = False Then
                     If IsNothing(ent.vertex) Then Continue For

@@ -1965,7 +1965,7 @@ Partial Public Class frm_CAD3D
 
         ' The panoramic window is updated only when it is enabled and the 3D window was the active
         ' one at entry. It receives the visible extent and the view parameters, then redraws.
-        If CubeOfficeAppCore.var_global.VistaPanoramica And ActiveWindow = 3 Then
+        If CubeOfficeAppCore.var_global.VistaPanoramica And ActiveWindow = CubeOfficeAppCore.AppWindowIDs.ActiveWindowEnum.CAD3D_WINDOW Then
             CubeOfficeAppCore.var_global.frm_vistapanor.MinRiqX = R2S3D.ScreenToRealX3D(0)
             ' The minimum y comes from the bottom row FinY3D and the maximum from row 0, because
             ' screen y grows downward while model y grows upward.
