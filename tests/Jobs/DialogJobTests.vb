@@ -96,7 +96,7 @@ Namespace Jobs
             Dim m = sur.AddNewTPStation("FBS").AddNewTPSMeasure("FB1")
             m.LOcalcolo = 100 : m.LVcalcolo = 100 : m.DTcalcolo = 10
             Dim libretti = fb.GetSurveyCount()
-            Dim ok = Sub(frm As Form) CType(GetType(CubeOfficeAppCore.B_Dialogo).GetField("BtnOK", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm), Button).PerformClick()
+            Dim ok = Sub(frm As Form) CType(GetType(CubeOfficeAppCore.Dialogo).GetField("BtnOK", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm), Button).PerformClick()
             ' With other books of the same type in the job (the other tests' GPS surveys), this one is chosen.
             Dim sceglie As New Timer With {.Interval = 100}
             AddHandler sceglie.Tick, Sub()
@@ -145,7 +145,7 @@ Namespace Jobs
                                 r.Cells(6).Value = (CDbl(r.Cells(3).Value) + 7).ToString()
                             End If
                         Next
-                        CType(GetType(CubeOfficeAppCore.B_Dialogo).GetField("BtnOK", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm), Button).PerformClick()
+                        CType(GetType(CubeOfficeAppCore.Dialogo).GetField("BtnOK", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm), Button).PerformClick()
                     End Sub),
                 Sub(frm)
                     For Each r As DataGridViewRow In frm.DataGridViewRaster.Rows
@@ -234,7 +234,7 @@ Namespace Jobs
         Public Sub ProfiloNuovoThenEsistenteWithUndo()
             Dim ents = CubeOfficeAppCore.var_global.getActiveDocument().GetEntDisPianta()
             Dim campo = Function(frm As Form, nome As String, t As Type) t.GetField(nome, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm)
-            Dim ok = Sub(frm As Form) CType(campo(frm, "BtnOK", GetType(CubeOfficeAppCore.B_Dialogo)), Button).PerformClick()
+            Dim ok = Sub(frm As Form) CType(campo(frm, "BtnOK", GetType(CubeOfficeAppCore.Dialogo)), Button).PerformClick()
             Dim n = ents.GetCount()
             ConDialogo(Of CubeOfficeAppCore.frm_GestioneProfilo)("nuovoprofilo",
                 Sub(frm)
@@ -453,7 +453,7 @@ Namespace Jobs
                         End If
                     Next
                     CType(GetType(CubeOfficeAppCore.Frm_RotoTraslazione).GetField("rdbNuovi", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm), RadioButton).Checked = True
-                    CType(GetType(CubeOfficeAppCore.B_Dialogo).GetField("BtnOK", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm), Button).PerformClick()
+                    CType(GetType(CubeOfficeAppCore.Dialogo).GetField("BtnOK", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm), Button).PerformClick()
                 End Sub)
             Dim p = d.GetPuntiTopo().PointByName("RS1_r")
             Assert.Equal(5.0, p.Pos.x, 4)

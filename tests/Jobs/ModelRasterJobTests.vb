@@ -104,7 +104,7 @@ Namespace Jobs
             Polilinea(False, "10,-5", "12,25")
             n = Doc.GetEntDisPianta().GetCount()
             Esegui(F.Main.RibbonButtonMultiProfili, DialogResult.OK,
-                   Sub(fm) CType(GetType(B_Dialogo).GetField("BtnOK", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(fm), Button).PerformClick(),
+                   Sub(fm) CType(GetType(Dialogo).GetField("BtnOK", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(fm), Button).PerformClick(),
                    "clic -3,10.1333", "clic 10.1333,-3", MsgLoaderImp.GetMsg(601))
             Dim nuove = Enumerable.Range(n + 1, Doc.GetEntDisPianta().GetCount() - n).Select(Function(i) Doc.GetEntDisPianta().EntDisPiantaByIndex(i)).ToList()
             Assert.Equal({"1", "2"}, nuove.Where(Function(e) e.Tipo = EntityTypeEnum.Testo).Select(Function(e) e.Stri.Substring(e.Stri.Length - 1)))
@@ -207,7 +207,7 @@ Namespace Jobs
                    Sub(fm)
                        Const NP = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
                        CType(GetType(frm_RegCurve).GetField("txtValore", NP).GetValue(fm), TextBox).Text = "0.8"
-                       CType(GetType(B_Dialogo).GetField("BtnOK", NP).GetValue(fm), Button).PerformClick()
+                       CType(GetType(Dialogo).GetField("BtnOK", NP).GetValue(fm), Button).PerformClick()
                    End Sub, "35,2.5", MsgLoaderImp.GetMsg(601))
             Assert.Equal(0.8, pl.VertexCoords(0).x, 6)
             Rito_ResettaComandi.ResettaComandi()

@@ -6,7 +6,7 @@ Namespace CubeOfficeAppCore
     ' The point codes list, the file <res>thcodep<CodificaAttiva>.dat: one "|"-separated line per
     ' code with at least 7 fields, code and description first; the other fields are kept as read.
     Public Class frm_CodiciPto
-        Inherits B_Dialogo
+        Inherits Dialogo
 
         Private grd As DataGridView = Griglia(420, 320, "Codice", "Descrizione")
         Private mFile As String
@@ -47,7 +47,7 @@ Namespace CubeOfficeAppCore
     ' their order, by a polyline on the layer named as the code. Opened through
     ' var_global.OpzioniDiElaborazione, which writes the explanation in LblDescrizione.
     Public Class frm_Elaborazioni
-        Inherits B_Dialogo
+        Inherits Dialogo
 
         Private mFinestra As AppWindowIDs.ActiveWindowEnum
         Private LblDescrizione As New Label With {.Name = "LblDescrizione", .AutoSize = True}

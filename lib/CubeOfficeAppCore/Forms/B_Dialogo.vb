@@ -2,7 +2,7 @@ Namespace CubeOfficeAppCore
 
     ' The plain dialog the forms below are built on: label/control rows over an OK/Annulla bar.
     ' var_global.Annulla tells the callers whether it was closed without confirming.
-    Public Class B_Dialogo
+    Public Class Dialogo
         Inherits Form
 
         Protected Corpo As New FlowLayoutPanel With {.FlowDirection = FlowDirection.TopDown, .WrapContents = False, .AutoSize = True, .AutoSizeMode = AutoSizeMode.GrowAndShrink, .Padding = New Padding(6)}

@@ -5,7 +5,7 @@ Namespace CubeOfficeAppCore
     ' Moves the survey points (all or the selected ones) by a typed DX, DY, DZ; the old positions
     ' go to an undo record 54. Modifica tells the caller to redraw.
     Public Class frm_traslaPunti
-        Inherits B_Dialogo
+        Inherits Dialogo
 
         Public Modifica As Boolean
         Private mFinestra As AppWindowIDs.ActiveWindowEnum
@@ -50,7 +50,7 @@ Namespace CubeOfficeAppCore
 
     ' Sets the rounding (kept in vertex X 0, 0.5 when made) of the selected curves.
     Public Class frm_RegCurve
-        Inherits B_Dialogo
+        Inherits Dialogo
 
         Private txtValore As New TextBox With {.Text = "0.5"}
 
@@ -82,7 +82,7 @@ Namespace CubeOfficeAppCore
     ' Options of the profiles drawn along the chosen lines; the caller reads the root name and
     ' what is intersected.
     Public Class frm_ImpostaProfilo
-        Inherits B_Dialogo
+        Inherits Dialogo
 
         Public ckb_primopunto As New CheckBox With {.Text = "Primo punto", .AutoSize = True, .Checked = True}
         Public ckb_ultimopunto As New CheckBox With {.Text = "Ultimo punto", .AutoSize = True, .Checked = True}
@@ -110,7 +110,7 @@ Namespace CubeOfficeAppCore
 
     ' The fieldbook scheme's options: which links are shown and their colours (colour table indices).
     Public Class frm_SchemaLibretto
-        Inherits B_Dialogo
+        Inherits Dialogo
 
         Private mOpzioni As OpzioniSchemaLibretto
         Private chkGPS As New CheckBox With {.Text = "Collegamenti GPS", .AutoSize = True}

@@ -3,7 +3,7 @@ Namespace CubeOfficeAppCore
     ' Activation of the link variant. No key can be issued or checked here, so the activation
     ' always fails and Annulla stays True: the caller then closes the program.
     Public Class FrmAttivazioneLink
-        Inherits B_Dialogo
+        Inherits Dialogo
 
         Public Annulla As Boolean = True
 

@@ -5,7 +5,7 @@ Namespace CubeOfficeAppCore
     ' Writes the selected survey points to a file for the instrument, in the format named by
     ' TipoOperazione: Leica GSI-16 or GSI-8 (words 11, 81, 82, 83 in mm), RW5 (SP records) or CSV.
     Public Class Frm_EsportaCoordinateLibretto
-        Inherits B_Dialogo
+        Inherits Dialogo
 
         Public TipoOperazione As String = ""
         Private txtFile As New TextBox With {.Width = 320}

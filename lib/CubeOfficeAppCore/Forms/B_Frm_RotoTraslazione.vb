@@ -5,7 +5,7 @@ Namespace CubeOfficeAppCore
     ' Roto-translation of the job from pairs of points: the old coordinates (the drawing's points
     ' or a file) and the new ones (typed in the table or read from a file, matched by name).
     Public Class Frm_RotoTraslazione
-        Inherits B_Dialogo
+        Inherits Dialogo
 
         Public Structure LetturaRotoType
             Public Nome As String

@@ -54,7 +54,7 @@ Namespace CubeOfficeAppCore
     ' The common points of the import with the job's coordinates, the new ones and their
     ' differences; Annulla (cancel) drops the import.
     Public Class frm_TabellaPuntiComuni
-        Inherits B_Dialogo
+        Inherits Dialogo
 
         Public Sub New()
             Text = "Punti comuni"
@@ -75,7 +75,7 @@ Namespace CubeOfficeAppCore
 
     ' The points nearest to a chosen point, with distances and height differences.
     Public Class frm_PuntiVicini
-        Inherits B_Dialogo
+        Inherits Dialogo
 
         Private cmbPunto As New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Width = 200}
         Private numQuanti As New NumericUpDown With {.Minimum = 1, .Maximum = 1000, .Value = 5}

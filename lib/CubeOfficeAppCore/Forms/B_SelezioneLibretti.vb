@@ -14,7 +14,7 @@ Namespace CubeOfficeAppCore
 
     ' The job's surveys, one of which can be deleted (CancellaLibretto, LibrettoSelezionato = its index).
     Public Class frm_controlloLavori
-        Inherits B_Dialogo
+        Inherits Dialogo
 
         Public CancellaLibretto As Boolean
         Public LibrettoSelezionato As Integer
@@ -44,7 +44,7 @@ Namespace CubeOfficeAppCore
     ' Choice of one survey from ListBoxLibretti (filled by the caller with ListElement items);
     ' Procede keeps its title in lastSelectedSurveyName.
     Public Class frm_selezionaLibretto
-        Inherits B_Dialogo
+        Inherits Dialogo
 
         Public Class ListElement
             Public ReadOnly Testo As String
@@ -83,7 +83,7 @@ Namespace CubeOfficeAppCore
 
     ' Ticks the surveys to export: the GPS ones and the terrestrial ones go back separately by index.
     Public Class frm_selezionaTuttiLibretti
-        Inherits B_Dialogo
+        Inherits Dialogo
 
         Public InputCosa As String = ""
         Public NumGPS As Short
@@ -129,7 +129,7 @@ Namespace CubeOfficeAppCore
     ' Which points to export: all, the selected ones, or those of the ticked surveys (one grid row
     ' per survey, in fieldbook order).
     Public Class frm_SelezionaPuntiTopo
-        Inherits B_Dialogo
+        Inherits Dialogo
 
         Public RadioBtnTuttiPt As New RadioButton With {.Text = "Tutti i punti", .AutoSize = True, .Checked = True}
         Public RadioBtnSoloSelezionati As New RadioButton With {.Text = "Solo i punti selezionati", .AutoSize = True}

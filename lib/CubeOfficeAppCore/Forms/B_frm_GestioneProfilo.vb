@@ -9,7 +9,7 @@ Namespace CubeOfficeAppCore
     ' "MultiProfile" (the names of the profiles just built, NomeRadice & n for the ContaAccumuloEnt axes
     ' in Accumulaent).
     Public Class frm_GestioneProfilo
-        Inherits B_Dialogo
+        Inherits Dialogo
 
         Public DaDove As String = "NewProfile"
         Public ContaAccumuloEnt As Integer

@@ -14,7 +14,7 @@ Namespace CubeOfficeAppCore
     ' the instrument formats (r20, r2lplus, r2/r2splus, r1plus, r2wfg, r2wsc, r2wam, r5/r6) are
     ' read as Leica GSI records.
     Public Class frm_leggeFileLibretto
-        Inherits B_Dialogo
+        Inherits Dialogo
 
         Public Structure CoordPType
             Public Stato As Integer

@@ -9,7 +9,7 @@ Namespace CubeOfficeAppCore
     ' TipoOp tells the caller what comes next: 1 re-pick point idPto on the image, 2 on the map,
     ' 3 add points, 0 finished (after BtnGeoref has placed image idImg on the map).
     Public Class frm_trasf_coord
-        Inherits B_Dialogo
+        Inherits Dialogo
 
         Public BtnGeoref As New Button With {.Text = "Georeferenzia", .AutoSize = True, .Visible = False}
         Public idImg As Integer
