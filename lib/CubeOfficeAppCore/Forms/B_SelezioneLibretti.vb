@@ -1,7 +1,7 @@
 Namespace CubeOfficeAppCore
 
     ' The surveys (libretti) of the active job's fieldbook, 1-based as SurveyByIndex.
-    Friend Module B_Libretti
+    Friend Module ElencoLibretti
         Friend Function Libretti() As List(Of CubeDoc.CubeSurvey)
             Dim l As New List(Of CubeDoc.CubeSurvey)
             Dim fb = var_global.getActiveDocument().GetFieldbook()
