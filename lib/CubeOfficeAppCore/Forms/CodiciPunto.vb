@@ -72,7 +72,7 @@ Namespace CubeOfficeAppCore
                 MessageBox.Show(MsgLoaderImp.GetMsg(1908), MsgLoaderImp.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Return False
             End If
-            Dim ents = CType(doc, CubeBaseDocument).GetEntDisPianta()
+            Dim ents = doc.GetEntDisPianta()
             var_global.ReindirFileUndo()
             var_global.MemUndo.Write(CShort(1))
             var_global.MemUndo.Write(CShort(mFinestra))

@@ -13,7 +13,7 @@ Public Class FinestraTaglio
 
     Public Sub New(ByVal MaxX As Double, ByVal MinX As Double, ByVal MaxY As Double, ByVal MinY As Double)
         Dim t = Tabella(Me, "Finestra di taglio")
-        Dim dec As Integer = CInt(var_global.dec_coord)
+        Dim dec As Integer = var_global.dec_coord
         TxtMinX.Text = MinX.MyOutFormat(dec) : TxtMaxX.Text = MaxX.MyOutFormat(dec)
         TxtMinY.Text = MinY.MyOutFormat(dec) : TxtMaxY.Text = MaxY.MyOutFormat(dec)
         Riga(t, "X minima", TxtMinX)

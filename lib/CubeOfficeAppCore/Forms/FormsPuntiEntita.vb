@@ -66,7 +66,7 @@ Namespace CubeOfficeAppCore
                 MessageBox.Show(MsgLoaderImp.GetMsg(2809), MsgLoaderImp.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Return False
             End If
-            Dim ents = CType(var_global.getActiveDocument(), CubeDoc.CubeBaseDocument).GetEntDisPianta()
+            Dim ents = var_global.getActiveDocument().GetEntDisPianta()
             For i = 1 To ents.GetCount()
                 Dim ent As Disegno = ents.EntDisPiantaByIndex(i)
                 If ent.Sel AndAlso ent.Tipo = EntityTypeEnum.CurveGrafica Then

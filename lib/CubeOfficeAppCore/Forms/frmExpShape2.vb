@@ -46,7 +46,7 @@ Namespace CubeOfficeAppCore
                         Dim p = pt.PointByIndex(i)
                         If p.IsDeleted() Then Continue For
                         geo.Add({p.Pos.x, p.Pos.y})
-                        val.Add({p.Nome, p.Descrizione, p.Code, CDbl(p.Pos.z).ToString("0.000", Globalization.CultureInfo.InvariantCulture)})
+                        val.Add({p.Nome, p.Descrizione, p.Code, p.Pos.z.ToString("0.000", Globalization.CultureInfo.InvariantCulture)})
                     Next
                     ScriviShape(base & "_punti", 1, geo, {"NOME", "DESCR", "CODICE", "QUOTA"}, val)
                 End If

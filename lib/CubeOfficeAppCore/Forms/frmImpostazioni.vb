@@ -81,7 +81,7 @@ Namespace CubeOfficeAppCore
 
         Protected Overrides Sub OnLoad(e As EventArgs)
             MyBase.OnLoad(e)
-            ListPrecGen.Text = CDbl(var_global.Teta).ToString("0.##########", Globalization.CultureInfo.InvariantCulture)
+            ListPrecGen.Text = var_global.Teta.ToString("0.##########", Globalization.CultureInfo.InvariantCulture)
         End Sub
 
         Private Sub ScegliColore(sender As Object, e As EventArgs)

@@ -37,7 +37,7 @@ Namespace CubeOfficeAppCore
                 Dim g As co3g
                 If p.IsDeleted() OrElse Not p.GetAverageGeoDegCoordsAtGround(g) Then Continue For
                 Posizioni.Add(g)
-                Griglia.Rows.Add(p.Nome, CDbl(g.Lat).ToString("0.0000000", CultureInfo.InvariantCulture), CDbl(g.Lon).ToString("0.0000000", CultureInfo.InvariantCulture))
+                Griglia.Rows.Add(p.Nome, g.Lat.ToString("0.0000000", CultureInfo.InvariantCulture), g.Lon.ToString("0.0000000", CultureInfo.InvariantCulture))
             Next
         End Sub
 
@@ -57,7 +57,7 @@ Namespace CubeOfficeAppCore
                 Dim g = Posizioni(Griglia.CurrentRow.Index)
                 url = IndirizzoMappa(g.Lat, g.Lon, 19)
             Else
-                url = IndirizzoMappa(Posizioni.Average(Function(g) CDbl(g.Lat)), Posizioni.Average(Function(g) CDbl(g.Lon)), 16)
+                url = IndirizzoMappa(Posizioni.Average(Function(g) g.Lat), Posizioni.Average(Function(g) g.Lon), 16)
             End If
             Process.Start(url)
         End Sub

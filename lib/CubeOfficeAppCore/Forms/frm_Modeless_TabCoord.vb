@@ -50,7 +50,7 @@ Namespace CubeOfficeAppCore
             Griglia.Rows.Clear()
             Indici.Clear()
             Dim pt = var_global.getActiveDocument().GetPuntiTopo()
-            Dim dec As Integer = CInt(var_global.dec_coord)
+            Dim dec As Integer = var_global.dec_coord
             For i = 1 To pt.GetCount()
                 Dim p = pt.PointByIndex(i)
                 If p.IsDeleted() Then Continue For

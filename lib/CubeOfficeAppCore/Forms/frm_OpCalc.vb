@@ -215,10 +215,10 @@ Namespace CubeOfficeAppCore
             Dim r = doc.GetEntRaster().EntRasterByIndex(var_global.PubInteger(0))
             lbl_file_img.Text = r.FileRaster
             lbl_layer_ras.Text = doc.GetLayers().LayerByIndex(r.Layer).Nome
-            txt_ras_orig_x.Text = CDbl(r.Origine.x).MyOutFormat(CInt(var_global.dec_coord))
-            txt_ras_orig_y.Text = CDbl(r.Origine.y).MyOutFormat(CInt(var_global.dec_coord))
-            txt_ras_scalaX.Text = CDbl(r.FattScalaX).MyOutFormat(6)
-            txt_ras_scalaY.Text = CDbl(r.FattScalaY).MyOutFormat(6)
+            txt_ras_orig_x.Text = r.Origine.x.MyOutFormat(CInt(var_global.dec_coord))
+            txt_ras_orig_y.Text = r.Origine.y.MyOutFormat(CInt(var_global.dec_coord))
+            txt_ras_scalaX.Text = r.FattScalaX.MyOutFormat(6)
+            txt_ras_scalaY.Text = r.FattScalaY.MyOutFormat(6)
             Riga(t, "File immagine", lbl_file_img)
             Riga(t, "Layer", lbl_layer_ras)
             Riga(t, "Origine X", txt_ras_orig_x)

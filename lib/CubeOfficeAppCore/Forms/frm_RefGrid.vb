@@ -54,15 +54,15 @@ Namespace CubeOfficeAppCore
             Cancella = False
             ListTipo.SelectedIndex = Math.Min(Math.Max(CInt(var_global.Parametratura), 0), 5)
             If ListTipo.SelectedIndex = 0 Then ListTipo.SelectedIndex = 1
-            Dim dec As Integer = CInt(var_global.dec_coord)
-            TxtMinX.Text = CDbl(var_global.ParamMinX).MyOutFormat(dec)
-            TxtMaxX.Text = CDbl(var_global.ParamMaxX).MyOutFormat(dec)
-            TxtMinY.Text = CDbl(var_global.ParamMinY).MyOutFormat(dec)
-            TxtMaxY.Text = CDbl(var_global.ParamMaxY).MyOutFormat(dec)
-            TxtPassoX.Text = CDbl(var_global.ParamPassoX).MyOutFormat(dec)
-            TxtPassoY.Text = CDbl(var_global.ParamPassoY).MyOutFormat(dec)
-            TxtDmCroce.Text = CDbl(var_global.ParamDmCroce).MyOutFormat(2)
-            TxtDmFont.Text = CDbl(var_global.ParamDmFont).MyOutFormat(2)
+            Dim dec As Integer = var_global.dec_coord
+            TxtMinX.Text = var_global.ParamMinX.MyOutFormat(dec)
+            TxtMaxX.Text = var_global.ParamMaxX.MyOutFormat(dec)
+            TxtMinY.Text = var_global.ParamMinY.MyOutFormat(dec)
+            TxtMaxY.Text = var_global.ParamMaxY.MyOutFormat(dec)
+            TxtPassoX.Text = var_global.ParamPassoX.MyOutFormat(dec)
+            TxtPassoY.Text = var_global.ParamPassoY.MyOutFormat(dec)
+            TxtDmCroce.Text = var_global.ParamDmCroce.MyOutFormat(2)
+            TxtDmFont.Text = var_global.ParamDmFont.MyOutFormat(2)
         End Sub
 
         Private Shared Function Num(ByVal t As TextBox) As Double

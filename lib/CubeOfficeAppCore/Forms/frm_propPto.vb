@@ -111,7 +111,7 @@ Namespace CubeOfficeAppCore
             txt_coord_x.Enabled = singolo : txt_coord_y.Enabled = singolo : txt_coord_z.Enabled = singolo
             If singolo Then
                 txt_nome_punto.Text = p.Nome
-                Dim dec As Integer = CInt(var_global.dec_coord)
+                Dim dec As Integer = var_global.dec_coord
                 txt_coord_x.Text = p.Pos.x.MyOutFormat(dec) : txt_coord_y.Text = p.Pos.y.MyOutFormat(dec) : txt_coord_z.Text = p.Pos.z.MyOutFormat(dec)
                 ckb_FixedCoord.Checked = p.HasFixedCoords()
                 For Each r In p.Risorsa.Split("|"c).Where(Function(x) x <> "")
@@ -124,16 +124,16 @@ Namespace CubeOfficeAppCore
             lbl_font.Text = If(info.NomeFont = "[xxx]", molti, info.NomeFont)
             ListSimboli.Text = If(info.Simbolo = -10 OrElse info.Simbolo > 15, molti, info.Simbolo.ToString())
             txt_dim_font.Text = If(info.HFont = -10, molti, CDbl(info.HFont).MyOutFormat(2))
-            txt_dim_simb.Text = If(info.DimSimb = -10, molti, CDbl(info.DimSimb).MyOutFormat(2))
+            txt_dim_simb.Text = If(info.DimSimb = -10, molti, info.DimSimb.MyOutFormat(2))
             txt_etichetta.Text = If(singolo, p.Etichetta, invariato)
-            txt_rotaz_simb.Text = If(singolo, CDbl(p.RotSimb).MyOutFormat(4), invariato)
-            txt_offsetx.Text = If(singolo, CDbl(p.OffsetX).MyOutFormat(3), invariato)
-            txt_offsety.Text = If(singolo, CDbl(p.OffsetY).MyOutFormat(3), invariato)
-            txt_sqmx.Text = If(singolo, CDbl(p.sqmE).MyOutFormat(3), invariato)
-            txt_sqmy.Text = If(singolo, CDbl(p.sqmN).MyOutFormat(3), invariato)
-            txt_sqmz.Text = If(singolo, CDbl(p.sqmZ).MyOutFormat(3), invariato)
-            ImpostaColore(lbl_colore_simb, If(info.ColoreSimb = -10, -10, CInt(info.ColoreSimb)))
-            ImpostaColore(lbl_colore, If(info.ColoreTxt = -10, -10, CInt(info.ColoreTxt)))
+            txt_rotaz_simb.Text = If(singolo, p.RotSimb.MyOutFormat(4), invariato)
+            txt_offsetx.Text = If(singolo, p.OffsetX.MyOutFormat(3), invariato)
+            txt_offsety.Text = If(singolo, p.OffsetY.MyOutFormat(3), invariato)
+            txt_sqmx.Text = If(singolo, p.sqmE.MyOutFormat(3), invariato)
+            txt_sqmy.Text = If(singolo, p.sqmN.MyOutFormat(3), invariato)
+            txt_sqmz.Text = If(singolo, p.sqmZ.MyOutFormat(3), invariato)
+            ImpostaColore(lbl_colore_simb, If(info.ColoreSimb = -10, -10, info.ColoreSimb))
+            ImpostaColore(lbl_colore, If(info.ColoreTxt = -10, -10, info.ColoreTxt))
         End Sub
 
     End Class
