@@ -61,8 +61,7 @@ Namespace CubeOfficeAppCore
                 If lunghezze Is Nothing Then Continue For
                 For r = 1 To lunghezze.GetUpperBound(0)
                     If lunghezze Is lungChiuse AndAlso lunghezze(r) >= 3 AndAlso pos + lunghezze(r) - 1 <= pq.GetUpperBound(0) Then
-                        Dim da = pos
-                        buchi.Add({New CubeDoc.Types.co2d()}.Concat(Enumerable.Range(da, lunghezze(r)).Select(Function(k) New CubeDoc.Types.co2d(X(pq(k)), Y(pq(k))))).ToArray())
+                        buchi.Add({New CubeDoc.Types.co2d()}.Concat(Enumerable.Range(pos, lunghezze(r)).Select(Function(k) New CubeDoc.Types.co2d(X(pq(k)), Y(pq(k))))).ToArray())
                     End If
                     For k = pos To pos + lunghezze(r) - 2
                         If k + 1 <= pq.GetUpperBound(0) AndAlso pq(k) > 0 AndAlso pq(k + 1) > 0 Then lati.Add({unico(pq(k)), unico(pq(k + 1))})
