@@ -149,7 +149,7 @@ Namespace CubeOfficeAppCore
             Select Case CInt((New undo).LastCodeUndo().code)
                 Case 3 : id = 1105
                 Case 4 : id = 1106
-                Case 6 : id = 1104
+                Case AppShared.TipoComandoUndo.ComandoMacroCancellazione : id = 1104
                 Case 7 : id = 1107
                 Case 8 : id = 1108
                 Case 9 : id = 1117
@@ -160,7 +160,7 @@ Namespace CubeOfficeAppCore
                 Case 27 : id = 1113
                 Case 28 : id = 1174
                 Case 29 : id = 1111
-                Case 36 : id = 8
+                Case CubeUndoOpCode.UNDO_UNDOGROUP : id = 8
                 Case 37 : id = 1120
                 Case 38 : id = 803
                 Case 40 : id = 1116

@@ -97,7 +97,7 @@ Namespace CubeOfficeAppCore
         Private Shared Sub Applica(ByVal code As Short, ByVal r As BinaryReader, ByVal doc As CubeDoc.CubeDocument)
             Dim ents As CubeDoc.CubeEntDisPianta = doc.GetEntDisPianta()
             Select Case code
-                Case 1, 4, 8, 38, 40, UndoStack.ElementType.CADCopy, CubeDoc.Types.UndoEvents.urDelPoly
+                Case UndoIds.UndoCreaNuovoDisegno, 4, 8, 38, 40, UndoStack.ElementType.CADCopy, CubeDoc.Types.UndoEvents.urDelPoly
                     ' Entities added after the count are removed.
                     ents.DeleteAllPointsAfterIndex(r.ReadInt32())
                 Case 3, 5, AppShared.TipoComandoUndo.ComandoMacroCancellazione, 7, 9, 10, 16, 19, 24, 25, 26, 27, 37, 48, 97, 210,
@@ -129,7 +129,7 @@ Namespace CubeOfficeAppCore
                     For i As Integer = coppie.GetUpperBound(0) To 0 Step -1
                         ents.SwapEntities(coppie(i, 0), coppie(i, 1))
                     Next
-                Case 31, 32, 33, 34, 35, 54, 98, 124, 134, UndoStack.ElementType.TopoPointsZModifyAll
+                Case 31, AppShared.TipoComandoUndo.ComandoMacroModificaPuntiTopo, 33, 34, 35, 54, 98, 124, 134, UndoStack.ElementType.TopoPointsZModifyAll
                     Dim punti As CubeDoc.CubePuntiTopo = doc.GetPuntiTopo()
                     For i As Integer = 1 To r.ReadInt32()
                         punti.PointByIndex(r.ReadInt32()).ReadDataFromUndoStream(r)

@@ -29,7 +29,7 @@ Namespace CubeOfficeAppCore
             Next
             If facce.Count = 0 Then Return
             var_global.ReindirFileUndo()
-            var_global.MemUndo.Write(1S)
+            var_global.MemUndo.Write(CShort(UndoIds.UndoCreaNuovoDisegno))
             var_global.MemUndo.Write(CShort(ActiveWindowModule.getActiveWindow()))
             var_global.MemUndo.Write(ents.GetCount())
             var_global.MemUndo.Close()
@@ -133,7 +133,7 @@ Namespace CubeOfficeAppCore
                     If Not ThpCAD.real_intersection(x1, y1, x2, y2, e.VertexCoords(j).x, e.VertexCoords(j).y, e.VertexCoords(j + 1).x, e.VertexCoords(j + 1).y, xi, yi) Then Continue For
                     If primo Then
                         var_global.ReindirFileUndo()
-                        var_global.MemUndo.Write(1S)
+                        var_global.MemUndo.Write(CShort(UndoIds.UndoCreaNuovoDisegno))
                         var_global.MemUndo.Write(CShort(ActiveWindowModule.getActiveWindow()))
                         var_global.MemUndo.Write(ents.GetCount())
                         var_global.MemUndo.Close()

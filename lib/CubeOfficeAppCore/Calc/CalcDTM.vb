@@ -87,7 +87,7 @@ Namespace CubeOfficeAppCore
             Dim c = Doc().GetContorni().ContornoByIndex(idx)
             Dim ents = Doc().GetEntDisPianta()
             var_global.ReindirFileUndo()
-            var_global.MemUndo.Write(1S)
+            var_global.MemUndo.Write(CShort(UndoIds.UndoCreaNuovoDisegno))
             var_global.MemUndo.Write(CShort(ActiveWindowModule.getActiveWindow()))
             var_global.MemUndo.Write(ents.GetCount())
             var_global.MemUndo.Close()

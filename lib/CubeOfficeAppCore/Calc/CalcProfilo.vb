@@ -51,7 +51,7 @@ Namespace CubeOfficeAppCore
             Dim x0 = If(Double.IsNaN(lim.as_coRect2D().min.x), 0, lim.as_coRect2D().min.x)
             Dim y0 = If(Double.IsNaN(lim.as_coRect2D().min.y), 0, lim.as_coRect2D().min.y) - n * (zMax - zMin + 10)
             var_global.ReindirFileUndo()
-            var_global.MemUndo.Write(1S)
+            var_global.MemUndo.Write(CShort(UndoIds.UndoCreaNuovoDisegno))
             var_global.MemUndo.Write(CShort(ActiveWindowModule.getActiveWindow()))
             var_global.MemUndo.Write(ents.GetCount())
             var_global.MemUndo.Close()

@@ -46,7 +46,7 @@ Namespace CubeOfficeAppCore
             If Not New ClassTri().TriangolaPunti(X.ToArray(), Y.ToArray(), Z.ToArray(), pq, n, Nothing, Nothing, tx, ty, tz, 0) Then Return
             Dim ents = doc.GetEntDisPianta()
             var_global.ReindirFileUndo()
-            var_global.MemUndo.Write(1S)
+            var_global.MemUndo.Write(CShort(UndoIds.UndoCreaNuovoDisegno))
             var_global.MemUndo.Write(CShort(ActiveWindowModule.getActiveWindow()))
             var_global.MemUndo.Write(ents.GetCount())
             var_global.MemUndo.Close()

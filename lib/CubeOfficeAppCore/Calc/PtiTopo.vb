@@ -175,7 +175,7 @@ Namespace CubeOfficeAppCore
         ' The points as they are, for undo (record 32: count, then index and data of each).
         Private Shared Sub UndoPunti(scelti As List(Of Integer))
             var_global.ReindirFileUndo()
-            var_global.MemUndo.Write(32S)
+            var_global.MemUndo.Write(CShort(AppShared.TipoComandoUndo.ComandoMacroModificaPuntiTopo))
             var_global.MemUndo.Write(CShort(ActiveWindowModule.getActiveWindow()))
             var_global.MemUndo.Write(scelti.Count)
             For Each i In scelti

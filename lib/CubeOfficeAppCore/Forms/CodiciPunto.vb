@@ -74,7 +74,7 @@ Namespace CubeOfficeAppCore
             End If
             Dim ents = doc.GetEntDisPianta()
             var_global.ReindirFileUndo()
-            var_global.MemUndo.Write(CShort(1))
+            var_global.MemUndo.Write(CShort(UndoIds.UndoCreaNuovoDisegno))
             var_global.MemUndo.Write(CShort(mFinestra))
             var_global.MemUndo.Write(ents.GetCount())
             var_global.MemUndo.Close()

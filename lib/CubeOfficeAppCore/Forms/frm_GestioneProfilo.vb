@@ -69,7 +69,7 @@ Namespace CubeOfficeAppCore
             Dim x0 As Double = 0
             If Profilo Is Nothing Then
                 var_global.ReindirFileUndo()
-                var_global.MemUndo.Write(1S)
+                var_global.MemUndo.Write(CShort(UndoIds.UndoCreaNuovoDisegno))
                 var_global.MemUndo.Write(CShort(ActiveWindowModule.getActiveWindow()))
                 var_global.MemUndo.Write(ents.GetCount())
                 var_global.MemUndo.Close()

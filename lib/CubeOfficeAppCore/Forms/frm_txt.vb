@@ -41,7 +41,7 @@ Namespace CubeOfficeAppCore
             Dim h As Double = Val(TxtAltezza.Text.Replace(",", ".")) / 1000
             Dim ep = var_global.getActiveDocument().GetEntDisPianta()
             var_global.ReindirFileUndo()
-            var_global.MemUndo.Write(CShort(1))
+            var_global.MemUndo.Write(CShort(UndoIds.UndoCreaNuovoDisegno))
             var_global.MemUndo.Write(CShort(Finestra))
             var_global.MemUndo.Write(ep.GetCount())
             var_global.MemUndo.Close()
