@@ -104,7 +104,7 @@ Namespace CubeOfficeAppCore
             For i = 1 To ents.GetCount()
                 Dim e = ents.EntDisPiantaByIndex(i)
                 If Not e.IsDeleted() AndAlso e.Stri = EtichettaTIN(c) Then
-                    e.Tipo = 0
+                    e.Tipo = EntityTypeEnum.Nullo
                     n += 1
                 End If
             Next

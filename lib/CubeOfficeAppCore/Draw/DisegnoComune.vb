@@ -85,21 +85,21 @@ Namespace CubeOfficeAppCore
         Friend Function Polilinee(ByVal ent As Disegno) As List(Of co3d())
             Dim l As New List(Of co3d())
             Select Case ent.Tipo
-                Case 1, 11
+                Case EntityTypeEnum.Linea, EntityTypeEnum.RigaMisura
                     l.Add(New co3d() {ent.VertexCoords(1), ent.VertexCoords(2)})
-                Case 3, 4
+                Case EntityTypeEnum.Cerchio, EntityTypeEnum.Arco
                     Dim c As co3d = ent.VertexCoords(1)
                     Dim r As Double = ent.VertexCoords(2).x
-                    Dim a0 As Double = If(ent.Tipo = 3, 0, ent.VertexCoords(2).y)
-                    Dim sw As Double = If(ent.Tipo = 3, 2 * PI, ent.VertexCoords(2).z)
+                    Dim a0 As Double = If(ent.Tipo = EntityTypeEnum.Cerchio, 0, ent.VertexCoords(2).y)
+                    Dim sw As Double = If(ent.Tipo = EntityTypeEnum.Cerchio, 2 * PI, ent.VertexCoords(2).z)
                     Dim p(PassiCerchio) As co3d
                     For i As Integer = 0 To PassiCerchio
                         p(i) = PuntoArco(c, r, a0 + sw * i / PassiCerchio)
                     Next
                     l.Add(p)
-                Case 5, 10
+                Case EntityTypeEnum.Punto, EntityTypeEnum.Testo
                     l.Add(New co3d() {ent.VertexCoords(1)})
-                Case 9
+                Case EntityTypeEnum.FACCE3D
                     l.Add(New co3d() {ent.VertexCoords(1), ent.VertexCoords(2), ent.VertexCoords(3), ent.VertexCoords(1)})
                 Case Else
                     If ent.Num > 0 Then
@@ -123,12 +123,12 @@ Namespace CubeOfficeAppCore
         Friend Function Grips(ByVal ent As Disegno, ByVal ctrl As Boolean) As List(Of GripEnt)
             Dim l As New List(Of GripEnt)
             Select Case ent.Tipo
-                Case 1, 11
+                Case EntityTypeEnum.Linea, EntityTypeEnum.RigaMisura
                     Dim a As co3d = ent.VertexCoords(1), b As co3d = ent.VertexCoords(2)
                     AggiungiGrip(l, a, 1)
                     AggiungiGrip(l, b, 2)
                     AggiungiGrip(l, Punto((a.x + b.x) / 2, (a.y + b.y) / 2, (a.z + b.z) / 2), If(ctrl, 4S, 3S))
-                Case 3
+                Case EntityTypeEnum.Cerchio
                     Dim c As co3d = ent.VertexCoords(1)
                     AggiungiGrip(l, c, If(ctrl, 6S, 5S))
                     For q As Integer = 0 To 3
@@ -136,7 +136,7 @@ Namespace CubeOfficeAppCore
                         g.Pos = PuntoArco(c, ent.VertexCoords(2).x, q * PI / 2) : g.Tipo = 7 : g.P1 = c
                         l.Add(g)
                     Next
-                Case 4
+                Case EntityTypeEnum.Arco
                     Dim c As co3d = ent.VertexCoords(1), r As Double = ent.VertexCoords(2).x
                     Dim a0 As Double = ent.VertexCoords(2).y, sw As Double = ent.VertexCoords(2).z
                     Dim ini As co3d = PuntoArco(c, r, a0), fin As co3d = PuntoArco(c, r, a0 + sw), med As co3d = PuntoArco(c, r, a0 + sw / 2)
@@ -146,9 +146,9 @@ Namespace CubeOfficeAppCore
                     l.Add(g)
                     g.Pos = fin : g.Tipo = 11 : g.P1 = ini : g.P2 = med
                     l.Add(g)
-                Case 5, 10
+                Case EntityTypeEnum.Punto, EntityTypeEnum.Testo
                     AggiungiGrip(l, ent.VertexCoords(1), If(ctrl, 17S, 16S))
-                Case 9
+                Case EntityTypeEnum.FACCE3D
                     For i As Integer = 1 To 3
                         AggiungiGrip(l, ent.VertexCoords(i), 28, i)
                     Next

@@ -369,13 +369,13 @@ Namespace CubeOfficeAppCore
             Using pen As Pen = GrafPianta.PennaEnt(ED, spessori), brush As New SolidBrush(pen.Color)
                 Dim pl As List(Of co3d()) = Polilinee(ED)
                 Select Case ED.Tipo
-                    Case 7, 9
+                    Case EntityTypeEnum.Campitura, EntityTypeEnum.FACCE3D
                         If pl.Count > 0 AndAlso pl(0).Length > 2 Then
                             Dim pts As PointF() = pl(0).Select(Function(p) Proietta(p)).ToArray()
-                            If (ED.Tipo = 7 OrElse triFill) AndAlso EntroLimiti(pts) Then g.FillPolygon(brush, pts)
+                            If (ED.Tipo = EntityTypeEnum.Campitura OrElse triFill) AndAlso EntroLimiti(pts) Then g.FillPolygon(brush, pts)
                             DisegnaSpezzata(g, pen, pts)
                         End If
-                    Case 10
+                    Case EntityTypeEnum.Testo
                         Dim p As PointF = Proietta(ED.VertexCoords(1))
                         Using f As New Font(CStr(If(String.IsNullOrEmpty(ED.StriNomi), "Arial", ED.StriNomi)), Max(CSng(ED.VertexCoords(2).x * var_global.CharFact * fatt), 1.0F))
                             g.DrawString(ED.Stri, f, brush, p.X, p.Y)

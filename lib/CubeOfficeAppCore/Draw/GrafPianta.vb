@@ -237,17 +237,17 @@ Namespace CubeOfficeAppCore
             Dim r = R2S
             Using pen As Pen = PennaEnt(ED, spessori), brush As New SolidBrush(pen.Color)
                 Select Case ED.Tipo
-                    Case 7
+                    Case EntityTypeEnum.Campitura
                         Dim pl = Polilinee(ED)
                         If pl.Count > 0 AndAlso pl(0).Length > 2 Then
                             Dim pts As PointF() = pl(0).Select(Function(p) Scr(r, p)).ToArray()
                             If EntroLimiti(pts) Then g.FillPolygon(brush, pts)
                         End If
-                    Case 9
+                    Case EntityTypeEnum.FACCE3D
                         Dim pts As PointF() = Polilinee(ED)(0).Select(Function(p) Scr(r, p)).ToArray()
                         If triFill AndAlso EntroLimiti(pts) Then g.FillPolygon(brush, pts)
                         DisegnaSpezzata(g, pen, pts)
-                    Case 10
+                    Case EntityTypeEnum.Testo
                         DisegnaTesto(g, ED, brush, backColor, r)
                     Case Else
                         DisegnaPolilinee(g, pen, Polilinee(ED), r)

@@ -62,7 +62,7 @@ Namespace CubeOfficeAppCore
             End If
             If conEntita Then
                 For Each d In doc.EntDisPianta.Items
-                    If d.NumBlocco <> 0 AndAlso d.NumBlocco = s.idLibretto Then d.Tipo = 0
+                    If d.NumBlocco <> 0 AndAlso d.NumBlocco = s.idLibretto Then d.Tipo = EntityTypeEnum.Nullo
                 Next
             End If
             fb.Surveys.Remove(s)

@@ -86,7 +86,7 @@ Public Class FinestraTaglio
             End If
             If Not via AndAlso parti Is Nothing Then Continue For
             MemorizzaDatiUndoCAD(registrate, ent, i)
-            If via Then ent.Tipo = 0 : Continue For
+            If via Then ent.Tipo = EntityTypeEnum.Nullo : Continue For
             For k = 0 To parti.Count - 1
                 Dim d = If(k = 0, ent, ent.CloneEx(0))
                 d.SetVertexCount(parti(k).Count)
