@@ -322,8 +322,8 @@ Partial Class rito
 
                         ' An index already in the list is not added again, so the list never holds
                         ' duplicates.
-                        For Lmsg373 As Integer = 1 To var_global.ContaAccumuloEnt
-                            If numSelected = var_global.AccumulaEnt(Lmsg373 - 1) Then GoTo FinePrimoFor
+                        For iAccumulo As Integer = 1 To var_global.ContaAccumuloEnt
+                            If numSelected = var_global.AccumulaEnt(iAccumulo - 1) Then GoTo FinePrimoFor
                         Next
 
                         var_global.ContaAccumuloEnt = var_global.ContaAccumuloEnt + 1
@@ -332,14 +332,14 @@ Partial Class rito
                     Else
                         If var_global.ContaAccumuloEnt Then
 
-                            For Lmsg0373 As Integer = 1 To var_global.ContaAccumuloEnt
-                                If numSelected = var_global.AccumulaEnt(Lmsg0373 - 1) Then
+                            For iAccumulo As Integer = 1 To var_global.ContaAccumuloEnt
+                                If numSelected = var_global.AccumulaEnt(iAccumulo - 1) Then
 
                                     ' Later entries shift down by one. The array is not shrunk;
                                     ' only the count drops. Example: [4,7,9] without 7 becomes
                                     ' [4,9,9] with a count of 2.
-                                    For Lmsg1373 As Integer = Lmsg0373 + 1 To var_global.ContaAccumuloEnt
-                                        var_global.AccumulaEnt(Lmsg1373 - 2) = var_global.AccumulaEnt(Lmsg1373 - 1)
+                                    For jAccumulo As Integer = iAccumulo + 1 To var_global.ContaAccumuloEnt
+                                        var_global.AccumulaEnt(jAccumulo - 2) = var_global.AccumulaEnt(jAccumulo - 1)
                                     Next
 
                                     var_global.ContaAccumuloEnt = var_global.ContaAccumuloEnt - 1
