@@ -60,7 +60,7 @@ Module Rito_InviaComando
                 rito.AspettaStringa = False
                 CompletaComando(L_CmdIS, r2s2d, StriCmd)
                 Exit Sub
-            ElseIf L_CmdIS.VarCmdP = MsgLoaderImp.GetMsg(492) And L_CmdIS.VarCmdS = 4 AndAlso ActWnd = 1 Then
+            ElseIf L_CmdIS.VarCmdP = MsgLoaderImp.GetMsg(492) And L_CmdIS.VarCmdS = 4 AndAlso ActWnd = AppWindowIDs.ActiveWindowEnum.CAD_WINDOW Then
                 Cmd_dyntext.DisegnaTestoDinamico(StriCmd, EntDisPianta)
                 Exit Sub
             ElseIf L_CmdIS.VarCmdP = "" And rito.TipoGrips > 0 Then
@@ -308,14 +308,14 @@ Module Rito_InviaComando
                     rito.ImportaFileShape()
                     L_CmdIS.CmdTrasp = False
 
-                ' Printing is refused in view 3, and view 1 opens the print dialog. Any other view
+                ' Printing is refused in the 3D view, and the 2D view opens the print dialog. Any other view
                 ' does nothing.
                 Case ClsCmd.GetCmdName(9)
                     ' Stampa.
-                    If (ActWnd = 3) Then
+                    If (ActWnd = AppWindowIDs.ActiveWindowEnum.CAD3D_WINDOW) Then
                         MessageBox.Show(MsgLoaderImp.GetMsg(503), MsgLoaderImp.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                         Exit Sub
-                    ElseIf (ActWnd = 1) Then
+                    ElseIf (ActWnd = AppWindowIDs.ActiveWindowEnum.CAD_WINDOW) Then
 
                         rito.LblIstruz.Text = MsgLoaderImp.GetMsg(434)
                         L_CmdIS.CmdTrasp = False
@@ -546,12 +546,12 @@ Module Rito_InviaComando
 
                     'Nuovo comando zoom completo dalla barra del ribbon
                 Case ClsCmd.GetCmdName(1095)
-                    ' In views 1 and 2 a dynamic pan starts: the view follows the mouse dragged
+                    ' In the 2D and section views a dynamic pan starts: the view follows the mouse dragged
                     ' with the left button until x is typed. Here it is refused while any
                     ' transparent command is active, with no exception for 2626, and the hand
-                    ' cursor is set only in view 1. In view 3 the toolbar switches to dynamic pan,
+                    ' cursor is set only in the 2D view. In the 3D view the toolbar switches to dynamic pan,
                     ' with selection and orbit unchecked.
-                    If ActWnd = 1 Or ActWnd = 2 Then
+                    If ActWnd = AppWindowIDs.ActiveWindowEnum.CAD_WINDOW Or ActWnd = AppWindowIDs.ActiveWindowEnum.Sezione Then
                         If (L_CmdIS.CmdTrasp = True) Then
                             MessageBox.Show(MsgLoaderImp.GetMsg(504), MsgLoaderImp.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                             Exit Sub
@@ -561,11 +561,11 @@ Module Rito_InviaComando
                             rito.LblIstruz.Text = MsgLoaderImp.GetMsg(440) 'Pan dinamico (X=Fine)
                             L_CmdIS.VarCmdP = StriCmd : L_CmdIS.VarCmdS = 1 : L_CmdIS.VarCmdOpDef = MsgLoaderImp.GetMsg(1380)
                             L_CmdIS.CmdTrasp = True
-                            If ActWnd = 1 Then
+                            If ActWnd = AppWindowIDs.ActiveWindowEnum.CAD_WINDOW Then
                                 rito.mCAD2DWindow.PicCADPianta.Cursor = Cursors.Hand
                             End If
                         End If
-                    ElseIf ActWnd = 3 Then
+                    ElseIf ActWnd = AppWindowIDs.ActiveWindowEnum.CAD3D_WINDOW Then
                         rito.mCAD3DWindow.btnSelezione3D.Checked = False
                         rito.mCAD3DWindow.btnPanDinamico3D.Checked = True
                         rito.mCAD3DWindow.btnOrbita3D.Checked = False
@@ -579,7 +579,7 @@ Module Rito_InviaComando
                         var_global.frm_ZoomFin = Nothing
                     Else
                         var_global.frm_ZoomFin = New frm_ZoomFin
-                        If ActWnd = 1 Then
+                        If ActWnd = AppWindowIDs.ActiveWindowEnum.CAD_WINDOW Then
                             ' The window is placed at the top-right corner of the drawing area.
                             ' The client point is (picture width minus form width, 0), converted
                             ' to screen coordinates; an 800-pixel picture and a 200-pixel form
@@ -587,7 +587,7 @@ Module Rito_InviaComando
                             ' above it.
                             var_global.frm_ZoomFin.Location = rito.mCAD2DWindow.PicCADPianta.PointToScreen(New Point(rito.mCAD2DWindow.PicCADPianta.Width - var_global.frm_ZoomFin.Width, 0))
                             var_global.frm_ZoomFin.Show(rito)
-                        ElseIf ActWnd = 3 Then
+                        ElseIf ActWnd = AppWindowIDs.ActiveWindowEnum.CAD3D_WINDOW Then
                             var_global.frm_ZoomFin.Location = rito.mCAD3DWindow.PicCAD3D.PointToScreen(New Point(rito.mCAD3DWindow.PicCAD3D.Width - var_global.frm_ZoomFin.Width, 0))
                             var_global.frm_ZoomFin.Show(rito)
                         Else
