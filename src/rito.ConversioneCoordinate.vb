@@ -226,7 +226,7 @@ Partial Public Class rito
             CubeOfficeAppCore.var_global.ReindirFileUndo()
             ' Undo record layout: Int16 31 (2 bytes), Int16 window id (2 bytes), then a 4-byte
             ' slot for the record count at offset 4, then the per-point data.
-            CubeOfficeAppCore.var_global.MemUndo.Write(System.Convert.ToInt16(31S))
+            CubeOfficeAppCore.var_global.MemUndo.Write(31S)
             CubeOfficeAppCore.var_global.MemUndo.Write(CShort(activeWd))
             CubeOfficeAppCore.var_global.MemUndo.Seek(4, IO.SeekOrigin.Current)
             Dim TotRipetizioni As Integer = 0

@@ -46,7 +46,7 @@ Partial Class rito
             'memorizza dati per poter tornare indietro
             var_global.ReindirFileUndo()
             '------------------------------------------------------
-            var_global.MemUndo.Write(Convert.ToInt16(9S))
+            var_global.MemUndo.Write(9S)
             var_global.MemUndo.Write(CType(mCADWindow, Short))
             ' The header is a 2-byte record code and a 2-byte window id, so this skip reserves the
             ' 4-byte item count at offset 4, to be filled in once the loop is done.
@@ -113,7 +113,7 @@ Partial Class rito
             'memorizza dati per poter tornare indietro
             var_global.ReindirFileUndo()
             '------------------------------------------------------
-            var_global.MemUndo.Write(Convert.ToInt16(9S))
+            var_global.MemUndo.Write(9S)
             var_global.MemUndo.Write(CType(mCADWindow, Short))
             var_global.MemUndo.Seek(4, SeekOrigin.Current)
 
@@ -177,7 +177,7 @@ Partial Class rito
             'memorizza dati per poter tornare indietro
             var_global.ReindirFileUndo()
             '------------------------------------------------------
-            var_global.MemUndo.Write(Convert.ToInt16(9S))
+            var_global.MemUndo.Write(9S)
             var_global.MemUndo.Write(CType(mCADWindow, Short))
             var_global.MemUndo.Seek(4, SeekOrigin.Current)
 
@@ -246,7 +246,7 @@ Partial Class rito
             If EstraiCoordinate(StriCmd, PtDes, TipoCoo, 0, "") Then
                 If TipoCoo = 0 Then
                     ' The direction check runs only when TipoCoo is 0.
-                    mCAD2DWindow.ControlloDirezione(CmdExternalData.P1Click.x, CmdExternalData.P1Click.y, CmdExternalData.P1Click.z, PtDes.x, PtDes.y, PtDes.z, CType(0S, Short))
+                    mCAD2DWindow.ControlloDirezione(CmdExternalData.P1Click.x, CmdExternalData.P1Click.y, CmdExternalData.P1Click.z, PtDes.x, PtDes.y, PtDes.z, 0S)
                 End If
 
                 ' A second point equal to the first in X and Y, with Z within Teta, is ignored.

@@ -423,7 +423,7 @@ Partial Public Class rito
             NumeroLinee = MyPuntiTopo.GetCount
             'salvataggio undo
             ReindirFileUndo()
-            MemUndo.Write(Convert.ToInt16(30S))
+            MemUndo.Write(30S)
             MemUndo.Write(CShort(activeWindow))
 
 
