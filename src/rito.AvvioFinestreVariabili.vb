@@ -136,7 +136,7 @@ Partial Public Class rito
                 ' Close raises uaeidFormClosed, whose handler sets the field to Nothing, so the
                 ' field is checked again before Dispose.
                 If Not IsNothing(mCAD3DWindow) Then
-                    CType(mCAD3DWindow, System.ComponentModel.Component).Dispose()
+                    mCAD3DWindow.Dispose()
                     mCAD3DWindow = Nothing
                 End If
             End If
@@ -156,7 +156,7 @@ Partial Public Class rito
                 mFieldbookWindow.Close()
 
                 If Not IsNothing(mFieldbookWindow) Then
-                    CType(mFieldbookWindow, System.ComponentModel.Component).Dispose()
+                    mFieldbookWindow.Dispose()
                     mFieldbookWindow = Nothing
                 End If
             End If
@@ -166,7 +166,7 @@ Partial Public Class rito
                 mTablePointView.Close()
 
                 If Not IsNothing(mTablePointView) Then
-                    CType(mTablePointView, System.ComponentModel.Component).Dispose()
+                    mTablePointView.Dispose()
                     mTablePointView = Nothing
                 End If
             End If

@@ -59,7 +59,7 @@ Partial Public Class rito
                         If PuntoNotSel Then
                             ' This draws a 10 by 10 pixel square centred on the screen point. The
                             ' -5 is half the size, so the two must change together.
-                            BufferGr.FillRectangle(CType(PtNotBrush, Brush), .RealToScreenX(Notevoli(ii).x) - 5, .RealToScreenY(Notevoli(ii).y) - 5, 10, 10)
+                            BufferGr.FillRectangle(PtNotBrush, .RealToScreenX(Notevoli(ii).x) - 5, .RealToScreenY(Notevoli(ii).y) - 5, 10, 10)
                             PtNotBrush.Dispose()
                             Exit Sub
                         End If
@@ -82,7 +82,7 @@ Partial Public Class rito
                     For ii = 1 To 5
                         PuntoNotSel = SiPuntoSel(Notevoli(ii).x, Notevoli(ii).y, cdsx, cdsy)
                         If PuntoNotSel Then
-                            BufferGr.FillRectangle(CType(PtNotBrush, Brush), .RealToScreenX(Notevoli(ii).x) - 5, .RealToScreenY(Notevoli(ii).y) - 5, 10, 10)
+                            BufferGr.FillRectangle(PtNotBrush, .RealToScreenX(Notevoli(ii).x) - 5, .RealToScreenY(Notevoli(ii).y) - 5, 10, 10)
                             PtNotBrush.Dispose()
                             Exit Sub
                         End If
@@ -106,7 +106,7 @@ Partial Public Class rito
                     For ii = 1 To 4
                         PuntoNotSel = SiPuntoSel(Notevoli(ii).x, Notevoli(ii).y, cdsx, cdsy)
                         If PuntoNotSel Then
-                            BufferGr.FillRectangle(CType(PtNotBrush, Brush), .RealToScreenX(Notevoli(ii).x) - 5, .RealToScreenY(Notevoli(ii).y) - 5, 10, 10)
+                            BufferGr.FillRectangle(PtNotBrush, .RealToScreenX(Notevoli(ii).x) - 5, .RealToScreenY(Notevoli(ii).y) - 5, 10, 10)
                             PtNotBrush.Dispose()
                             Exit Sub
                         End If
@@ -119,7 +119,7 @@ Partial Public Class rito
                     Notevoli(1).y = EntCad.VertexCoords(1).y
                     PuntoNotSel = SiPuntoSel(Notevoli(1).x, Notevoli(1).y, cdsx, cdsy)
                     If PuntoNotSel = True Then
-                        BufferGr.FillRectangle(CType(PtNotBrush, Brush), .RealToScreenX(Notevoli(1).x) - 5, .RealToScreenY(Notevoli(1).y) - 5, 10, 10)
+                        BufferGr.FillRectangle(PtNotBrush, .RealToScreenX(Notevoli(1).x) - 5, .RealToScreenY(Notevoli(1).y) - 5, 10, 10)
                         PtNotBrush.Dispose()
                         Exit Sub
                     End If
@@ -133,7 +133,7 @@ Partial Public Class rito
                         Notevoli(1).y = EntCad.VertexCoords(i).y
                         PuntoNotSel = SiPuntoSel(Notevoli(1).x, Notevoli(1).y, cdsx, cdsy)
                         If PuntoNotSel = True Then
-                            BufferGr.FillRectangle(CType(PtNotBrush, Brush), .RealToScreenX(Notevoli(1).x) - 5, .RealToScreenY(Notevoli(1).y) - 5, 10, 10)
+                            BufferGr.FillRectangle(PtNotBrush, .RealToScreenX(Notevoli(1).x) - 5, .RealToScreenY(Notevoli(1).y) - 5, 10, 10)
                             PtNotBrush.Dispose()
                             Exit Sub
                         End If
@@ -143,7 +143,7 @@ Partial Public Class rito
                     BaricPoliline(EntCad, Notevoli(1).x, Notevoli(1).y, 0)
                     PuntoNotSel = SiPuntoSel(Notevoli(1).x, Notevoli(1).y, cdsx, cdsy)
                     If PuntoNotSel = True Then
-                        BufferGr.FillRectangle(CType(PtNotBrush, Brush), .RealToScreenX(Notevoli(1).x) - 5, .RealToScreenY(Notevoli(1).y) - 5, 10, 10)
+                        BufferGr.FillRectangle(PtNotBrush, .RealToScreenX(Notevoli(1).x) - 5, .RealToScreenY(Notevoli(1).y) - 5, 10, 10)
                         PtNotBrush.Dispose()
                         Exit Sub
                     End If
@@ -154,7 +154,7 @@ Partial Public Class rito
                         Notevoli(1).y = EntCad.VertexCoords(i).y
                         PuntoNotSel = SiPuntoSel(Notevoli(1).x, Notevoli(1).y, cdsx, cdsy)
                         If PuntoNotSel = True Then
-                            BufferGr.FillRectangle(CType(PtNotBrush, Brush), .RealToScreenX(Notevoli(1).x) - 5, .RealToScreenY(Notevoli(1).y) - 5, 10, 10)
+                            BufferGr.FillRectangle(PtNotBrush, .RealToScreenX(Notevoli(1).x) - 5, .RealToScreenY(Notevoli(1).y) - 5, 10, 10)
                             PtNotBrush.Dispose()
                             Exit Sub
                         End If
@@ -165,7 +165,7 @@ Partial Public Class rito
                     Notevoli(1).y = (EntCad.VertexCoords(1).y + EntCad.VertexCoords(2).y + EntCad.VertexCoords(3).y) / 3
                     PuntoNotSel = SiPuntoSel(Notevoli(1).x, Notevoli(1).y, cdsx, cdsy)
                     If PuntoNotSel = True Then
-                        BufferGr.FillRectangle(CType(PtNotBrush, Brush), .RealToScreenX(Notevoli(1).x) - 5, .RealToScreenY(Notevoli(1).y) - 5, 10, 10)
+                        BufferGr.FillRectangle(PtNotBrush, .RealToScreenX(Notevoli(1).x) - 5, .RealToScreenY(Notevoli(1).y) - 5, 10, 10)
                         PtNotBrush.Dispose()
                         Exit Sub
                     End If
@@ -176,7 +176,7 @@ Partial Public Class rito
                     Notevoli(1).y = EntCad.VertexCoords(1).y
                     PuntoNotSel = SiPuntoSel(Notevoli(1).x, Notevoli(1).y, cdsx, cdsy)
                     If PuntoNotSel = True Then
-                        BufferGr.FillRectangle(CType(PtNotBrush, Brush), .RealToScreenX(Notevoli(1).x) - 5, .RealToScreenY(Notevoli(1).y) - 5, 10, 10)
+                        BufferGr.FillRectangle(PtNotBrush, .RealToScreenX(Notevoli(1).x) - 5, .RealToScreenY(Notevoli(1).y) - 5, 10, 10)
                         PtNotBrush.Dispose()
                         Exit Sub
                     End If
@@ -185,7 +185,7 @@ Partial Public Class rito
                     Notevoli(1).y = EntCad.VertexCoords(1).y + EntCad.VertexCoords(0).x * 0.5 * Math.Cos(EntCad.VertexCoords(2).y + Math.PI / 2)
                     PuntoNotSel = SiPuntoSel(Notevoli(1).x, Notevoli(1).y, cdsx, cdsy)
                     If PuntoNotSel = True Then
-                        BufferGr.FillRectangle(CType(PtNotBrush, Brush), .RealToScreenX(Notevoli(1).x) - 5, .RealToScreenY(Notevoli(1).y) - 5, 10, 10)
+                        BufferGr.FillRectangle(PtNotBrush, .RealToScreenX(Notevoli(1).x) - 5, .RealToScreenY(Notevoli(1).y) - 5, 10, 10)
                         PtNotBrush.Dispose()
                         Exit Sub
                     End If
@@ -198,7 +198,7 @@ Partial Public Class rito
                         Notevoli(1).y = EntCad.VertexCoords(i).y
                         PuntoNotSel = SiPuntoSel(Notevoli(1).x, Notevoli(1).y, cdsx, cdsy)
                         If PuntoNotSel = True Then
-                            BufferGr.FillRectangle(CType(PtNotBrush, Brush), .RealToScreenX(Notevoli(1).x) - 5, .RealToScreenY(Notevoli(1).y) - 5, 10, 10)
+                            BufferGr.FillRectangle(PtNotBrush, .RealToScreenX(Notevoli(1).x) - 5, .RealToScreenY(Notevoli(1).y) - 5, 10, 10)
                             PtNotBrush.Dispose()
                             Exit Sub
                         End If
@@ -208,7 +208,7 @@ Partial Public Class rito
                     BaricPoliline(EntCad, Notevoli(1).x, Notevoli(1).y, 0)
                     PuntoNotSel = SiPuntoSel(Notevoli(1).x, Notevoli(1).y, cdsx, cdsy)
                     If PuntoNotSel = True Then
-                        BufferGr.FillRectangle(CType(PtNotBrush, Brush), .RealToScreenX(Notevoli(1).x) - 5, .RealToScreenY(Notevoli(1).y) - 5, 10, 10)
+                        BufferGr.FillRectangle(PtNotBrush, .RealToScreenX(Notevoli(1).x) - 5, .RealToScreenY(Notevoli(1).y) - 5, 10, 10)
                         PtNotBrush.Dispose()
                         Exit Sub
                     End If
@@ -236,7 +236,7 @@ Partial Public Class rito
                     For ii = 1 To 4
                         PuntoNotSel = SiPuntoSel(Notevoli(ii).x, Notevoli(ii).y, cdsx, cdsy)
                         If PuntoNotSel Then
-                            BufferGr.FillRectangle(CType(PtNotBrush, Brush), .RealToScreenX(Notevoli(ii).x) - 5, .RealToScreenY(Notevoli(ii).y) - 5, 10, 10)
+                            BufferGr.FillRectangle(PtNotBrush, .RealToScreenX(Notevoli(ii).x) - 5, .RealToScreenY(Notevoli(ii).y) - 5, 10, 10)
                             PtNotBrush.Dispose()
                             Exit Sub
                         End If
@@ -259,7 +259,7 @@ Partial Public Class rito
                     For ii = 1 To 5
                         PuntoNotSel = SiPuntoSel(Notevoli(ii).x, Notevoli(ii).y, cdsx, cdsy)
                         If PuntoNotSel Then
-                            BufferGr.FillRectangle(CType(PtNotBrush, Brush), .RealToScreenX(Notevoli(ii).x) - 5, .RealToScreenY(Notevoli(ii).y) - 5, 10, 10)
+                            BufferGr.FillRectangle(PtNotBrush, .RealToScreenX(Notevoli(ii).x) - 5, .RealToScreenY(Notevoli(ii).y) - 5, 10, 10)
                             PtNotBrush.Dispose()
                             Exit Sub
                         End If
@@ -273,7 +273,7 @@ Partial Public Class rito
                         Notevoli(1).y = EntCad.VertexCoords(i).y
                         PuntoNotSel = SiPuntoSel(Notevoli(1).x, Notevoli(1).y, cdsx, cdsy)
                         If PuntoNotSel = True Then
-                            BufferGr.FillRectangle(CType(PtNotBrush, Brush), .RealToScreenX(Notevoli(1).x) - 5, .RealToScreenY(Notevoli(1).y) - 5, 10, 10)
+                            BufferGr.FillRectangle(PtNotBrush, .RealToScreenX(Notevoli(1).x) - 5, .RealToScreenY(Notevoli(1).y) - 5, 10, 10)
                             PtNotBrush.Dispose()
                             Exit Sub
                         End If
@@ -283,7 +283,7 @@ Partial Public Class rito
                     BaricPoliline(EntCad, Notevoli(1).x, Notevoli(1).y, 0)
                     PuntoNotSel = SiPuntoSel(Notevoli(1).x, Notevoli(1).y, cdsx, cdsy)
                     If PuntoNotSel = True Then
-                        BufferGr.FillRectangle(CType(PtNotBrush, Brush), .RealToScreenX(Notevoli(1).x) - 5, .RealToScreenY(Notevoli(1).y) - 5, 10, 10)
+                        BufferGr.FillRectangle(PtNotBrush, .RealToScreenX(Notevoli(1).x) - 5, .RealToScreenY(Notevoli(1).y) - 5, 10, 10)
                         PtNotBrush.Dispose()
                         Exit Sub
                     End If
@@ -301,7 +301,7 @@ Partial Public Class rito
                     PuntoNotSel = SiPuntoSel(Notevoli(1).x, Notevoli(1).y, cdsx, cdsy)
 
                     If PuntoNotSel Then
-                        BufferGr.FillRectangle(CType(PtNotBrush, Brush), .RealToScreenX(Notevoli(1).x) - 5, .RealToScreenY(Notevoli(1).y) - 5, 10, 10)
+                        BufferGr.FillRectangle(PtNotBrush, .RealToScreenX(Notevoli(1).x) - 5, .RealToScreenY(Notevoli(1).y) - 5, 10, 10)
                         PtNotBrush.Dispose()
                         Exit Sub
                     End If
@@ -316,7 +316,7 @@ Partial Public Class rito
                     For ii = 1 To 2
                         PuntoNotSel = SiPuntoSel(Notevoli(ii).x, Notevoli(ii).y, cdsx, cdsy)
                         If PuntoNotSel Then
-                            BufferGr.FillRectangle(CType(PtNotBrush, Brush), .RealToScreenX(Notevoli(ii).x) - 5, .RealToScreenY(Notevoli(ii).y) - 5, 10, 10)
+                            BufferGr.FillRectangle(PtNotBrush, .RealToScreenX(Notevoli(ii).x) - 5, .RealToScreenY(Notevoli(ii).y) - 5, 10, 10)
                             PtNotBrush.Dispose()
                             Exit Sub
                         End If
@@ -331,7 +331,7 @@ Partial Public Class rito
                         Notevoli(1).y = EntCad.VertexCoords(i).y
                         PuntoNotSel = SiPuntoSel(Notevoli(1).x, Notevoli(1).y, cdsx, cdsy)
                         If PuntoNotSel = True Then
-                            BufferGr.FillRectangle(CType(PtNotBrush, Brush), .RealToScreenX(Notevoli(1).x) - 5, .RealToScreenY(Notevoli(1).y) - 5, 10, 10)
+                            BufferGr.FillRectangle(PtNotBrush, .RealToScreenX(Notevoli(1).x) - 5, .RealToScreenY(Notevoli(1).y) - 5, 10, 10)
                             PtNotBrush.Dispose()
                             Exit Sub
                         End If
@@ -341,7 +341,7 @@ Partial Public Class rito
                     BaricPoliline(EntCad, Notevoli(1).x, Notevoli(1).y, 0)
                     PuntoNotSel = SiPuntoSel(Notevoli(1).x, Notevoli(1).y, cdsx, cdsy)
                     If PuntoNotSel = True Then
-                        BufferGr.FillRectangle(CType(PtNotBrush, Brush), .RealToScreenX(Notevoli(1).x) - 5, .RealToScreenY(Notevoli(1).y) - 5, 10, 10)
+                        BufferGr.FillRectangle(PtNotBrush, .RealToScreenX(Notevoli(1).x) - 5, .RealToScreenY(Notevoli(1).y) - 5, 10, 10)
                         PtNotBrush.Dispose()
                         Exit Sub
                     End If
@@ -352,7 +352,7 @@ Partial Public Class rito
 
                     PuntoNotSel = SiPuntoSel(Notevoli(1).x, Notevoli(1).y, cdsx, cdsy)
                     If PuntoNotSel = True Then
-                        BufferGr.FillRectangle(CType(PtNotBrush, Brush), .RealToScreenX(Notevoli(1).x) - 5, .RealToScreenY(Notevoli(1).y) - 5, 10, 10)
+                        BufferGr.FillRectangle(PtNotBrush, .RealToScreenX(Notevoli(1).x) - 5, .RealToScreenY(Notevoli(1).y) - 5, 10, 10)
                         PtNotBrush.Dispose()
                         Exit Sub
                     End If

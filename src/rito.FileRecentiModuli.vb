@@ -419,7 +419,7 @@ Partial Public Class rito
 
     ' Forced to 154 and saved on every start, so any stored value is overwritten.
     My.Settings.RibbonHeight = 154
-    CType(My.Settings, System.Configuration.ApplicationSettingsBase).Save()
+    My.Settings.Save()
 
 
 

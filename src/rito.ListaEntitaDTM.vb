@@ -105,7 +105,7 @@ Partial Public Class rito
         Dim PuntiTopo As CubePuntiTopo = CType(doc, CubeBaseDocument).GetPuntiTopo()
 
         Dim Indice, IndiceList As Integer
-        Dim Punto As System.Drawing.Point = CType(Me.mCAD2DWindow.PicCADPianta, Control).PointToClient(Cursor.Position)
+        Dim Punto As System.Drawing.Point = Me.mCAD2DWindow.PicCADPianta.PointToClient(Cursor.Position)
         Dim strLista As String = ""
 
         ' Negative client coordinates mean the cursor is left of or above the drawing, and no
