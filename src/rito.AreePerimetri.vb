@@ -304,7 +304,7 @@ Partial Public Class rito
 
     Friend Sub ImportaFileDat()
 
-            Dim myDoc As CubeDoc.CubeFieldbook = CType(CubeOfficeAppCore.var_global.getActiveDocument(), CubeBaseDocument).GetFieldbook()
+            Dim myDoc As CubeDoc.CubeFieldbook = CubeOfficeAppCore.var_global.getActiveDocument().GetFieldbook()
 
             Dim SurveysCount As Integer = myDoc.GetSurveyCount()
 

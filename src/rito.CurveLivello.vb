@@ -280,7 +280,7 @@ Partial Class rito
         Dim Ilayer As Integer
         Dim entGrafica As Disegno = Nothing
 
-        Dim Layers As CubeDoc.CubeDocumentLayers = CType(var_global.getActiveDocument(), CubeDoc.CubeBaseDocument).GetLayers()
+        Dim Layers As CubeDoc.CubeDocumentLayers = var_global.getActiveDocument().GetLayers()
 
         If CmdIS.VarCmdS = 1 Then
 
@@ -450,7 +450,7 @@ FinePrimoFor:
     Friend Sub Elaboravolumi()
 
         ' Volumes are computed only when at least one layer holds model entities.
-        If (CType(var_global.getActiveDocument(), CubeDoc.CubeBaseDocument).GetEntDisPianta().GetListOfLayersContainingThisTypeOfEntity(EntityTypeEnum.ModelloGrafica, True).Count > 0) Then
+        If (var_global.getActiveDocument().GetEntDisPianta().GetListOfLayersContainingThisTypeOfEntity(EntityTypeEnum.ModelloGrafica, True).Count > 0) Then
             CalcDTM.CalcoloVolumi()
         Else
             MessageBox.Show(MsgLoaderImp.GetMsg(100068), MsgLoaderImp.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
@@ -462,7 +462,7 @@ FinePrimoFor:
 
         Dim mCADWindow As AppWindowIDs.ActiveWindowEnum = getActiveWindow()
 
-        Dim CurrCADP As CubeEntDisPianta = CType(var_global.getActiveDocument(), CubeDoc.CubeBaseDocument).GetEntDisPianta()
+        Dim CurrCADP As CubeEntDisPianta = var_global.getActiveDocument().GetEntDisPianta()
 
         If CmdIS.VarCmdS = 1 Then
 

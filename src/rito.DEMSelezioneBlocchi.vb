@@ -273,7 +273,7 @@ Partial Public Class rito : Inherits System.Windows.Forms.RibbonForm : Implement
                 myFile = dlg.FileName
 
                 Dim myDEMs As CubeDoc.CubeDEMs
-                myDEMs = CType(var_global.getActiveDocument, CubeDoc.CubeBaseDocument).GetDEMs
+                myDEMs = var_global.getActiveDocument.GetDEMs
 
                 ' The undo record is written only once the chosen file exists. A cancelled or
                 ' missing file leaves the undo file untouched.
@@ -373,8 +373,8 @@ Partial Public Class rito : Inherits System.Windows.Forms.RibbonForm : Implement
         Dim Selezionato As Boolean
 
         myCubeDoc = var_global.getActiveDocument
-        Disp = CType(myCubeDoc, CubeDoc.CubeBaseDocument).GetEntDisPianta
-        myCubeDEMs = CType(myCubeDoc, CubeDoc.CubeBaseDocument).GetDEMs
+        Disp = myCubeDoc.GetEntDisPianta
+        myCubeDEMs = myCubeDoc.GetDEMs
 
         ' The extraction works only in state 2. Any other state returns without action.
         If CmdIS.VarCmdS = 2 Then
@@ -501,9 +501,9 @@ Partial Public Class rito : Inherits System.Windows.Forms.RibbonForm : Implement
 
         ActW = CubeOfficeAppCore.getActiveWindow
         myCubeDoc = var_global.getActiveDocument
-        Liv = CType(myCubeDoc, CubeDoc.CubeBaseDocument).GetLayers()
-        Pt = CType(myCubeDoc, CubeDoc.CubeBaseDocument).GetPuntiTopo
-        Disp = CType(myCubeDoc, CubeDoc.CubeBaseDocument).GetEntDisPianta
+        Liv = myCubeDoc.GetLayers()
+        Pt = myCubeDoc.GetPuntiTopo
+        Disp = myCubeDoc.GetEntDisPianta
 
         'PSCript Modulo varGlobal
         If StriCmd = MsgLoaderImp.GetMsg(1134) Then
@@ -745,8 +745,8 @@ Partial Public Class rito : Inherits System.Windows.Forms.RibbonForm : Implement
 
         ActW = CubeOfficeAppCore.getActiveWindow
         myCubeDoc = var_global.getActiveDocument
-        Liv = CType(myCubeDoc, CubeDoc.CubeBaseDocument).GetLayers()
-        Pt = CType(myCubeDoc, CubeDoc.CubeBaseDocument).GetPuntiTopo
+        Liv = myCubeDoc.GetLayers()
+        Pt = myCubeDoc.GetPuntiTopo
 
         If StriCmd = MsgLoaderImp.GetMsg(1141) Then
             'Cambio il tipo di selezione
@@ -829,7 +829,7 @@ Partial Public Class rito : Inherits System.Windows.Forms.RibbonForm : Implement
 
         ' Only entities on visible, unlocked layers are touched. Block members on hidden or locked
         ' layers keep their state.
-        Liv = CType(var_global.getActiveDocument, CubeDoc.CubeBaseDocument).GetLayers()
+        Liv = var_global.getActiveDocument.GetLayers()
 
         With entGrafiche
             nument = .GetCount
@@ -866,7 +866,7 @@ Partial Public Class rito : Inherits System.Windows.Forms.RibbonForm : Implement
         Dim Liv As CubeDoc.CubeLayers
         Dim Layer As CubeDoc.Types.Layer
 
-        Liv = CType(var_global.getActiveDocument, CubeDoc.CubeBaseDocument).GetLayers()
+        Liv = var_global.getActiveDocument.GetLayers()
 
         With entGrafiche
             nument = .GetCount
@@ -905,7 +905,7 @@ Partial Public Class rito : Inherits System.Windows.Forms.RibbonForm : Implement
 
         ' Returns the lowest block number from 1 to 32760 that no entity uses and that is not
         ' already in NewBlock. For example, entities using 1, 2 and NewBlock holding 3 give 4.
-        With CType(var_global.getActiveDocument, CubeDoc.CubeBaseDocument).GetEntDisPianta
+        With var_global.getActiveDocument.GetEntDisPianta
             If ActW = AppWindowIDs.ActiveWindowEnum.Window2D Or ActW = AppWindowIDs.ActiveWindowEnum.WIndow3D Then
                 'ENTITA CAD
                 IDblocco = 1

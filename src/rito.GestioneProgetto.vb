@@ -53,12 +53,12 @@ Partial Public Class rito
             ' and EndUpdate paired.
             If Not (TypeOf (objDuoDoc2) Is CubeBaseDocument) Then Return
 
-            objLayers = CType(objDuoDoc2, CubeBaseDocument).GetLayers
-            objPointTop = CType(objDuoDoc2, CubeBaseDocument).GetPuntiTopo
-            objCNT = CType(objDuoDoc2, CubeBaseDocument).GetContorni
-            objImg = CType(objDuoDoc2, CubeBaseDocument).GetEntRaster
-            objLib = CType(objDuoDoc2, CubeBaseDocument).GetFieldbook
-            objDEM = CType(objDuoDoc2, CubeBaseDocument).GetDEMs
+            objLayers = objDuoDoc2.GetLayers
+            objPointTop = objDuoDoc2.GetPuntiTopo
+            objCNT = objDuoDoc2.GetContorni
+            objImg = objDuoDoc2.GetEntRaster
+            objLib = objDuoDoc2.GetFieldbook
+            objDEM = objDuoDoc2.GetDEMs
 
             TreeProject.BeginUpdate()
             ' Nodes are looked up by key throughout this method and Nodes(key) returns the first
@@ -596,8 +596,8 @@ Partial Public Class rito
                         End If
                     Case "pts"
                         If aNObPrt = 2 Then
-                            objLayers = CType(objDuoDoc, CubeBaseDocument).GetLayers
-                            objPointTop = CType(objDuoDoc, CubeBaseDocument).GetPuntiTopo
+                            objLayers = objDuoDoc.GetLayers
+                            objPointTop = objDuoDoc.GetPuntiTopo
 
                             ' Keys built in AggiornaGestioneProgetto put the decimal, 1-based
                             ' point index in this position.

@@ -206,7 +206,7 @@ Partial Public Class rito
     ''' </summary>
     Private Sub TimerIntelliList_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles TimerIntelliList.Tick
 
-        If CType(var_global.getActiveDocument(), CubeBaseDocument).IsLoading() Then Exit Sub
+        If var_global.getActiveDocument().IsLoading() Then Exit Sub
 
         If ContIntelliList = 10 Then
             Exit Sub

@@ -21,8 +21,8 @@ Partial Public Class rito
     Friend Sub ListaEntita(ByVal StriCmd As String, ByVal entGrafiche As CubeEntDisPianta)
         Dim ActWin As ActiveWindowEnum = getActiveWindow()
         Dim doc As CubeDocument = getActiveDocument()
-        Dim Layers As CubeLayers = CType(doc, CubeBaseDocument).GetLayers()
-        Dim PuntiTopo As CubePuntiTopo = CType(doc, CubeBaseDocument).GetPuntiTopo()
+        Dim Layers As CubeLayers = doc.GetLayers()
+        Dim PuntiTopo As CubePuntiTopo = doc.GetPuntiTopo()
 
         Dim i As Integer
         Dim strLista As String
@@ -101,8 +101,8 @@ Partial Public Class rito
 
     Private Sub IntelliListCAD2D()
         Dim doc As CubeDocument = getActiveDocument()
-        Dim Layers As CubeLayers = CType(doc, CubeBaseDocument).GetLayers()
-        Dim PuntiTopo As CubePuntiTopo = CType(doc, CubeBaseDocument).GetPuntiTopo()
+        Dim Layers As CubeLayers = doc.GetLayers()
+        Dim PuntiTopo As CubePuntiTopo = doc.GetPuntiTopo()
 
         Dim Indice, IndiceList As Integer
         Dim Punto As System.Drawing.Point = Me.mCAD2DWindow.PicCADPianta.PointToClient(Cursor.Position)
@@ -156,8 +156,8 @@ Partial Public Class rito
 
     Private Sub IntelliListCAD3D()
         Dim doc As CubeDocument = getActiveDocument()
-        Dim Layers As CubeLayers = CType(doc, CubeBaseDocument).GetLayers()
-        Dim PuntiTopo As CubePuntiTopo = CType(doc, CubeBaseDocument).GetPuntiTopo()
+        Dim Layers As CubeLayers = doc.GetLayers()
+        Dim PuntiTopo As CubePuntiTopo = doc.GetPuntiTopo()
 
         Dim Indice, IndiceList As Integer
         Dim Punto As System.Drawing.Point = Me.mCAD3DWindow.PicCAD3D.PointToClient(Cursor.Position)
@@ -581,13 +581,13 @@ L1:
     Private Sub QuotaDaDEMAttivo(ByRef Pto3D As CubeDoc.Types.co3d, ByRef TipoQt As Short)
         ' Outside the plan window, Pto3D and TipoQt are returned unchanged.
         If (getActiveWindow() <> ActiveWindowEnum.DocumentoCAD2D) Then Exit Sub
-        Dim DEMs As CubeDEMs = CType(getActiveDocument(), CubeBaseDocument).GetDEMs()
+        Dim DEMs As CubeDEMs = getActiveDocument().GetDEMs()
         DEMs.QuotaDaDEMAttivo(Pto3D, TipoQt)
     End Sub
 
     Private Sub QuotaDaFaccia3D(ByRef Pto3D As CubeDoc.Types.co3d, ByRef TipoQt As Short)
         If (getActiveWindow() <> ActiveWindowEnum.DocumentoCAD2D) Then Exit Sub
-        Dim EntGrafiche As CubeDoc.CubeEntDisPianta = CType(getActiveDocument(), CubeBaseDocument).GetEntDisPianta()
+        Dim EntGrafiche As CubeDoc.CubeEntDisPianta = getActiveDocument().GetEntDisPianta()
         Dim Ind, IndList As Integer
         ' The real point is converted to screen coordinates so the plan hit test can find the
         ' entity under it. Only the first entity hit is used; if it is not a 3D face, nothing
@@ -612,7 +612,7 @@ L1:
     Private Sub QuotaDaPianoAttivo(ByVal doc As CubeDocument, ByRef Pto3D As CubeDoc.Types.co3d, ByRef TipoQt As Short)
         ' Uses the document passed in rather than the active one, and serves only the plan window.
         If (getActiveWindow() <> ActiveWindowEnum.DocumentoCAD2D) Then Exit Sub
-        Dim Piani As CubePianiCalcolo = CType(doc, CubeBaseDocument).GetPianiDiCalcolo()
+        Dim Piani As CubePianiCalcolo = doc.GetPianiDiCalcolo()
         Piani.QuotaDaPianoAttivo(Pto3D, TipoQt)
     End Sub
 

@@ -11,12 +11,10 @@ Module Rito_CompletaComando
         Dim ActDocument As CubeDoc.CubeDocument
         ' These four lookups run before dispatch for every command, including zoom, raster and
         ' COGO commands that never use them, so a failure in any of them blocks every command.
-        ' Both casts to CubeBaseDocument throw InvalidCastException if the active document is of
-        ' any other type.
         ActDocument = CubeOfficeAppCore.var_global.getActiveDocument
-        Dim EntCad As CubeDoc.CubeEntDisPianta = CType(ActDocument, CubeDoc.CubeBaseDocument).GetEntDisPianta()
+        Dim EntCad As CubeDoc.CubeEntDisPianta = ActDocument.GetEntDisPianta()
         Dim ActiveW As CubeOfficeAppCore.AppWindowIDs.ActiveWindowEnum = rito.getActiveWindow()
-        Dim contorni As CubeDoc.CubeContorni = CType(ActDocument, CubeDoc.CubeBaseDocument).GetContorni()
+        Dim contorni As CubeDoc.CubeContorni = ActDocument.GetContorni()
 
         ' Only the text handed to the handlers is lowercased. The Select Case below tests
         ' CmdIS.VarCmdP, which this line does not change, so literal labels such as "ptatopo",
