@@ -745,8 +745,7 @@ Partial Public Class rito
 
     End Sub
     Friend Shared Function DotProduct(ByVal a As co3d, ByVal b As co3d) As Double
-        Dim DP As Double = (a.x * b.x) + (a.y * b.y) + (a.z * b.z)
-        Return DP
+        Return (a.x * b.x) + (a.y * b.y) + (a.z * b.z)
     End Function
 
     ''' <summary>

@@ -562,7 +562,6 @@ Partial Public Class rito
     Public Function CercaValore(ByVal Lista_1 As List(Of String), ByVal Lista_2 As List(Of String), _
                           ByVal CosaCercare As String, ByRef Valore As String) As Boolean
 
-        Dim result As Boolean
         Try
             ' Lista_2 must have at least as many items as the index of the match. Otherwise the
             ' index error is caught and False is returned.
@@ -573,14 +572,12 @@ Partial Public Class rito
                 End If
             Next
         Catch ex As Exception
-            result = False
-            Return result
+            Return False
         End Try
 
         ' True is also returned when there is no match, and Valore is then left as passed in. Only
         ' an exception yields False.
-        result = True
-        Return result
+        Return True
     End Function
 
 End Class
