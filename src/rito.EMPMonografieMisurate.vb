@@ -310,7 +310,7 @@ Partial Public Class rito
                         myFORM.Close()
                         myFORM.Dispose()
 
-                        Dim Destinazione1 As Single        'distanza ridotta tra i due PF
+                        Dim DistanzaRidotta As Single        'distanza ridotta tra i due PF
                         Dim myDislivello As Double
                         Dim z As Short
 
@@ -371,7 +371,7 @@ Partial Public Class rito
                         End If
 
                         'distanza ridotta tra i due PF
-                        Destinazione1 = Sqrt(((myPuntoTopoPrimo.Pos.x - myPuntoTopo.Pos.x) ^ 2) + ((myPuntoTopoPrimo.Pos.y - myPuntoTopo.Pos.y) ^ 2))
+                        DistanzaRidotta = Sqrt(((myPuntoTopoPrimo.Pos.x - myPuntoTopo.Pos.x) ^ 2) + ((myPuntoTopoPrimo.Pos.y - myPuntoTopo.Pos.y) ^ 2))
 
                         ' Each header keyword is followed by its values, one per line.
                         File_write3.WriteLine("PAGESIZE")
@@ -387,7 +387,7 @@ Partial Public Class rito
                         FormattedText(File_write3, "Distanza tra " & myPuntoTopoPrimo.Nome & " e " & myPuntoTopo.Nome, "Courier New", 10, "&HFF000000", "&HFFFFFFFF", cFont.None, 0, 0, 1)
 
                         FormattedText(File_write3, "Misurata nel rilievo attuale :", "Courier New", 10, "&HFF000000", "&HFFFFFFFF", cFont.None, 0, 0, 1)
-                        FormattedText(File_write3, "   Ridotta = " & NumFormat.MyOutFormat(CDbl(Destinazione1), var_global.dec_mis, 0), "Courier New", 10, "&HFF000000", "&HFFFFFFFF", cFont.None, 0, 0, 1)
+                        FormattedText(File_write3, "   Ridotta = " & NumFormat.MyOutFormat(CDbl(DistanzaRidotta), var_global.dec_mis, 0), "Courier New", 10, "&HFF000000", "&HFFFFFFFF", cFont.None, 0, 0, 1)
                         ' Height difference is first PF minus second PF.
                         FormattedText(File_write3, "   Dislivello = " & NumFormat.MyOutFormat(CDbl(myPuntoTopoPrimo.Pos.z - myPuntoTopo.Pos.z), var_global.dec_mis, 0), "Courier New", 10, "&HFF000000", "&HFFFFFFFF", cFont.None, 0, 0, 1)
                         EmpityRow(File_write3, 10)
@@ -512,11 +512,11 @@ Partial Public Class rito
                                 FormattedText(File_write3, "   Distanza misurata " & StringUtils.StrEstr(1), "Courier New", 10, "&HFF000000", "&HFFFFFFFF", cFont.None, 0, 0, 1)
 
                                 FormattedText(File_write3, "   Sqm = " & StringUtils.StrEstr(2), "Courier New", 10, "&HFF000000", "&HFFFFFFFF", cFont.None, 0, 0, 1)
-                                FormattedText(File_write3, "   Differenza = " & NumFormat.MyOutFormat(CDbl(ff - Destinazione1), var_global.dec_mis, 0), "Courier New", 10, "&HFF000000", "&HFFFFFFFF", cFont.None, 0, 0, 1)
+                                FormattedText(File_write3, "   Differenza = " & NumFormat.MyOutFormat(CDbl(ff - DistanzaRidotta), var_global.dec_mis, 0), "Courier New", 10, "&HFF000000", "&HFFFFFFFF", cFont.None, 0, 0, 1)
                                 ' The threshold is 0.2 in drawing units, reported as 20 cm.
                                 ' Example: 125.30 measured now against 125.55 archived differs by
                                 ' 0.25 and adds the warning line.
-                                If Abs(ff - Destinazione1) > 0.2 Then
+                                If Abs(ff - DistanzaRidotta) > 0.2 Then
                                     FormattedText(File_write3, "     ATTENZIONE: Differenza oltre i 20 cm", "Courier New", 10, "&HFF000000", "&HFFFF0000", cFont.None, 0, 0, 1)
                                 End If
                                 FormattedText(File_write3, "=========================================", "Courier New", 10, "&HFF000000", "&HFFFFFFFF", cFont.None, 0, 0, 1)
@@ -530,7 +530,7 @@ Partial Public Class rito
                             myDislivello = myDislivello / z
 
                             FormattedText(File_write3, "Media delle distanze trovate = " & NumFormat.MyOutFormat(CDbl(myDislivello), var_global.dec_mis, 0), "Courier New", 10, "&HFF000000", "&HFFFFFFFF", cFont.None, 0, 0, 1)
-                            FormattedText(File_write3, "Differenza tra misura rilevata e la media calcolata = " & NumFormat.MyOutFormat(CDbl(Destinazione1 - myDislivello), var_global.dec_mis, 0), "Courier New", 10, "&HFF000000", "&HFFFFFFFF", cFont.None, 0, 0, 1)
+                            FormattedText(File_write3, "Differenza tra misura rilevata e la media calcolata = " & NumFormat.MyOutFormat(CDbl(DistanzaRidotta - myDislivello), var_global.dec_mis, 0), "Courier New", 10, "&HFF000000", "&HFFFFFFFF", cFont.None, 0, 0, 1)
                             FormattedText(File_write3, "=========================================", "Courier New", 10, "&HFF000000", "&HFFFFFFFF", cFont.None, 0, 0, 1)
                         Else
                             FormattedText(File_write3, "Nessuna corrispondenza trovata", "Courier New", 10, "&HFF000000", "&HFFFFFFFF", cFont.None, 0, 0, 1)
@@ -587,8 +587,8 @@ Partial Public Class rito
         ' Two elements, indexes 0 and 1, one per PF.
         Dim CubeXyzTaf(1) As CubeDoc.Types.co3d  'coordinate dei PF ricavate da TAF
         Dim myNomePt As String
-        Dim Destinazione1 As Double        'distanza ridotta tra i due PF
-        Dim Destinazione2 As Double        'distanza tra i due PF ricavata da TAF
+        Dim DistanzaRidotta As Double        'distanza ridotta tra i due PF
+        Dim DistanzaTAF As Double        'distanza tra i due PF ricavata da TAF
         Dim ProtTaf(1) As String
 
         If Me.CmdIS.VarCmdS = 1 Then
@@ -643,21 +643,21 @@ Partial Public Class rito
                                     ' Uses the position stored at step 1 for the first PF and the
                                     ' current pick for the second. Both distances are horizontal
                                     ' only.
-                                    Destinazione1 = Sqrt(((CmdExternalData.P1Click.x - myPuntoTopo.Pos.x) ^ 2) + ((CmdExternalData.P1Click.y - myPuntoTopo.Pos.y) ^ 2))
-                                    Destinazione2 = Sqrt(((CubeXyzTaf(0).x - CubeXyzTaf(1).x) ^ 2) + ((CubeXyzTaf(0).y - CubeXyzTaf(1).y) ^ 2))
+                                    DistanzaRidotta = Sqrt(((CmdExternalData.P1Click.x - myPuntoTopo.Pos.x) ^ 2) + ((CmdExternalData.P1Click.y - myPuntoTopo.Pos.y) ^ 2))
+                                    DistanzaTAF = Sqrt(((CubeXyzTaf(0).x - CubeXyzTaf(1).x) ^ 2) + ((CubeXyzTaf(0).y - CubeXyzTaf(1).y) ^ 2))
 
 
                                     myNomePt = "Distanza tra " & myPuntiTopo.PointByIndex(CmdExternalData.LocalVarInteger(0)).Nome & " e " & myPuntoTopo.Nome
 
                                     myNomePt = myNomePt & vbCrLf & "Distanza misurata = " & _
-                                    NumFormat.MyOutFormat(CDbl(Destinazione1), var_global.dec_mis, 0)
+                                    NumFormat.MyOutFormat(CDbl(DistanzaRidotta), var_global.dec_mis, 0)
 
                                     myNomePt = myNomePt & vbCrLf & "Distanza ricavata da TAF = " _
-                                    & NumFormat.MyOutFormat(CDbl(Destinazione2), var_global.dec_mis, 0)
+                                    & NumFormat.MyOutFormat(CDbl(DistanzaTAF), var_global.dec_mis, 0)
 
                                     ' Difference is measured minus archive.
                                     myNomePt = myNomePt & vbCrLf & "Differenza = " _
-                                    & NumFormat.MyOutFormat(CDbl(Destinazione1 - Destinazione2), var_global.dec_mis, 0)
+                                    & NumFormat.MyOutFormat(CDbl(DistanzaRidotta - DistanzaTAF), var_global.dec_mis, 0)
 
                                     myNomePt = myNomePt & vbCrLf & "Dislivello misurato = " _
                                     & NumFormat.MyOutFormat(CDbl(CmdExternalData.P1Click.z - myPuntoTopo.Pos.z), var_global.dec_mis, 0)
