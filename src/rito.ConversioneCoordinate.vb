@@ -304,15 +304,15 @@ Partial Public Class rito
                     ' attached to the first terrestrial, bathymetric or naval GPS survey found. If
                     ' none exists, the new point gets no GPS source.
                     Dim np0 As Integer = FB.GetSurveyCount()
-                    Dim Simb4 As CubeDoc.CubeSurvey.TipoTrasfGPSEnum
+                    Dim TipoTrasf As CubeDoc.CubeSurvey.TipoTrasfGPSEnum
                     Do While np0 > 0
                         Dim surv1 As CubeDoc.CubeSurvey
                         surv1 = FB.SurveyByIndex(np0)
                         ' segue istruzioni fErr_Libretto per collegamento punto ricostruito al fieldbook
                         ' aggiunge una base al libretto gps (terrestre/batimetrico)
                         ' che conterrà i parametri usati per il conguaglio
-                        Simb4 = surv1.TipoTrasfGPS
-                        If Simb4 = CubeDoc.CubeSurvey.TipoTrasfGPSEnum.GPS_gestione_batimetrica Or Simb4 = CubeDoc.CubeSurvey.TipoTrasfGPSEnum.GPS_gestione_terrestre Or Simb4 = CubeDoc.CubeSurvey.TipoTrasfGPSEnum.GPS_gestione_navale Then
+                        TipoTrasf = surv1.TipoTrasfGPS
+                        If TipoTrasf = CubeDoc.CubeSurvey.TipoTrasfGPSEnum.GPS_gestione_batimetrica Or TipoTrasf = CubeDoc.CubeSurvey.TipoTrasfGPSEnum.GPS_gestione_terrestre Or TipoTrasf = CubeDoc.CubeSurvey.TipoTrasfGPSEnum.GPS_gestione_navale Then
                             sv = surv1.GetGPSStationCount
                             Dim st As CubeDoc.CubeGPSStation
                             ' The baseline always goes under the survey's last station.
