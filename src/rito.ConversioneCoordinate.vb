@@ -127,8 +127,8 @@ Partial Public Class rito
                     If frm_Conv.LineeGrigliaGeografiche > frm_Conv.LineeGrigliaBaseGeog Then frm_Conv.DataGridViewGeografiche.Rows.Add()
                     frm_Conv.DataGridViewGeografiche.Rows(frm_Conv.LineeGrigliaGeografiche - 1).Cells(1).Value = CStr(frm_Conv.LineeGrigliaGeografiche)
                     frm_Conv.DataGridViewGeografiche.Rows(frm_Conv.LineeGrigliaGeografiche - 1).Cells(2).Value = topoPoint1.Nome
-                    frm_Conv.DataGridViewGeografiche.Rows(frm_Conv.LineeGrigliaGeografiche - 1).Cells(3).Value = CStr(latstringa0)
-                    frm_Conv.DataGridViewGeografiche.Rows(frm_Conv.LineeGrigliaGeografiche - 1).Cells(4).Value = CStr(lonstringa0)
+                    frm_Conv.DataGridViewGeografiche.Rows(frm_Conv.LineeGrigliaGeografiche - 1).Cells(3).Value = latstringa0
+                    frm_Conv.DataGridViewGeografiche.Rows(frm_Conv.LineeGrigliaGeografiche - 1).Cells(4).Value = lonstringa0
                     frm_Conv.DataGridViewGeografiche.Rows(frm_Conv.LineeGrigliaGeografiche - 1).Cells(5).Value = AppSharedCS.NumFormat.MyOutFormat(gp.Alt, CubeOfficeAppCore.var_global.dec_quota, 0)
                     frm_Conv.DataGridViewGeografiche.Rows(frm_Conv.LineeGrigliaGeografiche - 1).Cells(6).Value = topoPoint1.Code
                     Dim Rilievo2 As String

@@ -529,8 +529,8 @@ Partial Public Class rito
                         If z > 0 Then
                             myDislivello = myDislivello / z
 
-                            FormattedText(File_write3, "Media delle distanze trovate = " & NumFormat.MyOutFormat(CDbl(myDislivello), var_global.dec_mis, 0), "Courier New", 10, "&HFF000000", "&HFFFFFFFF", cFont.None, 0, 0, 1)
-                            FormattedText(File_write3, "Differenza tra misura rilevata e la media calcolata = " & NumFormat.MyOutFormat(CDbl(DistanzaRidotta - myDislivello), var_global.dec_mis, 0), "Courier New", 10, "&HFF000000", "&HFFFFFFFF", cFont.None, 0, 0, 1)
+                            FormattedText(File_write3, "Media delle distanze trovate = " & NumFormat.MyOutFormat(myDislivello, var_global.dec_mis, 0), "Courier New", 10, "&HFF000000", "&HFFFFFFFF", cFont.None, 0, 0, 1)
+                            FormattedText(File_write3, "Differenza tra misura rilevata e la media calcolata = " & NumFormat.MyOutFormat(DistanzaRidotta - myDislivello, var_global.dec_mis, 0), "Courier New", 10, "&HFF000000", "&HFFFFFFFF", cFont.None, 0, 0, 1)
                             FormattedText(File_write3, "=========================================", "Courier New", 10, "&HFF000000", "&HFFFFFFFF", cFont.None, 0, 0, 1)
                         Else
                             FormattedText(File_write3, "Nessuna corrispondenza trovata", "Courier New", 10, "&HFF000000", "&HFFFFFFFF", cFont.None, 0, 0, 1)
@@ -650,14 +650,14 @@ Partial Public Class rito
                                     myNomePt = "Distanza tra " & myPuntiTopo.PointByIndex(CmdExternalData.LocalVarInteger(0)).Nome & " e " & myPuntoTopo.Nome
 
                                     myNomePt = myNomePt & vbCrLf & "Distanza misurata = " & _
-                                    NumFormat.MyOutFormat(CDbl(DistanzaRidotta), var_global.dec_mis, 0)
+                                    NumFormat.MyOutFormat(DistanzaRidotta, var_global.dec_mis, 0)
 
                                     myNomePt = myNomePt & vbCrLf & "Distanza ricavata da TAF = " _
-                                    & NumFormat.MyOutFormat(CDbl(DistanzaTAF), var_global.dec_mis, 0)
+                                    & NumFormat.MyOutFormat(DistanzaTAF, var_global.dec_mis, 0)
 
                                     ' Difference is measured minus archive.
                                     myNomePt = myNomePt & vbCrLf & "Differenza = " _
-                                    & NumFormat.MyOutFormat(CDbl(DistanzaRidotta - DistanzaTAF), var_global.dec_mis, 0)
+                                    & NumFormat.MyOutFormat(DistanzaRidotta - DistanzaTAF, var_global.dec_mis, 0)
 
                                     myNomePt = myNomePt & vbCrLf & "Dislivello misurato = " _
                                     & NumFormat.MyOutFormat(CDbl(CmdExternalData.P1Click.z - myPuntoTopo.Pos.z), var_global.dec_mis, 0)
