@@ -181,7 +181,7 @@ Partial Public Class rito
             For i = 1 To numEle
                 Dis = EntdisPianta.EntDisPiantaByIndex(i)
                 DisLyr = Layers.LayerByIndex(Dis.Layer)
-                If DisLyr.Visibile And Not DisLyr.Bloccato And Dis.EntityType <> 0 Then
+                If DisLyr.Visibile And Not DisLyr.Bloccato And Dis.EntityType <> CubeDoc.Types.EntityTypeEnum.Cancellazione Then
                     If Dis.Sel = True Then
                         Dis.Sel = False
                     Else
@@ -252,7 +252,7 @@ Partial Public Class rito
             For i = 1 To numEle
                 Dis = EntdisPianta.EntDisPiantaByIndex(i)
                 DisLyr = Layers.LayerByIndex(Dis.Layer)
-                If DisLyr.Visibile And Not DisLyr.Bloccato And Dis.EntityType <> 0 Then
+                If DisLyr.Visibile And Not DisLyr.Bloccato And Dis.EntityType <> CubeDoc.Types.EntityTypeEnum.Cancellazione Then
                     Dis.Sel = True
                 End If
             Next
