@@ -318,7 +318,7 @@ Partial Public Class rito
     ''' Same ten-line layout as FormattedText: a single space in Arial, both colours &amp;HFFFFFFFF,
     ''' no bold, italic or underline, alignment sx. DimRow 10 gives "200".
     ''' </summary>
-    Private Sub EmpityRow(ByVal MyStreamW As IO.StreamWriter, ByVal DimRow As Short)
+    Private Sub EmptyRow(ByVal MyStreamW As IO.StreamWriter, ByVal DimRow As Short)
 
         MyStreamW.WriteLine("ADDTEXT")
         MyStreamW.WriteLine(" ")
@@ -604,7 +604,7 @@ Partial Public Class rito
     ''' The timer is disabled first, so the tick runs only once even while the activation dialog is
     ''' open.
     ''' </summary>
-    Private Sub Timeraativazione_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimerAttivazione.Tick
+    Private Sub TimerAttivazione_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimerAttivazione.Tick
         TimerAttivazione.Enabled = False
 
         If ModuleAppID.isCubeLink Then

@@ -383,14 +383,14 @@ Partial Public Class rito
                         File_write3.WriteLine("10")
                         File_write3.WriteLine("15")
                         FormattedText(File_write3, "DISTANZA TRA 2 PF RICAVATA DALLE MISURATE", "Verdana", 16, "&HFF0000FF", "&HFFFFFFFF", cFont.Bold, 0, 0, 2)
-                        EmpityRow(File_write3, 16)
+                        EmptyRow(File_write3, 16)
                         FormattedText(File_write3, "Distanza tra " & myPuntoTopoPrimo.Nome & " e " & myPuntoTopo.Nome, "Courier New", 10, "&HFF000000", "&HFFFFFFFF", cFont.None, 0, 0, 1)
 
                         FormattedText(File_write3, "Misurata nel rilievo attuale :", "Courier New", 10, "&HFF000000", "&HFFFFFFFF", cFont.None, 0, 0, 1)
                         FormattedText(File_write3, "   Ridotta = " & NumFormat.MyOutFormat(CDbl(DistanzaRidotta), var_global.dec_mis, 0), "Courier New", 10, "&HFF000000", "&HFFFFFFFF", cFont.None, 0, 0, 1)
                         ' Height difference is first PF minus second PF.
                         FormattedText(File_write3, "   Dislivello = " & NumFormat.MyOutFormat(CDbl(myPuntoTopoPrimo.Pos.z - myPuntoTopo.Pos.z), var_global.dec_mis, 0), "Courier New", 10, "&HFF000000", "&HFFFFFFFF", cFont.None, 0, 0, 1)
-                        EmpityRow(File_write3, 10)
+                        EmptyRow(File_write3, 10)
 
                         ' z counts matching archive lines and is the divisor for the average.
                         ' myDislivello adds up distances, not height differences.
@@ -569,7 +569,7 @@ Partial Public Class rito
     ''' Same two-step picking as ConfrontaDistPFMisurate. The second distance comes from archive
     ''' coordinates through ArchPunti, and the result is shown in a message box instead of a file.
     ''' </summary>
-    Friend Sub ConforntaDistPFTAF(ByVal StriCmd As String)
+    Friend Sub ConfrontaDistPFTAF(ByVal StriCmd As String)
 
         Dim myPuntiTopo As CubePuntiTopo
         Dim myPuntoTopo As CubePuntoTopo

@@ -425,7 +425,7 @@ Module Rito_CompletaComando
             Case "distpfmis"
                 rito.ConfrontaDistPFMisurate(StriCmd)
             Case "distpftaf"
-                rito.ConforntaDistPFTAF(StriCmd)
+                rito.ConfrontaDistPFTAF(StriCmd)
             Case "pregeopv"
                 rito.ImpostaPuntoVertice(StriCmd)
             Case "pregeopd"
