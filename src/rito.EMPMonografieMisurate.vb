@@ -311,7 +311,7 @@ Partial Public Class rito
                         myFORM.Dispose()
 
                         Dim DistanzaRidotta As Single        'distanza ridotta tra i due PF
-                        Dim myDislivello As Double
+                        Dim myDistanzaMedia As Double
                         Dim z As Short
 
                         Dim inestr As String
@@ -393,10 +393,10 @@ Partial Public Class rito
                         EmptyRow(File_write3, 10)
 
                         ' z counts matching archive lines and is the divisor for the average.
-                        ' myDislivello adds up distances, not height differences.
+                        ' myDistanzaMedia adds up distances, not height differences.
                         z = 0
 
-                        myDislivello = 0
+                        myDistanzaMedia = 0
 
                         'File_read1 apre lo storico delle misurate vecchie
                         Do Until File_read1.EndOfStream
@@ -505,7 +505,7 @@ Partial Public Class rito
                                 ' as the decimal separator, and gives 0 for text that is not a
                                 ' number.
                                 ff = Val(StringUtils.StrEstr(1))
-                                myDislivello = myDislivello + ff
+                                myDistanzaMedia = myDistanzaMedia + ff
                                 FormattedText(File_write3, "Corrispondenza num. " & Trim(Str(z)), "Courier New", 10, "&HFF000000", "&HFFFFFFFF", cFont.None, 0, 0, 1)
                                 FormattedText(File_write3, "   Libretto con protocollo " & StringUtils.StrEstr(4), "Courier New", 10, "&HFF000000", "&HFFFFFFFF", cFont.None, 0, 0, 1)
                                 FormattedText(File_write3, "   Presentato nell'anno " & StringUtils.StrEstr(3), "Courier New", 10, "&HFF000000", "&HFFFFFFFF", cFont.None, 0, 0, 1)
@@ -527,10 +527,10 @@ Partial Public Class rito
                         ' division. Example: archive distances 100.10 and 100.30 average to
                         ' 100.20.
                         If z > 0 Then
-                            myDislivello = myDislivello / z
+                            myDistanzaMedia = myDistanzaMedia / z
 
-                            FormattedText(File_write3, "Media delle distanze trovate = " & NumFormat.MyOutFormat(myDislivello, var_global.dec_mis, 0), "Courier New", 10, "&HFF000000", "&HFFFFFFFF", cFont.None, 0, 0, 1)
-                            FormattedText(File_write3, "Differenza tra misura rilevata e la media calcolata = " & NumFormat.MyOutFormat(DistanzaRidotta - myDislivello, var_global.dec_mis, 0), "Courier New", 10, "&HFF000000", "&HFFFFFFFF", cFont.None, 0, 0, 1)
+                            FormattedText(File_write3, "Media delle distanze trovate = " & NumFormat.MyOutFormat(myDistanzaMedia, var_global.dec_mis, 0), "Courier New", 10, "&HFF000000", "&HFFFFFFFF", cFont.None, 0, 0, 1)
+                            FormattedText(File_write3, "Differenza tra misura rilevata e la media calcolata = " & NumFormat.MyOutFormat(DistanzaRidotta - myDistanzaMedia, var_global.dec_mis, 0), "Courier New", 10, "&HFF000000", "&HFFFFFFFF", cFont.None, 0, 0, 1)
                             FormattedText(File_write3, "=========================================", "Courier New", 10, "&HFF000000", "&HFFFFFFFF", cFont.None, 0, 0, 1)
                         Else
                             FormattedText(File_write3, "Nessuna corrispondenza trovata", "Courier New", 10, "&HFF000000", "&HFFFFFFFF", cFont.None, 0, 0, 1)
