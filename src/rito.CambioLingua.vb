@@ -241,21 +241,21 @@ Partial Public Class rito
         Try
             While fd.EndOfStream = False
                 sText = fd.ReadLine
-                ' pos is used as the field count. Fields 0 to 3 are header fields, and fields 4 to
-                ' pos-1 are the pattern values.
-                Dim pos As Int16 = AppShared.StringUtils.estrai(";", sText)
+                ' numCampi is the field count. Fields 0 to 3 are header fields, and fields 4 to
+                ' numCampi-1 are the pattern values.
+                Dim numCampi As Int16 = AppShared.StringUtils.estrai(";", sText)
                 ' Lines with four fields or fewer are skipped without a message.
-                If pos > 4 Then
+                If numCampi > 4 Then
                     ' For "p" lines the number of pattern values must be a multiple of 4. For
-                    ' example, pos = 12 (8 values) is accepted, while pos = 10 (6 values) shows a
+                    ' example, numCampi = 12 (8 values) is accepted, while numCampi = 10 (6 values) shows a
                     ' message and skips the line.
-                    If AppShared.StringUtils.StrEstr(2) = "p" And (pos - 4) Mod 4 <> 0 Then
+                    If AppShared.StringUtils.StrEstr(2) = "p" And (numCampi - 4) Mod 4 <> 0 Then
                         MessageBox.Show(MsgLoaderImp.GetMsg(468), MsgLoaderImp.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     Else
                         Dim mNewLineType As Types.TipoLinea = mLineTable.AddNewLineType()
-                        ' An upper bound of pos-5 gives pos-4 elements. For example, pos = 10
+                        ' An upper bound of numCampi-5 gives numCampi-4 elements. For example, numCampi = 10
                         ' gives Pattern(0 To 5).
-                        ReDim mNewLineType.Pattern(pos - 5)
+                        ReDim mNewLineType.Pattern(numCampi - 5)
                         Dim i As Short
                         'Modifiche apportate in occasione della traduzione in inglese e della internazionalizzazione
                         If CType(AppShared.StringUtils.StrEstr(0), Double) > 16 Then    'se pattern custom o cantiere
@@ -299,7 +299,7 @@ Partial Public Class rito
                             mNewLineType.MultiCaps = False
                         End If
                         mNewLineType.TipoRacc = Convert.ToInt16(AppShared.StringUtils.StrEstr(3))
-                        For i = 0 To (pos - 5)
+                        For i = 0 To (numCampi - 5)
                             ' Val only accepts a dot as the decimal separator, whatever the
                             ' locale, so "1,5" becomes 1.5. Text that does not start with a number
                             ' gives 0.
