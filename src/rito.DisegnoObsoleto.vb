@@ -633,13 +633,13 @@ Partial Public Class rito
 
         ' 9E30 stands for the slope of a vertical segment. Below, it also stands for the inverse
         ' slope of a horizontal one.
-        Dim MzeroP As Double = 9.0E+30
+        Dim Pendenza As Double = 9.0E+30
         'se esiste pendenza
-        If Xfin - Xpar <> 0 Then MzeroP = (Yfin - Ypar) / (Xfin - Xpar)
+        If Xfin - Xpar <> 0 Then Pendenza = (Yfin - Ypar) / (Xfin - Xpar)
 
-        Dim XxxY As Double 'coeff angolare inverso 
-        XxxY = 9.0E+30
-        If MzeroP <> 0 Then XxxY = 1 / MzeroP
+        Dim PendenzaInversa As Double 'coeff angolare inverso 
+        PendenzaInversa = 9.0E+30
+        If Pendenza <> 0 Then PendenzaInversa = 1 / Pendenza
 
 
         ' Each coordinate beyond plus or minus ValMaxE is pinned to that limit, and the other
@@ -647,25 +647,25 @@ Partial Public Class rito
         ' 0.5, so the end becomes (10000, 5000).
         If Xpar > ValMaxE Or Xpar < -ValMaxE Then
             Xpar = ValMaxE * Math.Sign(Xpar)
-            Ypar = ((Xpar - Intercetta) * MzeroP) + yIntercetta
+            Ypar = ((Xpar - Intercetta) * Pendenza) + yIntercetta
 
         End If
         If Ypar > ValMaxE Or Ypar < -ValMaxE Then
             Ypar = ValMaxE * Math.Sign(Ypar)
-            Xpar = ((Ypar - yIntercetta) * XxxY) + Intercetta
+            Xpar = ((Ypar - yIntercetta) * PendenzaInversa) + Intercetta
 
         End If
 
         If Xfin > ValMaxE Or Xfin < -ValMaxE Then
 
             Xfin = ValMaxE * Math.Sign(Xfin)
-            Yfin = ((Xfin - Intercetta) * MzeroP) + yIntercetta
+            Yfin = ((Xfin - Intercetta) * Pendenza) + yIntercetta
 
         End If
         If Yfin > ValMaxE Or Yfin < -ValMaxE Then
 
             Yfin = ValMaxE * Math.Sign(Yfin)
-            Xfin = ((Yfin - yIntercetta) * XxxY) + Intercetta
+            Xfin = ((Yfin - yIntercetta) * PendenzaInversa) + Intercetta
 
         End If
     End Sub
