@@ -88,7 +88,6 @@ Partial Public Class rito
         ' The Short counter limits NumVert to 32767. Vertex must be 1-based like the target array.
         Dim I As Short
         Dim Vert11() As co3d
-        Dim AreaPoli As Double
 
         ReDim Vert11(NumVert)
         For I = 1 To NumVert
@@ -96,8 +95,7 @@ Partial Public Class rito
             Vert11(I).y = Vertex(I).y
             Vert11(I).z = 0
         Next I
-        AreaPoli = AreaPoligono(NumVert, Vert11, Perimetro, PaggX, PaggY, BaricX, BaricY)
-        AreaPoligono2D = AreaPoli
+        AreaPoligono2D = AreaPoligono(NumVert, Vert11, Perimetro, PaggX, PaggY, BaricX, BaricY)
     End Function
     ''' <summary>
     ''' This is an open polyline, so no segment runs from the last vertex back to the first.
