@@ -87,15 +87,15 @@ Partial Public Class rito
 
         ' The Short counter limits NumVert to 32767. Vertex must be 1-based like the target array.
         Dim I As Short
-        Dim Vert11() As co3d
+        Dim Vertex3D() As co3d
 
-        ReDim Vert11(NumVert)
+        ReDim Vertex3D(NumVert)
         For I = 1 To NumVert
-            Vert11(I).x = Vertex(I).x
-            Vert11(I).y = Vertex(I).y
-            Vert11(I).z = 0
+            Vertex3D(I).x = Vertex(I).x
+            Vertex3D(I).y = Vertex(I).y
+            Vertex3D(I).z = 0
         Next I
-        AreaPoligono2D = AreaPoligono(NumVert, Vert11, Perimetro, PaggX, PaggY, BaricX, BaricY)
+        AreaPoligono2D = AreaPoligono(NumVert, Vertex3D, Perimetro, PaggX, PaggY, BaricX, BaricY)
     End Function
     ''' <summary>
     ''' This is an open polyline, so no segment runs from the last vertex back to the first.
