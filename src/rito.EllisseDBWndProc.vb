@@ -136,21 +136,21 @@ Esci:
         Disegnoa.Spessore = 1
         Dim vertici As Integer = 2
         Disegnoa.SetVertexCount(vertici, False)
-        Dim radianti As Double = angle
+        Dim gradi As Double = angle
         ' These endpoints use (sin, cos), which means the direction is a bearing taken clockwise
         ' from +Y. For example, angle 0 gives (cx, cy + wid) and (cx, cy - wid).
-        coseno = Math.Cos(radianti * Math.PI / 180)
-        seno = Math.Sin(radianti * Math.PI / 180)
+        coseno = Math.Cos(gradi * Math.PI / 180)
+        seno = Math.Sin(gradi * Math.PI / 180)
         Disegnoa.SetVertexX(1, cx + wid * seno * FscalaEll)
         Disegnoa.SetVertexY(1, cy + wid * coseno * FscalaEll)
         Disegnoa.SetVertexZ(1, quota)
-        radianti = radianti + 180
-        ' Sin and cos do not need this wrap; it only keeps radianti inside 0–360.
-        If radianti >= 360 Then
-            radianti = radianti - 360
+        gradi = gradi + 180
+        ' Sin and cos do not need this wrap; it only keeps gradi inside 0–360.
+        If gradi >= 360 Then
+            gradi = gradi - 360
         End If
-        coseno = Math.Cos(radianti * Math.PI / 180)
-        seno = Math.Sin(radianti * Math.PI / 180)
+        coseno = Math.Cos(gradi * Math.PI / 180)
+        seno = Math.Sin(gradi * Math.PI / 180)
         Disegnoa.SetVertexX(2, cx + wid * seno * FscalaEll)
         Disegnoa.SetVertexY(2, cy + wid * coseno * FscalaEll)
         Disegnoa.SetVertexZ(2, quota)
@@ -164,21 +164,21 @@ Esci:
         Disegnoa.Spessore = 1
         Disegnoa.SetVertexCount(vertici, False)
         ' The minor axis is turned 90 degrees from the major one and uses hgt.
-        radianti = angle + 90
-        If radianti >= 360 Then
-            radianti = radianti - 360
+        gradi = angle + 90
+        If gradi >= 360 Then
+            gradi = gradi - 360
         End If
-        coseno = Math.Cos(radianti * Math.PI / 180)
-        seno = Math.Sin(radianti * Math.PI / 180)
+        coseno = Math.Cos(gradi * Math.PI / 180)
+        seno = Math.Sin(gradi * Math.PI / 180)
         Disegnoa.SetVertexX(1, cx + hgt * seno * FscalaEll)
         Disegnoa.SetVertexY(1, cy + hgt * coseno * FscalaEll)
         Disegnoa.SetVertexZ(1, quota)
-        radianti = radianti + 180
-        If radianti >= 360 Then
-            radianti = radianti - 360
+        gradi = gradi + 180
+        If gradi >= 360 Then
+            gradi = gradi - 360
         End If
-        coseno = Math.Cos(radianti * Math.PI / 180)
-        seno = Math.Sin(radianti * Math.PI / 180)
+        coseno = Math.Cos(gradi * Math.PI / 180)
+        seno = Math.Sin(gradi * Math.PI / 180)
         Disegnoa.SetVertexX(2, cx + hgt * seno * FscalaEll)
         Disegnoa.SetVertexY(2, cy + hgt * coseno * FscalaEll)
         Disegnoa.SetVertexZ(2, quota)
