@@ -128,22 +128,22 @@ Esci:
         Dim coseno, seno As Double
         Dim mOggetto As CubeDoc.CubeDocument = var_global.getActiveDocument
         Dim mEntDisPianta As CubeDoc.CubeEntDisPianta = mOggetto.GetEntDisPianta
-        Dim Disegnoa As Disegno = mEntDisPianta.AddNewEntityOfType_AutoUID(EntityTypeEnum.GeoLine)
-        Disegnoa.Layer = InOutData.LayerByName(LayerEll, True, False)
+        Dim LineaAsse As Disegno = mEntDisPianta.AddNewEntityOfType_AutoUID(EntityTypeEnum.GeoLine)
+        LineaAsse.Layer = InOutData.LayerByName(LayerEll, True, False)
         mOggetto.GetLayers.LayerByName(LayerEll).Visibile = EllissiAttive
-        Disegnoa.Colore = ColoreAssi
-        Disegnoa.TipoLin = 2
-        Disegnoa.Spessore = 1
+        LineaAsse.Colore = ColoreAssi
+        LineaAsse.TipoLin = 2
+        LineaAsse.Spessore = 1
         Dim vertici As Integer = 2
-        Disegnoa.SetVertexCount(vertici, False)
+        LineaAsse.SetVertexCount(vertici, False)
         Dim gradi As Double = angle
         ' These endpoints use (sin, cos), which means the direction is a bearing taken clockwise
         ' from +Y. For example, angle 0 gives (cx, cy + wid) and (cx, cy - wid).
         coseno = Math.Cos(gradi * Math.PI / 180)
         seno = Math.Sin(gradi * Math.PI / 180)
-        Disegnoa.SetVertexX(1, cx + wid * seno * FscalaEll)
-        Disegnoa.SetVertexY(1, cy + wid * coseno * FscalaEll)
-        Disegnoa.SetVertexZ(1, quota)
+        LineaAsse.SetVertexX(1, cx + wid * seno * FscalaEll)
+        LineaAsse.SetVertexY(1, cy + wid * coseno * FscalaEll)
+        LineaAsse.SetVertexZ(1, quota)
         gradi = gradi + 180
         ' Sin and cos do not need this wrap; it only keeps gradi inside 0–360.
         If gradi >= 360 Then
@@ -151,18 +151,18 @@ Esci:
         End If
         coseno = Math.Cos(gradi * Math.PI / 180)
         seno = Math.Sin(gradi * Math.PI / 180)
-        Disegnoa.SetVertexX(2, cx + wid * seno * FscalaEll)
-        Disegnoa.SetVertexY(2, cy + wid * coseno * FscalaEll)
-        Disegnoa.SetVertexZ(2, quota)
-        UpgradeBuffer(Disegnoa)
+        LineaAsse.SetVertexX(2, cx + wid * seno * FscalaEll)
+        LineaAsse.SetVertexY(2, cy + wid * coseno * FscalaEll)
+        LineaAsse.SetVertexZ(2, quota)
+        UpgradeBuffer(LineaAsse)
         ' The second line reuses the same layer, so the visibility set above already applies to
         ' it.
-        Disegnoa = mEntDisPianta.AddNewEntityOfType_AutoUID(EntityTypeEnum.GeoLine)
-        Disegnoa.Layer = InOutData.LayerByName(LayerEll, True, False)
-        Disegnoa.Colore = ColoreAssi
-        Disegnoa.TipoLin = 2
-        Disegnoa.Spessore = 1
-        Disegnoa.SetVertexCount(vertici, False)
+        LineaAsse = mEntDisPianta.AddNewEntityOfType_AutoUID(EntityTypeEnum.GeoLine)
+        LineaAsse.Layer = InOutData.LayerByName(LayerEll, True, False)
+        LineaAsse.Colore = ColoreAssi
+        LineaAsse.TipoLin = 2
+        LineaAsse.Spessore = 1
+        LineaAsse.SetVertexCount(vertici, False)
         ' The minor axis is turned 90 degrees from the major one and uses hgt.
         gradi = angle + 90
         If gradi >= 360 Then
@@ -170,19 +170,19 @@ Esci:
         End If
         coseno = Math.Cos(gradi * Math.PI / 180)
         seno = Math.Sin(gradi * Math.PI / 180)
-        Disegnoa.SetVertexX(1, cx + hgt * seno * FscalaEll)
-        Disegnoa.SetVertexY(1, cy + hgt * coseno * FscalaEll)
-        Disegnoa.SetVertexZ(1, quota)
+        LineaAsse.SetVertexX(1, cx + hgt * seno * FscalaEll)
+        LineaAsse.SetVertexY(1, cy + hgt * coseno * FscalaEll)
+        LineaAsse.SetVertexZ(1, quota)
         gradi = gradi + 180
         If gradi >= 360 Then
             gradi = gradi - 360
         End If
         coseno = Math.Cos(gradi * Math.PI / 180)
         seno = Math.Sin(gradi * Math.PI / 180)
-        Disegnoa.SetVertexX(2, cx + hgt * seno * FscalaEll)
-        Disegnoa.SetVertexY(2, cy + hgt * coseno * FscalaEll)
-        Disegnoa.SetVertexZ(2, quota)
-        UpgradeBuffer(Disegnoa)
+        LineaAsse.SetVertexX(2, cx + hgt * seno * FscalaEll)
+        LineaAsse.SetVertexY(2, cy + hgt * coseno * FscalaEll)
+        LineaAsse.SetVertexZ(2, quota)
+        UpgradeBuffer(LineaAsse)
     End Sub
 
     Public Sub FormazioneDB() Implements RitoInterfaceDef.FormazioneDB
