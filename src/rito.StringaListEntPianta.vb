@@ -360,12 +360,12 @@ Partial Public Class rito
                 Dim xb As Double = 0
                 Dim yb As Double = 0
                 Dim Area_fSignato As Double
-                Dim Area_fSignato_GellerCage As Double
-                Dim Area_fSignato_WeiszfeldCage As Double
+                Dim BaricX As Double
+                Dim BaricY As Double
                 ' Boundary area comes back signed, so its sign follows the winding of the
                 ' vertices. Only its absolute value is shown below. dyAppo is filled with the
                 ' length shown under message 639.
-                Area_fSignato = AreaPoligono(nV, vertex1, dyAppo, xb, yb, Area_fSignato_GellerCage, Area_fSignato_WeiszfeldCage)
+                Area_fSignato = AreaPoligono(nV, vertex1, dyAppo, xb, yb, BaricX, BaricY)
                 StriList = "- " & MsgLoaderImp.GetMsg(2550) & " -"
                 ' Boundary types 8, 9 and any value above 11 add no type line.
                 Select Case ctrToRet.Tipo
