@@ -202,11 +202,11 @@ Esci:
         InviaComando(CubeOfficeAppCore.MsgLoaderImp.GetMsg(100053), False)
     End Sub
 
-    Private Sub imp_Ritp_RibbonButtonStaticoMultipla_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub imp_Rito_RibbonButtonStaticoMultipla_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         InviaComando(CubeOfficeAppCore.MsgLoaderImp.GetMsg(2625), False)
     End Sub
 
-    Private Sub imp_Ritp_RibbonButtonCalcoloRete_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub imp_Rito_RibbonButtonCalcoloRete_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         InviaComando(CubeOfficeAppCore.MsgLoaderImp.GetMsg(2605), False)
     End Sub
 

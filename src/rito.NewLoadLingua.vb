@@ -142,27 +142,27 @@ Partial Public Class rito
     End Sub
 
     Private Sub RibbonButtonPPKinematic_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RibbonButtonPPKinematic.Click
-        imp_Ritp_RibbonButtonPPKinematic_Click(sender, e)
+        imp_Rito_RibbonButtonPPKinematic_Click(sender, e)
     End Sub
 
     Private Sub RibbonButtonStopGo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RibbonButtonStopGo.Click
-        imp_Ritp_RibbonButtonStopGo_Click(sender, e)
+        imp_Rito_RibbonButtonStopGo_Click(sender, e)
     End Sub
 
     Private Sub RibbonButtonStaticoSingola_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RibbonButtonStaticoSingola.Click
-        imp_Ritp_RibbonButtonStaticoSingola_Click(sender, e)
+        imp_Rito_RibbonButtonStaticoSingola_Click(sender, e)
     End Sub
 
     Private Sub RibbonButtonStaticoMultipla_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RibbonButtonStaticoMultipla.Click
-        imp_Ritp_RibbonButtonStaticoMultipla_Click(sender, e)
+        imp_Rito_RibbonButtonStaticoMultipla_Click(sender, e)
     End Sub
 
     Private Sub RibbonButtonCalcoloRete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RibbonButtonCalcoloRete.Click
-        imp_Ritp_RibbonButtonCalcoloRete_Click(sender, e)
+        imp_Rito_RibbonButtonCalcoloRete_Click(sender, e)
     End Sub
 
     Private Sub RibbonButtonDownloadLevel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RibbonButtonDownloadLevel.Click
-        imp_Ritp_RibbonButtonDownloadLevel_Click(sender, e)
+        imp_Rito_RibbonButtonDownloadLevel_Click(sender, e)
     End Sub
 
     Private Sub RibbonButtonProgettiMonitoraggio_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RibbonButtonProgettiMonitoraggio.Click

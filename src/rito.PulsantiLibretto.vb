@@ -575,15 +575,15 @@ Partial Public Class rito
         InviaComando(MsgLoaderImp.GetMsg(2520), True)
     End Sub
 
-    Private Sub imp_Ritp_RibbonButtonStopGo_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub imp_Rito_RibbonButtonStopGo_Click(ByVal sender As Object, ByVal e As EventArgs)
         InviaComando(MsgLoaderImp.GetMsg(63194), True)
     End Sub
 
-    Private Sub imp_Ritp_RibbonButtonPPKinematic_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub imp_Rito_RibbonButtonPPKinematic_Click(ByVal sender As Object, ByVal e As EventArgs)
         InviaComando(MsgLoaderImp.GetMsg(63337), True)
     End Sub
 
-    Private Sub imp_Ritp_RibbonButtonStaticoSingola_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub imp_Rito_RibbonButtonStaticoSingola_Click(ByVal sender As Object, ByVal e As EventArgs)
         InviaComando(MsgLoaderImp.GetMsg(63195), True)
     End Sub
 

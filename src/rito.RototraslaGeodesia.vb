@@ -452,7 +452,7 @@ Partial Public Class rito
 L0:
     End Sub
 
-    Private Sub imp_Ritp_RibbonButtonDownloadLevel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub imp_Rito_RibbonButtonDownloadLevel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ' Commands are sent as localized message text, so the ribbon and the command handler must
         ' use the same message IDs.
         InviaComando(CubeOfficeAppCore.MsgLoaderImp.GetMsg(2653), False)
