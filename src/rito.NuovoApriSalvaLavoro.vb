@@ -65,7 +65,7 @@ Partial Class rito
                     End If
                     ' Polylines flagged as Quota cannot be joined, in either step.
                     If Grafica.Flags = CubeDoc.Types.Disegno.TypeFlags.Quota Then
-                        'bug 1074 non devono essere utilizzate le polilinee da quota
+                        'non devono essere utilizzate le polilinee da quota
                         MessageBox.Show(MsgLoaderImp.GetMsg(1843), MsgLoaderImp.GetMsg(458), System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Warning)
                         Exit Sub
                     End If
@@ -93,7 +93,7 @@ Partial Class rito
                         Exit Sub
                     End If
                     If Grafica.Flags = CubeDoc.Types.Disegno.TypeFlags.Quota Then
-                        'bug 1074 non devono essere utilizzate le polilinee da quota
+                        'non devono essere utilizzate le polilinee da quota
                         MessageBox.Show(MsgLoaderImp.GetMsg(1843), MsgLoaderImp.GetMsg(458), System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Warning)
                         Exit Sub
                     End If
