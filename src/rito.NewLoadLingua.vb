@@ -291,7 +291,7 @@ Partial Public Class rito
         ' an Integer index followed by the Visibile and Bloccato flags. With zero layers the count
         ' is 0 and the record holds only its header.
         CubeOfficeAppCore.var_global.MemUndo.Seek(4, IO.SeekOrigin.Begin)
-        CubeOfficeAppCore.var_global.MemUndo.Write(CInt(conta))
+        CubeOfficeAppCore.var_global.MemUndo.Write(conta)
         CubeOfficeAppCore.var_global.MemUndo.Close()
     End Sub
     Friend Sub BloccaLayerSelezionati(ByVal StriCmd As String, ByVal entGrafiche As CubeEntDisPianta)
@@ -518,7 +518,7 @@ Partial Public Class rito
             ' The entity record (event 19) is finished and closed before the user is asked about
             ' points. Answering No therefore leaves only this record.
             CubeOfficeAppCore.var_global.MemUndo.Seek(4, IO.SeekOrigin.Begin)
-            CubeOfficeAppCore.var_global.MemUndo.Write(CInt(conta))
+            CubeOfficeAppCore.var_global.MemUndo.Write(conta)
             CubeOfficeAppCore.var_global.MemUndo.Close()
 
             'Se ci sono punti topo chiedo all'utente se vuole inserirli sul layer
@@ -552,7 +552,7 @@ Partial Public Class rito
                     Next
 
                     CubeOfficeAppCore.var_global.MemUndo.Seek(4, IO.SeekOrigin.Begin)
-                    CubeOfficeAppCore.var_global.MemUndo.Write(CInt(conta))
+                    CubeOfficeAppCore.var_global.MemUndo.Write(conta)
                     CubeOfficeAppCore.var_global.MemUndo.Close()
                 Else ' Se non voglio cambiare il layer dei Punti Topo devo deselezionarli
                     ' Every point is deselected here, not only the selected ones, so no selection

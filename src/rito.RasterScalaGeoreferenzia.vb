@@ -30,7 +30,7 @@ Partial Public Class rito
                 Dim ys As Single
                 xs = mCAD2DWindow.R2S2D.RealToScreenX(pto.x)
                 ys = mCAD2DWindow.R2S2D.RealToScreenY(pto.y)
-                Dim idImg As Short = mCAD2DWindow.IndiceImmagine(CSng(xs), CSng(ys))
+                Dim idImg As Short = mCAD2DWindow.IndiceImmagine(xs, ys)
                 ' -1 means no image lies under the picked point, so the command stays in state 1.
                 If idImg <> -1 Then
                     Dim ri As RasterImage = curRaster.EntRasterByIndex(idImg)
