@@ -215,7 +215,7 @@ Partial Class rito
 
         ' For command 23 idEnt carries the scale denominator, not an entity index, so no entity is
         ' looked up. Only command 25 uses EntCAD, and it stays Nothing when idEnt is 0 or less.
-        If idEnt > 0 And Comando <> 23 Then EntCAD = CType(getActiveDocument(), CubeDoc.CubeBaseDocument).GetEntDisPianta.EntDisPiantaByIndex(idEnt)
+        If idEnt > 0 And Comando <> 23 Then EntCAD = getActiveDocument().GetEntDisPianta.EntDisPiantaByIndex(idEnt)
         Select Case Comando
             Case 1
                 InviaComando(MsgLoaderImp.GetMsg(491), True) 'cancella

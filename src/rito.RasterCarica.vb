@@ -1243,7 +1243,7 @@ Partial Public Class rito
 
 
         Dim obj As CubeDoc.CubeEntRaster
-        obj = CType(getActiveDocument(), CubeDoc.CubeBaseDocument).GetEntRaster
+        obj = getActiveDocument().GetEntRaster
 
         Dim Punto1 As CubeDoc.Types.co3d, Layer As Short
 
@@ -1288,7 +1288,7 @@ Partial Public Class rito
     ''' </summary>
     Friend Sub RasterScalaDist(ByVal StriCmd As String)
         Dim obj As CubeDoc.CubeEntRaster
-        obj = CType(getActiveDocument(), CubeDoc.CubeBaseDocument).GetEntRaster
+        obj = getActiveDocument().GetEntRaster
 
         Dim Punto1 As CubeDoc.Types.co3d, Layer As Short
         Dim Rasterindex As Short

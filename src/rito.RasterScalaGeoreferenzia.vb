@@ -18,7 +18,7 @@ Partial Public Class rito
     ''' returns to state 1 for another image.
     ''' </summary>
     Friend Sub RasterScala(ByVal StriCmd As String)
-        Dim curRaster As CubeDoc.CubeEntRaster = CType(var_global.getActiveDocument(), CubeDoc.CubeBaseDocument).GetEntRaster()
+        Dim curRaster As CubeDoc.CubeEntRaster = var_global.getActiveDocument().GetEntRaster()
         If CmdIS.VarCmdS = 1 Then
             Dim pto As New co3d
             Dim nps As Short
@@ -82,7 +82,7 @@ Partial Public Class rito
     Friend Sub RasterGeoreferenzia(ByVal StriCmd As String)
 
         Dim actWndCode = Me.getActiveWindow()
-        Dim curRaster As CubeDoc.CubeEntRaster = CType(var_global.getActiveDocument(), CubeDoc.CubeBaseDocument).GetEntRaster()
+        Dim curRaster As CubeDoc.CubeEntRaster = var_global.getActiveDocument().GetEntRaster()
         Select Case CmdIS.VarCmdS
             Case 1
                 Dim pto As New co3d
