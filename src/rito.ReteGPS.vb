@@ -213,10 +213,10 @@ Partial Public Class rito
 									' contRig counts every named station, even one without usable
 									' baselines, and becomes the Tag of each of its rows in the
 									' project grid.
-									Dim toto As Integer = GPSStation.GetGPSBaselineCount
+									Dim numBaselines As Integer = GPSStation.GetGPSBaselineCount
 									Dim contRigPer1Pto As Integer = 0
 									contRig += 1
-									For iBaseline = 1 To toto
+									For iBaseline = 1 To numBaselines
 										Dim GPSBaseline As CubeDoc.CubeGPSBaseline = GPSStation.GPSBaselineByIndex(iBaseline)
 										' Baselines back to the station itself, or without a name,
 										' give no direction.
