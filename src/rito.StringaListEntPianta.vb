@@ -402,17 +402,17 @@ Partial Public Class rito
                 End If
                 ' A positive idLibretto links the boundary to a survey in the fieldbook.
                 If ctrToRet.idLibretto > 0 Then
-                    Dim KappoSurvey As Short
-                    Dim LastKappoSurvey As Short = Fieldbook1.GetSurveyCount()
+                    Dim iSurvey As Short
+                    Dim LastSurvey As Short = Fieldbook1.GetSurveyCount()
                     ' Surveys are numbered from 1. Every survey with a matching idLibretto adds
                     ' its own title line, so duplicates show more than once.
-                    For KappoSurvey = 1 To LastKappoSurvey
-                        Dim surveyToLoad As CubeSurvey = Fieldbook1.SurveyByIndex(KappoSurvey)
+                    For iSurvey = 1 To LastSurvey
+                        Dim surveyToLoad As CubeSurvey = Fieldbook1.SurveyByIndex(iSurvey)
                         If surveyToLoad.idLibretto = ctrToRet.idLibretto Then
                             StriList = StriList & vbCrLf & MsgLoaderImp.GetMsg(2601) & " " & _
                                     surveyToLoad.Titolo
                         End If
-                    Next KappoSurvey
+                    Next iSurvey
                 End If
             Case 4
                 '-----------------------------------
