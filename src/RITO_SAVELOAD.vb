@@ -265,14 +265,14 @@ Partial Public Class rito
 
         Else
 
-            Dim Fiedbook As New CubeOfficeAppCore.frm_controlloLavori
-            Fiedbook.ShowDialog()
+            Dim frmControlloLavori As New CubeOfficeAppCore.frm_controlloLavori
+            frmControlloLavori.ShowDialog()
             If Not Annulla Then
                 ' The survey is deleted only when the dialog flags it, and only if Annulla is not
                 ' set.
-                If Fiedbook.CancellaLibretto Then CubeOfficeAppCore.InOutData.CancellaLavoro(Fiedbook.LibrettoSelezionato, False, False)
-                Fiedbook.Close()
-                Fiedbook.Dispose()
+                If frmControlloLavori.CancellaLibretto Then CubeOfficeAppCore.InOutData.CancellaLavoro(frmControlloLavori.LibrettoSelezionato, False, False)
+                frmControlloLavori.Close()
+                frmControlloLavori.Dispose()
                 RigeneraGrafica(False)
                 AggiornaAutoGestioneProgetto()
             End If
@@ -284,8 +284,8 @@ Partial Public Class rito
 
     Friend Sub CaricaUtilità(ByVal voce As String)
 
-        Dim paraventofrmImportUtility As New ArchPunti.frmImportUtility With {.CosaCopia = voce}
-        paraventofrmImportUtility.ShowDialog()
+        Dim frmImport As New ArchPunti.frmImportUtility With {.CosaCopia = voce}
+        frmImport.ShowDialog()
 
         ' CmdTrasp is cleared whatever the dialog outcome.
         CmdIS.CmdTrasp = False
