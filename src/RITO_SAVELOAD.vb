@@ -606,13 +606,13 @@ EsisteSezione:
                         ' to the reset at the end of the sub.
                         Try
 
-                            Using ificcio As System.IO.StreamWriter = New System.IO.StreamWriter(OpenDialog1.FileName, False, encoding)
+                            Using writer As System.IO.StreamWriter = New System.IO.StreamWriter(OpenDialog1.FileName, False, encoding)
 
                                 Select Case selectedFormat.FormatType
 
                                     Case CubeOfficeAppCore.frm_OpCalc.ExpFormats.typeOfFormat.standard
                                         eCosaInserire = selectedFormat.ToString()
-                                        ificcio.WriteLine(eCosaInserire)
+                                        writer.WriteLine(eCosaInserire)
                                         ' Standard formats write the format's own text as the
                                         ' header and then force a comma separator. This overrides
                                         ' the tab or text chosen in the options form.
@@ -653,7 +653,7 @@ EsisteSezione:
                                             If eTrasp.Length > 0 AndAlso eCosaInserire.EndsWith(eTrasp) Then eCosaInserire = eCosaInserire.Substring(0, eCosaInserire.Length - eTrasp.Length)
 
                                             eCosaInserire = eCosaInserire & ElFormOpSave.TxtSuffASCII.Text
-                                            ificcio.WriteLine(eCosaInserire)
+                                            writer.WriteLine(eCosaInserire)
                                         End If
 
                                 End Select
@@ -742,7 +742,7 @@ EsisteSezione:
                                             eCosaInserire = eCosaInserire & ElFormOpSave.TxtSuffASCII.Text
 
                                             Epuntop.Sel = False
-                                            ificcio.WriteLine(eCosaInserire)
+                                            writer.WriteLine(eCosaInserire)
 
                                         End If
                                     End If
