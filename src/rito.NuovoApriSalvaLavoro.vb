@@ -753,7 +753,7 @@ Partial Class rito
         'Salva il file THP con nome diverso (solo il progetto)
 
         Dim Salva As SaveFileDialog = New SaveFileDialog()
-        Dim Tora As Integer
+        Dim pos As Integer
         Dim TStr As String
 
         ' The dialog starts with the current path minus its extension. An untitled job has an
@@ -770,9 +770,9 @@ Partial Class rito
             ' Scans from the end for the last "\" or ":" and keeps it. For example,
             ' C:\Jobs\new.thp gives C:\Jobs\. If neither character is found, the folder is left
             ' unchanged.
-            For Tora = Len(TStr) To 1 Step -1
-                If Mid(TStr, Tora, 1) = "\" Or Mid(TStr, Tora, 1) = ":" Then
-                    var_global.CartellaLavoroAttuale = Mid(TStr, 1, Tora)
+            For pos = Len(TStr) To 1 Step -1
+                If Mid(TStr, pos, 1) = "\" Or Mid(TStr, pos, 1) = ":" Then
+                    var_global.CartellaLavoroAttuale = Mid(TStr, 1, pos)
                     My.Settings.CartellaLavoroAttuale = var_global.CartellaLavoroAttuale
                     Exit For
                 End If
