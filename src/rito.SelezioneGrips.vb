@@ -367,7 +367,7 @@ Partial Public Class rito
             Next
         End If
 
-        If actwin = 2 Then
+        If actwin = AppWindowIDs.ActiveWindowEnum.Sezione Then
             ' Section elements are indexed from 0, unlike the plan collections above, which start
             ' at 1.
             For cnt = 0 To aEntProgSez.GetCount - 1
@@ -459,7 +459,7 @@ Partial Public Class rito
         End If
 
         '***** selezione progetto sezioni
-        If actwin = 2 Then
+        If actwin = AppWindowIDs.ActiveWindowEnum.Sezione Then
             ' Flag 5 is checked only in window 2, while the other flags are checked in any window.
             If Flag = 5 Then
                 For cnt = 0 To aEntProgSez.GetCount - 1
