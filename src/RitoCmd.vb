@@ -19,7 +19,6 @@ Partial Public Class rito
     Friend Sub ModificaByGrips(ByVal StriCmd As String, ByVal idx As Integer, ByVal From3D As Boolean)
         Dim windowActive As ActiveWindowEnum = getActiveWindow()
         Dim pntCAD As CubeDoc.CubeEntDisPianta = var_global.getActiveDocument().GetEntDisPianta
-        Dim mCalcGeom As CalcGeom = New CalcGeom 'Funz. "Geometria" della Calcolatrice
         Dim StrCmd As String
         Dim Tras As Types.co3d
         Dim TipoTras As Short

@@ -34,7 +34,6 @@ Module Rito_InviaComando
         Dim Layers As CubeLayers = DocAct.GetLayers()
         Dim PuntiTopo As CubePuntiTopo = DocAct.GetPuntiTopo()
         Dim EntDisPianta As CubeEntDisPianta = DocAct.GetEntDisPianta()
-        Dim Fieldbook As CubeFieldbook = DocAct.GetFieldbook()
         Dim r2s2d As CalcR2S2D = AppReferences.RitoIntf.GetR2S2D()
         ' The command line is cleared before any branch runs, so it is empty whichever Exit Sub is
         ' taken.
@@ -1682,7 +1681,6 @@ Module Rito_InviaComando
 
                 Case "polrap"
 
-                    Dim lCartellaLavoro = var_global.CartellaLavoroAttuale
                     ' The report form receives the active document and is shown modally, and the
                     ' call ends after it closes.
                     Dim Polishreport = New CubeReports.Frm_PolishReport(DocAct) 'CONTROL PASSED TO ANOTHER DLL FOR DYNAMIC GEN OF REPORT

@@ -19,7 +19,6 @@ Partial Public Class rito
         Dim isWindowsActive As AppWindowIDs.ActiveWindowEnum = getActiveWindow()
 
         Dim d As CubeDoc.CubeDocument = var_global.getActiveDocument()
-        Dim Layers As CubeDoc.CubeLayers = d.GetLayers()
         Dim ref_Sist As CubeDoc.CubeRefSystem = d.GetRefSys()
         Dim e As CubeDoc.CubeEntDisPianta = d.GetEntDisPianta()
 
@@ -81,7 +80,6 @@ Partial Public Class rito
         Dim StartStationOccup As CubeDoc.CubeGPSTime
         Dim EndStationOccup As CubeDoc.CubeGPSTime
         Dim IndexLibrOk As Integer
-        Dim LibrOk As Boolean = False
         Dim NomeProg As String = ""
         f.ProgettoPostprocessamento = NomeProg
         f.ContaBarraOccupazione = 0
@@ -93,7 +91,6 @@ Partial Public Class rito
                 Dim Libretto As CubeDoc.CubeSurvey = fb.SurveyByIndex(Nlibretto)
                 Select Case Libretto.TipoTrasfGPS
                     Case CubeDoc.CubeSurvey.TipoTrasfGPSEnum.CORRECTION_FROM_BASE_STATION, CubeDoc.CubeSurvey.TipoTrasfGPSEnum.CORRECTION_FROM_ACTIVE_net
-                        Dim ActualPid As Integer
                         Dim nStaizHere As Integer = Libretto.GetGPSStationCount()
                         Dim progressivo As Integer = 0
                         For i1 As Integer = 1 To nStaizHere
@@ -260,7 +257,6 @@ Partial Public Class rito
             Dim Matrice As String
             Dim Layer As Short
             Dim Simb As Short
-            Dim Dim_Simb As Integer
             Dim Colore As Short
             If (f.SostituirePuntiGPS = True) Then
                 'Memorizza i dati per l'Undo Multiplo

@@ -174,7 +174,6 @@ Partial Public Class rito
             MessageBox.Show(MsgLoaderImp.GetMsg(1614), MsgLoaderImp.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         Else
             doc.GetLayers()
-            Dim T As CubePuntiTopo = doc.GetPuntiTopo()
             Me.Cursor = Cursors.WaitCursor
             var_global.Annulla = False
             Dim maxpunt As Integer = 0

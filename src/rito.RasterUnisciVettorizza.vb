@@ -50,7 +50,6 @@ Partial Public Class rito
         Dim xs, ys As Single
         Dim act_w As AppWindowIDs.ActiveWindowEnum
         Dim tmp_flip As System.Drawing.RotateFlipType
-        Dim r_tras_read As Int16
         Dim r_color As Int32
         Dim idImg As Integer
 
@@ -158,9 +157,6 @@ Partial Public Class rito
         Dim rastImg As RasterImage
         Dim EntRaster As CubeEntRaster
         Dim r_flip As Int16
-        Dim rastAngle As Single
-        Dim rastScaleX As Single
-        Dim rastScaleY As Single
 
         act_w = getActiveWindow()
         EntRaster = DirectCast(va.getActiveDocument(), CubeBaseDocument).GetEntRaster

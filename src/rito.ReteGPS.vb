@@ -12,7 +12,6 @@ Partial Public Class rito
 	''' </summary>
 	Public Sub ReteGPS()
 		Cursor = Cursors.Default
-		Dim dlgFile As New OpenFileDialog
 		Dim isFileProj As String
 		' ChangeExtension with Nothing strips only the last extension, so the check below sees
 		' what remains. "rilievo.txt.thp" becomes "rilievo.txt" and is skipped, while
@@ -21,7 +20,6 @@ Partial Public Class rito
 		Dim Document As CubeDoc.CubeDocument = var_global.getActiveDocument
 		Dim sLayers = Document.GetLayers()
 		Dim refSys As CubeDoc.CubeRefSys = Document.GetRefSys
-		Dim pSurvey = Document.GetEntDisPianta()
 		Dim n As CubeDoc.CubeFieldbook = Document.GetFieldbook
 		Dim nSurvey As Integer = n.GetSurveyCount
 		' Or evaluates both sides; either an open project file or more than one survey is enough

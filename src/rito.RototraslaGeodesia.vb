@@ -26,7 +26,6 @@ Partial Public Class rito
         is_3d = True
         Dim roto_frm As New CubeOfficeAppCore.Frm_RotoTraslazione(is_3d)
         Dim ro As Integer
-        Dim ro1 As Integer
         Dim doc As CubeDoc.CubeDocument
         Dim pt As CubeDoc.CubePuntoTopo
         Dim pts As CubeDoc.CubePuntiTopo
@@ -271,7 +270,6 @@ Partial Public Class rito
             Dim contorno As CubeDoc.Contorno
             Dim cad As Disegno
             Dim nc As Integer
-            Dim nr As Integer
             Dim nnc As Integer
             Dim iv As Integer
             Dim cont As Integer

@@ -45,9 +45,6 @@ Partial Public Class rito
         Dim i_estremeTin() As Integer
         Dim cont_estremeTin As Integer
         Dim pq() As Integer
-        Dim xtr() As Double
-        Dim ytr() As Double
-        Dim ztr() As Double
         Dim cont_tr As Integer
         Dim NumVerticiContorno As Integer
 
