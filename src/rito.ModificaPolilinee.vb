@@ -15,7 +15,7 @@ Partial Public Class rito
     ''' vertex after which the point is inserted.
     ''' </summary>
     Friend Sub InserisciVerticePolilinea(ByVal StriCmd As String, ByVal entGrafiche As CubeDoc.CubeEntDisPianta)
-        Dim a1 As AppWindowIDs.ActiveWindowEnum = getActiveWindow()
+        Dim windowActive As AppWindowIDs.ActiveWindowEnum = getActiveWindow()
         Dim P2 As co3d, PipeSide As Short, IndexEntSelezionata As Integer
         Dim IndexVertSelezionato As Integer, g As Disegno
         Dim Pos As Integer, Diff As Integer = 0
@@ -43,7 +43,7 @@ Partial Public Class rito
 
                     var_global.ReindirFileUndo()
                     var_global.MemUndo.Write(Convert.ToInt16(UndoEvents.urModPoly))
-                    var_global.MemUndo.Write(CShort(a1))
+                    var_global.MemUndo.Write(CShort(windowActive))
                     ' Reserves the four bytes at offset 4, right after the two Int16 fields, for
                     ' Diff. Its final value is known only after MemorizzaDatiUndoCAD has written
                     ' the entity data, and the seek below returns to this slot. The record is
@@ -77,7 +77,7 @@ Partial Public Class rito
     ''' vertex hit by the click.
     ''' </summary>
     Friend Sub CancellaVerticePolilinea(ByVal StriCmd As String, ByVal entGrafiche As CubeDoc.CubeEntDisPianta)
-        Dim a1 As AppWindowIDs.ActiveWindowEnum = getActiveWindow()
+        Dim windowActive As AppWindowIDs.ActiveWindowEnum = getActiveWindow()
         Dim P2 As co3d, PipeSide As Short, IndexEntSelezionata As Integer
         Dim IndexVertSelezionato As Integer, g As Disegno
         Dim i As Integer, Diff As Integer = 0
@@ -130,7 +130,7 @@ Partial Public Class rito
                             ' vertex list changes.
                             var_global.ReindirFileUndo()
                             var_global.MemUndo.Write(Convert.ToInt16(UndoEvents.urModPoly))
-                            var_global.MemUndo.Write(CShort(a1))
+                            var_global.MemUndo.Write(CShort(windowActive))
                             var_global.MemUndo.Seek(4, IO.SeekOrigin.Current)
                             Diff = 0
                             MemorizzaDatiUndoCAD(Diff, g, CmdExternalData.LocalVarInteger(0))
@@ -173,7 +173,7 @@ Partial Public Class rito
         Dim z As CubeDoc.Types.Disegno, dArray() As co3d, i As Integer, Nv As Integer, NumPunti As Integer
         Dim layD As CubeLayers, Layer1 As CubeDoc.Types.Layer
         Dim PropEntN As Disegno
-        Dim a1 As AppWindowIDs.ActiveWindowEnum = getActiveWindow()
+        Dim windowActive As AppWindowIDs.ActiveWindowEnum = getActiveWindow()
 
         Dim cdoc As CubeDoc.CubeBaseDocument = CType(var_global.getActiveDocument, CubeBaseDocument)
         layD = cdoc.GetLayers
@@ -250,7 +250,7 @@ RestartLoop:
                         Nv = entGrafiche.GetCount
                         var_global.ReindirFileUndo()
                         var_global.MemUndo.Write(Convert.ToInt16(UndoEvents.urDelPoly))
-                        var_global.MemUndo.Write(CShort(a1))
+                        var_global.MemUndo.Write(CShort(windowActive))
                         ' The entity count is stored before the new polyline is added.
                         var_global.MemUndo.Write(Nv)
                         var_global.MemUndo.Close()
@@ -289,7 +289,7 @@ RestartLoop:
     ''' vertices, once the confirm keyword is given.
     ''' </summary>
     Friend Sub PolilineeToVincolo(ByVal StriCmd As String, ByVal entGrafiche As CubeDoc.CubeEntDisPianta)
-        Dim a1 As AppWindowIDs.ActiveWindowEnum = getActiveWindow()
+        Dim windowActive As AppWindowIDs.ActiveWindowEnum = getActiveWindow()
         Dim j As Integer, Nv As Integer, s2 As String
         Dim K As Integer, i As Integer
 
@@ -304,7 +304,7 @@ RestartLoop:
             Nv = cntrns.GetCount
             var_global.ReindirFileUndo()
             var_global.MemUndo.Write(Convert.ToInt16(UndoEvents.urDelCnt))
-            var_global.MemUndo.Write(CShort(a1))
+            var_global.MemUndo.Write(CShort(windowActive))
             ' This is the boundary count before this command adds any.
             var_global.MemUndo.Write(Nv)
             var_global.MemUndo.Close()
@@ -483,7 +483,7 @@ RestartLoop:
     ''' Squares up polyline corners within a tolerance the user enters.
     ''' </summary>
     Friend Sub OrtogonalizzaPolilinea(ByVal StriCmd As String, ByVal entGrafiche As CubeDoc.CubeEntDisPianta)
-        Dim a1 As AppWindowIDs.ActiveWindowEnum = getActiveWindow()
+        Dim windowActive As AppWindowIDs.ActiveWindowEnum = getActiveWindow()
         Dim P2 As co3d, PipeSide As Short, IndexEntSelezionata As Integer
         Dim IndexVertSelezionato As Integer, g As Disegno
         Dim i As Integer
@@ -520,7 +520,7 @@ RestartLoop:
                 ' Same undo layout, written before any coordinate is replaced.
                 var_global.ReindirFileUndo()
                 var_global.MemUndo.Write(Convert.ToInt16(UndoEvents.urModPoly))
-                var_global.MemUndo.Write(CShort(a1))
+                var_global.MemUndo.Write(CShort(windowActive))
                 var_global.MemUndo.Seek(4, IO.SeekOrigin.Current)
                 Diff = 0
                 MemorizzaDatiUndoCAD(Diff, g, CmdExternalData.LocalVarInteger(0))

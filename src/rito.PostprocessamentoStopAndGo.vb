@@ -16,7 +16,7 @@ Partial Public Class rito
 
         ' The active window is captured before any dialog opens. It is written into each undo
         ' record below.
-        Dim isWindowsActive As AppWindowIDs.ActiveWindowEnum = getActiveWindow()
+        Dim windowActive As AppWindowIDs.ActiveWindowEnum = getActiveWindow()
 
         Dim d As CubeDoc.CubeDocument = var_global.getActiveDocument()
         Dim ref_Sist As CubeDoc.CubeRefSystem = d.GetRefSys()
@@ -265,7 +265,7 @@ Partial Public Class rito
                 ' This undo record type holds the header, the point count and the per-point data
                 ' for replacing GPS coordinates. It is written before any point is changed.
                 var_global.MemUndo.Write(CType(31, Int16))
-                var_global.MemUndo.Write(CType(isWindowsActive, Short))
+                var_global.MemUndo.Write(CType(windowActive, Short))
                 ' The stream is expected to start empty at offset 0, so the two Int16 header
                 ' fields take bytes 0 to 3 and the point count goes at byte 4. These 4 bytes are
                 ' skipped now and filled in once the count is known.
@@ -494,7 +494,7 @@ Partial Public Class rito
                 ' as they were before the new survey is added, then each point's coordinate origin
                 ' data.
                 var_global.MemUndo.Write(CType(50, Int16))
-                var_global.MemUndo.Write(CType(isWindowsActive, Short))
+                var_global.MemUndo.Write(CType(windowActive, Short))
                 'Salvo il numero dei punti totali da cancellare
                 var_global.MemUndo.Write(NumPuntiInTopo)
                 ' The point count was read before the dialog, so only points that existed before
