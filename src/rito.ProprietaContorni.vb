@@ -716,7 +716,7 @@ Partial Public Class rito
 
                             '23/07/2007
                             If num_contorni = 1 OrElse FormProprietaCont.txt_area_inclinata.Text.Trim <> "" Then
-                                contorno.SupCensEsposta = CDbl(Val(FormProprietaCont.txt_area_inclinata.Text.Trim))
+                                contorno.SupCensEsposta = Val(FormProprietaCont.txt_area_inclinata.Text.Trim)
                             End If
 
                             '11/05/2010
