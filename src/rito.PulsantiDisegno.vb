@@ -257,7 +257,7 @@ Partial Public Class rito
     ''' The Handles clause ties this method to RibbonButtonQtCurve, not the method name. Renaming
     ''' the method leaves the wiring unchanged, while removing the clause disconnects the button.
     ''' </summary>
-    Private Sub RibbonButtonQtCurve_Click_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RibbonButtonQtCurve.Click
+    Private Sub RibbonButtonQtCurve_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RibbonButtonQtCurve.Click
         InviaComando(MsgLoader.GetMsg(1130), True)
     End Sub
     ' comandi primo gruppo scheda TOPO
@@ -450,13 +450,13 @@ Partial Public Class rito
     ''' The Handles clause, not the _1 suffix, decides which button runs this. The suffix can change
     ''' without affecting the click.
     ''' </summary>
-    Private Sub RibbonButtonPoliCurve_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RibbonButtonPoliCurve.Click
+    Private Sub RibbonButtonPoliCurve_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RibbonButtonPoliCurve.Click
         InviaComando(MsgLoader.GetMsg(1290), True)
     End Sub
     ''' <summary>
     ''' Wiring comes from the Handles clause on RibbonButtonCurvePoli, whatever the method is named.
     ''' </summary>
-    Private Sub RibbonButtonCurvePoli_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RibbonButtonCurvePoli.Click
+    Private Sub RibbonButtonCurvePoli_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RibbonButtonCurvePoli.Click
         InviaComando(MsgLoader.GetMsg(923), True)
     End Sub
     Private Sub RibbonButtonCurveSpline_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RibbonButtonCurveSpline.Click

@@ -523,7 +523,7 @@ Partial Public Class rito
     Private Sub RibbonButtonCopiaGrigliatiIGM_Click(ByVal sender As Object, ByVal e As EventArgs) Handles RibbonButtonCopiaGrigliatiIGM.Click
         InviaComando(MsgLoaderImp.GetMsg(2683), True)
     End Sub
-    Private Sub RibbonButtonRibbonButtonCopiaGeoide_Click(ByVal sender As Object, ByVal e As EventArgs) Handles RibbonButtonCopiaGeoide.Click
+    Private Sub RibbonButtonCopiaGeoide_Click(ByVal sender As Object, ByVal e As EventArgs) Handles RibbonButtonCopiaGeoide.Click
         InviaComando(MsgLoaderImp.GetMsg(2705), True)
     End Sub
 
