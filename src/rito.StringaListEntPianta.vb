@@ -32,13 +32,13 @@ Partial Public Class rito
         Dim fLunghAppo As Single
 
         'Accesso agli oggetti di interesse
-        Dim CubeDoc As CubeDocument = getActiveDocument()
-        Dim Layers As CubeLayers = CubeDoc.GetLayers
-        Dim PuntiTopo1 As CubePuntiTopo = CubeDoc.GetPuntiTopo
-        Dim Contorni1 As CubeContorni = CubeDoc.GetContorni
-        Dim EntRast1 As CubeEntRaster = CubeDoc.GetEntRaster
-        Dim EntDisPianta1 As CubeEntDisPianta = CubeDoc.GetEntDisPianta
-        Dim Fieldbook1 As CubeFieldbook = CubeDoc.GetFieldbook
+        Dim doc As CubeDocument = getActiveDocument()
+        Dim Layers As CubeLayers = doc.GetLayers
+        Dim PuntiTopo1 As CubePuntiTopo = doc.GetPuntiTopo
+        Dim Contorni1 As CubeContorni = doc.GetContorni
+        Dim EntRast1 As CubeEntRaster = doc.GetEntRaster
+        Dim EntDisPianta1 As CubeEntDisPianta = doc.GetEntDisPianta
+        Dim Fieldbook1 As CubeFieldbook = doc.GetFieldbook
 
         '------------------------------------------
         'STRINGA DI RIEPILOGO RELATIVA AL CONTORNO
