@@ -141,9 +141,9 @@ Partial Public Class rito
 #Region "Generazione file contorni Pregeo"
 
     Friend Sub GeneraContorniPregeo()
-        Dim Diac As New cls_pregeo
+        Dim objPregeo As New cls_pregeo
         Dim StrContornoPR As String = ""
-        Diac.CreaContorniPregeo(StrContornoPR)
+        objPregeo.CreaContorniPregeo(StrContornoPR)
         ' An empty or blank result means no contour was produced. No file is written.
         If StrContornoPR.Trim <> "" Then
             'apre l'editor
