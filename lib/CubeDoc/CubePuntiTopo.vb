@@ -192,7 +192,6 @@ Namespace CubeDoc
             Return New co3d(a.x / n, a.y / n, a.z / n)
         End Function
 
-        ''' <summary>The survey that holds the element origin i refers to, or Nothing.</summary>
         ''' <summary>g receives the mean WGS84 position of the GPS stations and baselines the point comes
         ''' from; False (g unchanged) when it has none.</summary>
         Public Function GetAverageGeoDegCoordsAtGround(ByRef g As co3g) As Boolean
@@ -213,6 +212,7 @@ Namespace CubeDoc
             Return True
         End Function
 
+        ''' <summary>The survey that holds the element origin i refers to, or Nothing.</summary>
         Public Function GetSrcSurvey(i As Integer) As CubeSurvey
             Dim fb = FieldbookOf()
             If fb Is Nothing Then Return Nothing

@@ -126,10 +126,10 @@ Namespace CubeDoc
 
         Private mParams As New RefSysParams
 
-        ''' <summary>copy True gives a copy the caller may change; False the live parameters.</summary>
         ''' <summary>The unit of the grid coordinates (0 = metres), as NumFormat.MyOutFormat takes it.</summary>
         Public UnitaMisura As Integer
 
+        ''' <summary>copy True gives a copy the caller may change; False the live parameters.</summary>
         Public Function GetRefSysParams(copy As Boolean) As RefSysParams
             Return If(copy, mParams.Clone(), mParams)
         End Function

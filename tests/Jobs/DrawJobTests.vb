@@ -14,10 +14,10 @@ Namespace Jobs
             F.Digita("zoomfi", "-10,-10", "40,20")
         End Sub
 
-        ' Types the lines, closing any message box the command shows; returns the new entities and the boxes' texts.
         ' Answers the text dialog with this text.
         Private TestoDaDare As String
 
+        ' Types the lines, closing any message box the command shows; returns the new entities and the boxes' texts.
         Private Function Disegna(avvisi As List(Of String), ParamArray righe() As String) As List(Of CubeDoc.Types.Disegno)
             Dim prima = Ents.GetCount()
             Using Rispondi(DialogResult.Cancel, avvisi,
