@@ -368,7 +368,7 @@ Namespace Jobs
             IO.File.WriteAllLines(IO.Path.ChangeExtension(file, "tfw"), {"0.5", "0", "0", "-0.5", "100", "200"})
             Esegui(F.Main.RibbonButtonRasOpen, DialogResult.OK, Sub(fm) ScegliFile(fm, file))
             Dim img = Doc.GetEntRaster().EntRasterByIndex(Doc.GetEntRaster().GetCount())
-            Assert.Equal({0.5, 100, 175}, {CDbl(img.FattScalaX), img.Origine.x, img.Origine.y})
+            Assert.Equal({0.5, 100, 175}, {img.FattScalaX, img.Origine.x, img.Origine.y})
         End Sub
 
         ' A big-endian GeoTIFF (2 x 2 px, pixel scale 0.5, tie point 100,200) is placed by the world file read from its tags.
@@ -386,13 +386,13 @@ Namespace Jobs
             voce(33550, 12, 3, 146) : voce(33922, 12, 6, 170)
             b.AddRange(New Byte() {0, 0, 0, 0})
             For Each d In {0.5, 0.5, 0, 0, 0, 0, 100, 200, 0}
-                b.AddRange(BitConverter.GetBytes(CDbl(d)).Reverse())
+                b.AddRange(BitConverter.GetBytes(d).Reverse())
             Next
             b.AddRange(New Byte() {0, 90, 180, 255})
             IO.File.WriteAllBytes(file, b.ToArray())
             Esegui(F.Main.RibbonButtonRasOpen, DialogResult.OK, Sub(fm) ScegliFile(fm, file))
             Dim img = Doc.GetEntRaster().EntRasterByIndex(Doc.GetEntRaster().GetCount())
-            Assert.Equal({0.5, 100, 199}, {CDbl(img.FattScalaX), img.Origine.x, img.Origine.y})
+            Assert.Equal({0.5, 100, 199}, {img.FattScalaX, img.Origine.x, img.Origine.y})
         End Sub
 
         ' An image loaded and then undone is gone again.
