@@ -129,7 +129,7 @@ Namespace Core
             Dim ents As CubeEntDisPianta = Documento(3)
             var_global.ReindirFileUndo()
             With var_global.MemUndo
-                .Write(28S) : .Write(1S) : .Write(2) : .Write(2) : .Write(1) : .Write(3) : .Write(2)
+                .Write(28S) : .Write(CShort(W.wndCAD2D)) : .Write(2) : .Write(2) : .Write(1) : .Write(3) : .Write(2)
                 .Close()
             End With
             ents.SwapEntities(2, 1)
