@@ -3,7 +3,7 @@ Imports CubeOfficeAppCore
 Imports Xunit
 Imports RotoParams = CubeOfficeAppCore.Frm_RotoTraslazione.RotoParamsType
 
-Namespace FormsB
+Namespace Forms
 
     Public Class RotoTraslazioneTests
 

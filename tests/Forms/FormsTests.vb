@@ -4,7 +4,7 @@ Imports Xunit
 
 Namespace Forms
 
-    Public Class FormsATests
+    Public Class FormsTests
 
         ' A document with layer 0, survey point "PF1" at (10, 20, 3), a line and an open polyline far away.
         Private Shared Function Documento() As CubeDoc.CubeDocument
@@ -209,7 +209,7 @@ Namespace Forms
 
         <Fact>
         Public Sub ShapefileOfPointsHasItsHeaderIndexAndTable()
-            Dim base = Path.Combine(Path.GetTempPath(), "formsa_shp_test")
+            Dim base = Path.Combine(Path.GetTempPath(), "forms_shp_test")
             Dim geo As New List(Of Double()) From {New Double() {1, 2}, New Double() {3, 5}}
             Dim val As New List(Of String()) From {New String() {"A"}, New String() {"B12"}}
             frmExpShape2.ScriviShape(base, 1, geo, {"NOME"}, val)
