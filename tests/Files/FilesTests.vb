@@ -345,7 +345,7 @@ Namespace FilesTests
         <InlineData("geogisout")>
         <InlineData("cubeaout")>
         Public Sub GpsExportIsReadBackByItsImporter(formato As String)
-            Dim doc = NewActiveDoc()
+            NewActiveDoc()
             Dim recs As New List(Of RecordGPS) From {
                 New RecordGPS With {.Base = True, .Nome = "B1", .Lat = 45.5, .Lon = -9.25, .Alt = 100, .Antenna = 1.5, .Griglia = New co3d(1000, 2000, 50), .HasGrid = True},
                 New RecordGPS With {.Nome = "R1", .Info = "palo", .Lat = 45.51234567, .Lon = -9.2, .Alt = 101, .Griglia = New co3d(1100, 2100, 51), .HasGrid = True}}

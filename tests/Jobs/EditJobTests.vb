@@ -288,7 +288,7 @@ Namespace Jobs
             Assert.Equal(4, F.Main.CmdIS.VarCmdS)
             AssertVertice(l, 2, 10, 180)
             ' A fillet radius of zero warns and keeps both lines picked for another radius.
-            Dim b = Linea(10, 180, 10, 190)
+            Linea(10, 180, 10, 190)
             F.Digita("", "raccorda") : Clic(5, 180) : Clic(10, 185)
             Rispondi("OK")
             F.Digita("0")

@@ -163,7 +163,7 @@ Namespace Jobs
         ' Two faces of a convex quad swap their common side for the other diagonal.
         <Fact>
         Public Sub InvertFacesSwapsTheDiagonalOfTwoFaces()
-            Dim p = ModelloDTM("C1", 8, 12, 105, 100)
+            ModelloDTM("C1", 8, 12, 105, 100)
             Esegui(F.Main.RibbonButtonDTMInvert, DialogResult.OK, Nothing, "10,0.3", "19.7,10")
             Dim facce = Enumerable.Range(1, Doc.GetEntDisPianta().GetCount()).Select(Function(i) Doc.GetEntDisPianta().EntDisPiantaByIndex(i)).Where(Function(e) e.Tipo = EntityTypeEnum.FACCE3D).ToList()
             Assert.Equal(4, facce.Count)
