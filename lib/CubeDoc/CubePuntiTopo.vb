@@ -432,7 +432,7 @@ Namespace CubeDoc
             Return r
         End Function
 
-        ''' <summary>Keeps every point's position and fixed flag, to tell later which points moved.</summary>
+        ''' <summary>Keeps the position of every point (or of onlyThese), to tell later which points moved.</summary>
         Public Sub SaveCurrentCoords(onlyThese As List(Of CubePuntoTopo))
             mSavedCoords = New Dictionary(Of CubePuntoTopo, co3d)
             For Each p In If(onlyThese, Items)
