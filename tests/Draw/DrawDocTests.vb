@@ -10,7 +10,7 @@ Namespace Draw
         <Fact>
         Public Sub LineEntityIsDrawnIntoThe3DBufferSeenFromAbove()
             Dim ent As New Disegno
-            ent.Tipo = 1 : ent.Colore = 1
+            ent.Tipo = EntityTypeEnum.Linea : ent.Colore = 1
             ent.SetVertexCount(2)
             ent.SetVertexCoords(1, 0, 50, 0)
             ent.SetVertexCoords(2, 100, 50, 0)

@@ -75,7 +75,7 @@ Namespace CubeDoc.Types
         End Function
 
         Public Function IsDeleted() As Boolean
-            Return Tipo = 0
+            Return Tipo = EntityTypeEnum.Nullo
         End Function
 
         Public Sub SetVertexCount(n As Integer, Optional preserve As Boolean = True)
