@@ -231,8 +231,8 @@ Namespace CubeDoc
 
     ''' <summary>WGS84 geographic (degrees, ellipsoidal height) to and from earth-centred coordinates.</summary>
     Friend NotInheritable Class Wgs84
-        Private Const A As Double = 6378137.0
-        Private Const F As Double = 1 / 298.257223563
+        Private Const A As Double = RefSystemDatum.Geodesia.AsseMaggioreWGS84
+        Private Const F As Double = 1 / RefSystemDatum.Geodesia.InvFlatWGS84
         Private Shared ReadOnly E2 As Double = F * (2 - F)
 
         Public Shared Function ToECEF(g As co3g) As co3d
