@@ -229,11 +229,9 @@ Partial Public Class rito
             Dim cad As Disegno
             For ro = 1 To cads.GetCount()
                 cad = cads.EntDisPiantaByIndex(ro)
-                ' The element is stored for undo before its layer and selection are changed, so
-                ' the snapshot keeps the old layer. Every element, deleted or not, is then moved
-                ' to the active layer and deselected.
+                ' The element is stored for undo before its selection is changed. Every element,
+                ' deleted or not, keeps its layer and is deselected.
                 MemorizzaDatiUndoCAD(ar, cad, ro)
-                cad.Layer = doc.GetActiveLayerIndex()
                 cad.Sel = False
             Next ro
 

@@ -460,6 +460,39 @@ Namespace Jobs
             Assert.Equal(5, CInt(p.Simbolo))
         End Sub
 
+        ' Roto-translation (affine, +5 +7) of the drawing: a line on a layer other than the active one
+        ' moves and stays on its own layer.
+        <Fact>
+        Public Sub RotoTraslazioneKeepsTheLayerOfTheDrawingElements()
+            Dim d = CubeOfficeAppCore.var_global.getActiveDocument()
+            d.GetEntRaster().DeleteAllEntRasterAfterIndex(0)
+            For Each n In {"RL1", "RL2", "RL3"}
+                If d.GetPuntiTopo().PointByName(n) Is Nothing Then d.GetPuntiTopo().AddNewPoint(n).AddFixedCoords(True, New CubeDoc.Types.co3d(If(n = "RL2", 10, 0), If(n = "RL3", 10, 0), 0))
+            Next
+            If Not d.GetLayers().LayerExists("rotostrato") Then d.GetLayers().AddNewLayer("rotostrato")
+            Dim strato = CShort(d.GetLayers().LayerIndexByName("rotostrato"))
+            Assert.NotEqual(strato, d.GetActiveLayerIndex())
+            Dim l = d.GetEntDisPianta().AddNewEntityOfType_AutoUID(EntityTypeEnum.Linea)
+            l.SetVertexCount(2, False)
+            l.SetVertexCoords(1, 0, 0, 0) : l.SetVertexCoords(2, 20, 0, 0)
+            l.Layer = strato
+            ConDialogo(Of CubeOfficeAppCore.Frm_RotoTraslazione)(AppShared.MsgLoader.GetMsg(2544),
+                Sub(frm)
+                    frm.cmb_listaRoto.SelectedIndex = 2
+                    For Each r As DataGridViewRow In frm.DataGridViewPunti.Rows
+                        If CStr(r.Cells(1).Value).StartsWith("RL") Then
+                            r.Cells(0).Value = True
+                            r.Cells(5).Value = (CDbl(r.Cells(2).Value) + 5).ToString()
+                            r.Cells(6).Value = (CDbl(r.Cells(3).Value) + 7).ToString()
+                        End If
+                    Next
+                    CType(GetType(CubeOfficeAppCore.Dialogo).GetField("BtnOK", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm), Button).PerformClick()
+                End Sub)
+            Assert.Equal(5.0, l.VertexCoords(1).x, 4)
+            Assert.Equal(7.0, l.VertexCoords(1).y, 4)
+            Assert.Equal(strato, l.Layer)
+        End Sub
+
     End Class
 
 End Namespace
