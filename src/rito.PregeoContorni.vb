@@ -193,6 +193,8 @@ Partial Public Class rito
                             maxpunt += PG.GetGPSBaselineNotDeletedCount()
                             For iii As Integer = 1 To PG.GetGPSBaselineCount()
                                 Dim PGV As CubeGPSBaseline = PG.GPSBaselineByIndex(iii)
+                                ' Deleted baselines take no row, as they are not counted in maxpunt.
+                                If PGV.IsDeleted Then Continue For
                                 Dim StrName As String = PGV.name
                                 Dim _HAntenna As Double = PGV.antennaHeight
                                 Dim _CoordGeod As co3g

@@ -157,6 +157,29 @@ Namespace Jobs
             End Using
             Assert.Equal({"A-B", "B-C", "C-A"}, righe)
         End Sub
+
+        ' RINEX marking (marker) lists the live baselines of a RINEX survey's station, not a deleted one.
+        <Fact>
+        Public Sub MarcaturaRinexNonElencaLeBaselineCancellate()
+            Dim sur = Doc.GetFieldbook().AddNewSurvey("rinex")
+            sur.TipoTrasfGPS = CubeDoc.CubeSurvey.TipoTrasfGPSEnum.ENU_GPS_RINEX
+            Dim st = sur.AddNewGPSStation("MKB")
+            st.AddNewGPSBaseline("MK1").SetGeogDegAtGround(45, 9, 100)
+            st.AddNewGPSBaseline("MK2").SetGeogDegAtGround(45.1, 9, 100)
+            st.GPSBaselineByIndex(2).Deleted = True
+            Dim nomi As New List(Of String)
+            Using Rispondi(DialogResult.Cancel, New List(Of String),
+                           Sub(fm)
+                               Dim m = TryCast(fm, Postprocessing.frm_marcaturaFileRinex)
+                               If m Is Nothing OrElse nomi.Count > 0 Then Return
+                               For Each r As DataGridViewRow In m.DataGridViewListaPunti.Rows
+                                   If CStr(r.Cells(1).Value).StartsWith("MK") Then nomi.Add(CStr(r.Cells(1).Value))
+                               Next
+                           End Sub)
+                F.Digita("marker")
+            End Using
+            Assert.Equal({"MK1"}, nomi)
+        End Sub
     End Class
 
 End Namespace
