@@ -180,6 +180,22 @@ Namespace Jobs
             p.Sel = False
             Rito_ResettaComandi.ResettaComandi()
         End Sub
+
+        ' Centre and typed radius, or centre and a point on it: both make a circle (type 3, vertex 2.x the radius).
+        <Fact>
+        Public Sub CerchioceConRaggioDigitatoOPuntoEUnCerchio()
+            Dim c = Disegna(Nothing, "cerchioce", "1,1", "2").Single()
+            Dim d = Disegna(Nothing, "cerchioce", "1,1", "4,5").Single()
+            For Each e In {c, d}
+                Assert.Equal(CubeDoc.Types.EntityTypeEnum.Cerchio, e.EntityType)
+                Assert.Equal(1.0, e.VertexCoords(1).x, 6)
+                Assert.Equal(1.0, e.VertexCoords(1).y, 6)
+            Next
+            Assert.Equal(2.0, c.VertexCoords(2).x, 6)
+            Assert.Equal(5.0, d.VertexCoords(2).x, 6)
+            Rito_ResettaComandi.ResettaComandi()
+        End Sub
+
     End Class
 
 End Namespace
