@@ -145,11 +145,9 @@ Friend Class Cmd_circlettr
                 tCircle(4).y = entGrafica2.VertexCoords(LocalVarInteger(3) + 1).y
             End If
             'calcola intersezione primi due segmenti
-            ThpCAD.Intersection(tCircle(1).x, tCircle(1).y, tCircle(2).x, tCircle(2).y, _
-                                   tCircle(3).x, tCircle(3).y, tCircle(4).x, tCircle(4).y, xc, yc)
-            ' An intersection of exactly (0,0) is read as "no intersection", so the command
-            ' warns and restarts.
-            If xc = 0# And yc = 0# Then
+            ' Parallel lines have no intersection, so the command warns and restarts.
+            If Not ThpCAD.Intersection(tCircle(1).x, tCircle(1).y, tCircle(2).x, tCircle(2).y, _
+                                   tCircle(3).x, tCircle(3).y, tCircle(4).x, tCircle(4).y, xc, yc) Then
                 MessageBox.Show(MsgLoader.GetMsg(1694), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 CmdIS.VarCmdS = 1
                 SetLblIstruz(MsgLoader.GetMsg(1234))

@@ -196,6 +196,19 @@ Namespace Jobs
             Rito_ResettaComandi.ResettaComandi()
         End Sub
 
+        ' Two lines that meet at the origin still have their tangent circle.
+        <Fact>
+        Public Sub CerchioTangenteADueLineeCheSiIncontranoNellOrigine()
+            Disegna(Nothing, "linea", "0,0", "10,0", "")
+            Disegna(Nothing, "linea", "0,0", "0,10", "")
+            Dim avvisi As New List(Of String)
+            Dim c = Disegna(avvisi, "cerchiottr", "5,0", "0,5", "2")
+            Rito_ResettaComandi.ResettaComandi()
+            Assert.Empty(avvisi)
+            Assert.Equal(2.0, c.Single().VertexCoords(2).x, 6)
+            Assert.Equal(2.0, c.Single().VertexCoords(1).x, 6)
+            Assert.Equal(2.0, c.Single().VertexCoords(1).y, 6)
+        End Sub
     End Class
 
 End Namespace
