@@ -530,7 +530,7 @@ Partial Public Class rito
         varE = EP.GetCount
         varSegID = docRef.GetEntProgSez.GetCount
         varNuv = NUG.GetCount
-        varMappeTerreno = DMS.GetCount
+        varMappeTerreno = DMS.GetCount + MT.GetCount
 
         varS = EP.GetCount()
 

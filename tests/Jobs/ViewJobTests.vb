@@ -284,6 +284,17 @@ Namespace Jobs
             Rito_ResettaComandi.ResettaComandi()
         End Sub
 
+        ' A new job whose only content is a terrain map: zoom to limits fits the plan to the map.
+        <Fact>
+        Public Sub ZoomLimitsFitsAJobWithOnlyATerrainMap()
+            Using Rispondi(DialogResult.No) : F.Main.NuovoLavoroSub(True) : End Using
+            Doc.GetMappeTerreno().Items.Add(New CubeDoc.CubeMappaTerreno With {.NumV = 3, .Vertici = {Nothing, New co3d(1000, 2000, 0), New co3d(1040, 2000, 0), New co3d(1040, 2030, 0)}})
+            F.Digita("zoomli")
+            Dim r = V.R2S2D
+            Assert.True(r.vwpMinX <= 1000 AndAlso r.vwpMaxX >= 1040 AndAlso r.vwpMinY <= 2000 AndAlso r.vwpMaxY >= 2030,
+                        String.Format("{0} {1} {2} {3}", r.vwpMinX, r.vwpMinY, r.vwpMaxX, r.vwpMaxY))
+        End Sub
+
     End Class
 
 End Namespace
