@@ -43,10 +43,10 @@ Partial Public Class rito
                     End Using
             End Select
             MyGraphicsTempTD = Graphics.FromImage(MyBitmap)
-            ' The temp buffer of the 2D window is copied in first, in every view mode, so each
-            ' keystroke redraws the label over the saved frame instead of on top of the previous
-            ' label.
-            MyGraphicsTempTD.DrawImage(mCAD2DWindow.GBuffers.BufferBitmapTemp, 0, 0)
+            ' The temp buffer of the 3D window in the 3D view, else that of the 2D window, is copied
+            ' in first, so each keystroke redraws the label over the saved frame instead of on top
+            ' of the previous label.
+            MyGraphicsTempTD.DrawImage(If(modo = AppWindowIDs.ActiveWindowEnum.CAD3D, mCAD3DWindow.GBuffers.BufferBitmapTemp, mCAD2DWindow.GBuffers.BufferBitmapTemp), 0, 0)
             ' Outside the plan and 3D views point1 keeps its default of (0, 0).
             Select Case modo
                 Case AppWindowIDs.ActiveWindowEnum.CADpiano

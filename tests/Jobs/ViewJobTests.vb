@@ -295,6 +295,34 @@ Namespace Jobs
                         String.Format("{0} {1} {2} {3}", r.vwpMinX, r.vwpMinY, r.vwpMaxX, r.vwpMaxY))
         End Sub
 
+        ' Text typed while the 3D view is active is shown over the 3D image, not over a copy of the plan.
+        <Fact>
+        Public Sub TypingIn3DShowsTheTextOverThe3DImage()
+            Dim v3 = F.Main.mCAD3DWindow
+            If v3.Visible Then v3.Activate() Else F.Digita("vista3d")
+            Application.DoEvents()
+            F.Main.RigeneraGrafica(False)
+            Using g = Graphics.FromImage(V.GBuffers.BufferBitmapTemp)
+                g.Clear(Color.Red)
+            End Using
+            Dim info = F.Main.InfoCursore
+            F.Main.InfoCursore = 2
+            F.Main.RigaComando.Text = "linea"
+            Application.DoEvents()
+            F.Main.InfoCursore = info
+            ' a corner of the view away from the label (drawn beside the cursor)
+            Dim c = v3.PicCAD3D.PointToClient(Cursor.Position)
+            Dim px = If(c.X > v3.PicCAD3D.Width \ 2, 5, v3.PicCAD3D.Width - 5), py = If(c.Y > v3.PicCAD3D.Height \ 2, 5, v3.PicCAD3D.Height - 5)
+            Dim schermo As New Bitmap(1, 1)
+            Using g = Graphics.FromImage(schermo)
+                g.CopyFromScreen(v3.PicCAD3D.PointToScreen(New Point(px, py)), Point.Empty, New Size(1, 1))
+            End Using
+            Dim atteso = v3.GBuffers.BufferBitmapTemp.GetPixel(px, py)
+            F.Main.RigaComando.Text = ""
+            F.Main.RigeneraGrafica(False)
+            Assert.Equal(atteso.ToArgb(), schermo.GetPixel(0, 0).ToArgb())
+        End Sub
+
     End Class
 
 End Namespace
