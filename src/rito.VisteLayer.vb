@@ -430,9 +430,10 @@ Partial Public Class rito
                 m_LineX = LineTable.LineTypeByIndex(idx)
                 If m_LineX.Tipo = var_global.ImpostDis(2) Then
                     ListLine.SelectedIndex = (idx + 1)
-                    Exit For
+                    Exit Sub
                 End If
             Next
+            ' No line type in the table has the stored code: the default entry is selected.
             var_global.ImpostDis(2) = -1
             ListLine.SelectedIndex = 0
         End If

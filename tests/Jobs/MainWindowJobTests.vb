@@ -298,6 +298,24 @@ Namespace Jobs
             End Using
         End Sub
 
+        ' A line type chosen in the layer bar stays chosen when another layer is made active there.
+        <Fact>
+        Public Sub LineTypeChosenStaysWhenTheLayerChanges()
+            Dim lista = Function(n As String) CType(F.Main.GetType().GetField(n, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(F.Main), ComboBox)
+            Dim doc = var_global.getActiveDocument(), lay = doc.GetLayers()
+            If Not lay.LayerExists("jlinea") Then lay.AddNewLayer("jlinea")
+            F.Main.PopolaListaLayer()
+            Dim tipo = doc.GetLineTable().LineTypeByIndex(1).Tipo
+            lista("ListLine").SelectedIndex = 2
+            Assert.Equal(tipo, var_global.ImpostDis(2))
+            Dim layer = lista("ListLayer"), prima = layer.SelectedIndex
+            layer.SelectedIndex = If(layer.Text = "jlinea", 0, layer.Items.IndexOf("jlinea"))
+            Dim scelta = {CInt(var_global.ImpostDis(2)), lista("ListLine").SelectedIndex}
+            layer.SelectedIndex = prima
+            lista("ListLine").SelectedIndex = 0
+            Assert.Equal({CInt(tipo), 2}, scelta)
+        End Sub
+
     End Class
 
 End Namespace
