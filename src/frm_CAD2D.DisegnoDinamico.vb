@@ -279,7 +279,9 @@ Partial Public Class frm_CAD2D
             ' at 5× magnification.
             RectRes.Width = 200
             RectRes.Height = 200
-            var_global.frm_ZoomFin.PicZoom.CreateGraphics.DrawImage(GBuffers.BufferBitmapTemp, RectRes, RectDest, GraphicsUnit.Pixel)
+            Using gZoom As Graphics = var_global.frm_ZoomFin.PicZoom.CreateGraphics
+                gZoom.DrawImage(GBuffers.BufferBitmapTemp, RectRes, RectDest, GraphicsUnit.Pixel)
+            End Using
         End If
     End Sub
     ''' <summary>

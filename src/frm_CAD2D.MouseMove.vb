@@ -185,7 +185,11 @@ Partial Public Class frm_CAD2D
             End If
             ' This path copies the buffer and disposes its objects itself, because it exits before
             ' the common cleanup.
-            If Not (IsNothing(GBuffers.BufferBitmapTemp)) Then PicCADPianta.CreateGraphics.DrawImage(GBuffers.BufferBitmapTemp, 0, 0)
+            If Not (IsNothing(GBuffers.BufferBitmapTemp)) Then
+                Using gPic As Graphics = PicCADPianta.CreateGraphics
+                    gPic.DrawImage(GBuffers.BufferBitmapTemp, 0, 0)
+                End Using
+            End If
             ft.Dispose()
             BrushRect.Dispose()
             Pn1.Dispose()
@@ -2186,7 +2190,11 @@ Partial Public Class frm_CAD2D
         End Try
         ' Everything above was drawn into the temp buffer; this single copy is what puts it on the
         ' control.
-        If Not (GBuffers.BufferBitmapTemp Is Nothing) Then PicCADPianta.CreateGraphics.DrawImage(GBuffers.BufferBitmapTemp, 0, 0)
+        If Not (GBuffers.BufferBitmapTemp Is Nothing) Then
+            Using gPic As Graphics = PicCADPianta.CreateGraphics
+                gPic.DrawImage(GBuffers.BufferBitmapTemp, 0, 0)
+            End Using
+        End If
         'disegna Finestra di Zoom
         If CubeOfficeAppCore.var_global.FinestraZoom Then FinestraDiZoom(e.X, e.Y)
         ' These are disposed on the normal path; the early exits above dispose the same objects
