@@ -65,12 +65,14 @@ Namespace Jobs
         Public Sub PlanRedrawShowsEntitiesAndLabelledPointsWhereTheyAre()
             F.Digita("linea", "100,100", "110,105", "")
             F.Digita("cerchioce", "120,100", "3")
+            F.Digita("faccia3d", "126,100", "130,100", "130,104")
             Rito_ResettaComandi.ResettaComandi()
             NuovoPunto("PV1", 105, 95, 0)
             F.Digita("zoomli")
             Dim bmp = V.GBuffers.BufferBitmapPianta, bg = V.PicCADPianta.BackColor
             Assert.True(Disegnato(bmp, Sx(105), Sy(102.5), bg))
             Assert.True(Disegnato(bmp, Sx(123), Sy(100), bg))
+            Assert.True(Disegnato(bmp, Sx(128), Sy(102), bg))
             Assert.True(Disegnato(bmp, Sx(105), Sy(95), bg))
             Assert.False(Disegnato(bmp, Sx(115), Sy(95), bg))
         End Sub

@@ -181,6 +181,7 @@ Namespace CubeDoc.Types
         [Pvertice] = FACCE3D
         [RECTANGLE] = FACCE3D
         [Rettangolo] = FACCE3D
+        [SOLIDO] = FACCE3D
         [Superficie] = FACCE3D
         [TextEntType] = FACCE3D
         [TINPoly] = FACCE3D
@@ -278,7 +279,6 @@ Namespace CubeDoc.Types
         [PoliPropertyType] = Leader
         [PolyLineArc] = Leader
         [Profilo_Scala] = Leader
-        [SOLIDO] = Leader
         [SymbolAnnotation] = Leader
         [imageBimEntType] = 100
         [ModelloGrafica] = FACCE3D
