@@ -1026,20 +1026,20 @@ Public Class Frm_Calcolo7Parametri
 
         ' ESTRAZIONI DI LATITUDINE
         Dim Valore As Double = Val(AppShared.StringUtils.StrEstr(1).Replace(",", "."))
-        Gradi = Int(Valore)
-        Valore -= Int(Valore)
-        Primi = Int(Valore * 100.0#)
-        Secondi = (Valore * 100.0# - Int(Valore * 100.0#)) * 100.0#
+        Gradi = Fix(Valore)
+        Valore -= Fix(Valore)
+        Primi = Fix(Valore * 100.0#)
+        Secondi = (Valore * 100.0# - Fix(Valore * 100.0#)) * 100.0#
         Latitudine = Gradi + (Primi + Secondi / 60) / 60
         Call RefSystemDatum.Geodesia.EstraeStringheLatitudine(Latitudine, Orario, Gradi1, Primi1, Secondi1, 4)
         Lati = Gradi1.ToString & "°" & Primi1.ToString & "'" & Secondi1.ToString & """" & Orario
 
         ' ESTRAZIONI DI LONGITUDINE
         Valore = Val(AppShared.StringUtils.StrEstr(2).Replace(",", "."))
-        Gradi = Int(Valore)
-        Valore -= Int(Valore)
-        Primi = Int(Valore * 100.0#)
-        Secondi = (Valore * 100.0# - Int(Valore * 100.0#)) * 100.0#
+        Gradi = Fix(Valore)
+        Valore -= Fix(Valore)
+        Primi = Fix(Valore * 100.0#)
+        Secondi = (Valore * 100.0# - Fix(Valore * 100.0#)) * 100.0#
         Longitudine = Gradi + (Primi + Secondi / 60) / 60
         Call RefSystemDatum.Geodesia.EstraeStringheLongitudine(Longitudine, Orario, Gradi1, Primi1, Secondi1, 4)
         Longi = Gradi1.ToString & "°" & Primi1.ToString & "'" & _

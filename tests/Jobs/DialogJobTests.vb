@@ -460,6 +460,34 @@ Namespace Jobs
             Assert.Equal(5, CInt(p.Simbolo))
         End Sub
 
+        ' Loads a geographic points file (";" separated) into the 7-parameter dialog.
+        Private Sub CaricaGeograficheC7(frm As Frm_Calcolo7Parametri, file As String)
+            ConDialogo(Of ArchPunti.frmImpFileTesto)(Sub() frm.btnSelFileGeografiche.PerformClick(),
+                Sub(f)
+                    Dim campo = Function(n As String) GetType(ArchPunti.frmImpFileTesto).GetField(n, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
+                    CType(campo("txtFile"), TextBox).Text = file
+                    CType(campo("cmbSeparatore"), ComboBox).SelectedIndex = 1
+                    CType(f.AcceptButton, Button).PerformClick()
+                End Sub)
+            frm.btn_confermaPuntiRoto.PerformClick()
+        End Sub
+
+        ' The Verto file gives latitude and longitude as dd.mmss; negative ones are south and west.
+        <Fact>
+        Public Sub Calcolo7ParametriReadsNegativeVertoCoordinates()
+            Dim geo = IO.Path.Combine(IO.Path.GetTempPath(), "c7verto.txt")
+            IO.File.WriteAllLines(geo, {"V1;-33.5212;-58.2248;5", "V2;45.3036;9.1500;10"})
+            ConDialogo(Of Frm_Calcolo7Parametri)(AppShared.MsgLoader.GetMsg(2542),
+                Sub(frm)
+                    frm.rdb_Verto.Checked = True
+                    CaricaGeograficheC7(frm, geo)
+                    Assert.Equal(2, frm.ContaLinee)
+                    Assert.Equal(-33.87, frm.PuntiCalcolo(0).Geografiche.Lat, 6)
+                    Assert.Equal(-58.38, frm.PuntiCalcolo(0).Geografiche.Lon, 6)
+                    Assert.Equal(45.51, frm.PuntiCalcolo(1).Geografiche.Lat, 6)
+                End Sub)
+        End Sub
+
     End Class
 
 End Namespace
