@@ -973,14 +973,15 @@ Public Class Frm_Calcolo7Parametri
         Lunghe = AppShared.StringUtils.estrai(" ", Elemento)
 
         'se il carattere di separazione è lo spazio
-        If Lunghe >= 4 Then
+        If Lunghe >= 2 Then
             Gradi = Val(AppShared.StringUtils.StrEstr(0))                 ' gradi
             Primi = Val(AppShared.StringUtils.StrEstr(1))                 ' primi
             Secondi = Val(AppShared.StringUtils.StrEstr(2).Replace(",", "."))                 ' secondi
             Orario = AppShared.StringUtils.StrEstr(3)              ' orario
             Elemento = Gradi.ToString & "°" & Primi.ToString & "'" & _
                 Secondi.ToString & """" & Orario
-            Valore = Gradi + (Primi + Secondi / 60) / 60
+            Valore = Math.Abs(Gradi) + (Primi + Secondi / 60) / 60
+            If Orario = "S" Or Orario = "W" Or AppShared.StringUtils.StrEstr(0).StartsWith("-") Then Valore *= -1.0#
             Exit Sub
         End If
 
@@ -1003,7 +1004,8 @@ Public Class Frm_Calcolo7Parametri
                 StrTemp = Mid(StrTemp, Pos2 + 1)
                 Pos3 = Pos3 - Pos2
                 Secondi = Val(Mid(StrTemp, 1, Pos3 - 1))
-                Valore = Gradi + (Primi + Secondi / 60) / 60
+                Valore = Math.Abs(Gradi) + (Primi + Secondi / 60) / 60
+                If Elemento.StartsWith("-") Or Elemento.EndsWith("S") Or Elemento.EndsWith("W") Then Valore *= -1.0#
             Else
                 Valore = Val(Elemento)
                 Dim GradiS As String = "", PrimiS As String = "", SecondiS As String = ""

@@ -488,6 +488,25 @@ Namespace Jobs
                 End Sub)
         End Sub
 
+        ' Degrees minutes seconds: an S or W letter, or a minus sign, makes the value negative; without
+        ' a letter the three numbers are read all the same; the symbol form follows the same rules.
+        <Fact>
+        Public Sub Calcolo7ParametriReadsHemispheresOfDegreesMinutesSeconds()
+            Dim geo = IO.Path.Combine(IO.Path.GetTempPath(), "c7emisferi.txt")
+            IO.File.WriteAllLines(geo, {"S1;33 52 12 S;58 22 48 W;5", "N1;45 30 36;9 15 0;120", "M1;-33 52 12;-58 22 48;5", "G1;33°52'12""S;58°22'48""W;5"}, Text.Encoding.Default)
+            ConDialogo(Of Frm_Calcolo7Parametri)(AppShared.MsgLoader.GetMsg(2542),
+                Sub(frm)
+                    CaricaGeograficheC7(frm, geo)
+                    Assert.Equal(4, frm.ContaLinee)
+                    For Each i In {0, 2, 3}
+                        Assert.Equal(-33.87, frm.PuntiCalcolo(i).Geografiche.Lat, 6)
+                        Assert.Equal(-58.38, frm.PuntiCalcolo(i).Geografiche.Lon, 6)
+                    Next
+                    Assert.Equal(45.51, frm.PuntiCalcolo(1).Geografiche.Lat, 6)
+                    Assert.Equal(9.25, frm.PuntiCalcolo(1).Geografiche.Lon, 6)
+                End Sub)
+        End Sub
+
     End Class
 
 End Namespace
