@@ -718,9 +718,9 @@ Public Class Frm_Calcolo7Parametri
         txt_Rx.Text = AppSharedCS.NumFormat.MyOutFormat(Rx * 180.0# / Math.PI * 3600.0#, "0.0000000", 0)
         txt_Ry.Text = AppSharedCS.NumFormat.MyOutFormat(Ry * 180.0# / Math.PI * 3600.0#, "0.0000000", 0)
         txt_Rz.Text = AppSharedCS.NumFormat.MyOutFormat(Rz * 180.0# / Math.PI * 3600.0#, "0.0000000", 0)
-        txt_Tx.Text = AppSharedCS.NumFormat.MyOutFormat(Tx, "0.0000", 0)
-        txt_Ty.Text = AppSharedCS.NumFormat.MyOutFormat(Ty, "0.0000", 0)
-        txt_Tz.Text = AppSharedCS.NumFormat.MyOutFormat(Tz, "0.0000", 0)
+        txt_Tx.Text = AppShared.ModUniMeasure.ValueFromMeterToLocalUnit(Tx, "0.0000", 0)
+        txt_Ty.Text = AppShared.ModUniMeasure.ValueFromMeterToLocalUnit(Ty, "0.0000", 0)
+        txt_Tz.Text = AppShared.ModUniMeasure.ValueFromMeterToLocalUnit(Tz, "0.0000", 0)
 
 
         ' Calcolo del Modulo di differenza
@@ -734,7 +734,7 @@ Public Class Frm_Calcolo7Parametri
         For h = 1 To ContaLinee
             If CBool(DataGridViewPunti.Rows.Item(h - 1).Cells(0).Value) Then
                 FiW = PuntiCalcolo(h - 1).Geografiche.Lat * Math.PI / 180.0# : LamW = PuntiCalcolo(h - 1).Geografiche.Lon * Math.PI / 180.0#
-                ZiW = CDbl(AppShared.ModUniMeasure.ValueFromMeterToLocalUnit(PuntiCalcolo(h - 1).Geografiche.Alt, "0.0000", 0))
+                ZiW = PuntiCalcolo(h - 1).Geografiche.Alt
                 RefSystemDatum.Geodesia.Da_Geografiche_a_Geocentriche(FiW, LamW, ZiW, XsW, YsW, ZsW, AsseMaggioreWGS, eWGS)
                 ' Small-angle Helmert form. FacsT is the full factor, near 1. Rx, Ry and Rz are in
                 ' radians. Tx, Ty and Tz are in metres.

@@ -507,6 +507,44 @@ Namespace Jobs
                 End Sub)
         End Sub
 
+
+        ' A new job with GPS baselines and plane points of the same names, the plane ones made from the
+        ' GPS ones through a shift of tx metres along the geocentric X axis, on the job's own system.
+        Private Sub PuntiC7(tx As Double)
+            Using Rispondi(DialogResult.No) : F.Main.NuovoLavoroSub(True) : End Using
+            Dim d = CubeOfficeAppCore.var_global.getActiveDocument()
+            Dim st = d.GetFieldbook().AddNewSurvey("c7").AddNewGPSStation("base")
+            Dim geo = {({44.0, 8.0, 100.0}), ({45.5, 11.0, 250.0}), ({46.5, 9.0, 900.0}), ({43.5, 10.5, 20.0})}
+            For i = 0 To geo.Length - 1
+                Dim g = geo(i), x, y, z As Double, llh As co3g, grid As co3d
+                st.AddNewGPSBaseline("Q" & i).SetGeogDegAtGround(g(0), g(1), g(2))
+                Geodesia.Da_Geografiche_a_Geocentriche(g(0) * Math.PI / 180, g(1) * Math.PI / 180, g(2), x, y, z, Geodesia.AsseMaggioreWGS84, Geodesia.Ecc2WGS84)
+                Geodesia.Da_Geocentriche_a_Geografiche(x + tx, y, z, llh.Lat, llh.Lon, llh.Alt, Geodesia.Ecc2WGS84, Geodesia.AsseMinoreWGS84, Geodesia.AsseMaggioreWGS84)
+                llh.Lat *= 180 / Math.PI : llh.Lon *= 180 / Math.PI
+                d.GetRefSys().ConvertGPSLLHToGrid(llh, grid, True)
+                d.GetPuntiTopo().AddNewPoint("Q" & i).AddFixedCoords(True, New co3d(grid.x, grid.y, llh.Alt))
+            Next
+        End Sub
+
+        ' With feet as the distance unit the calculation still works in metres: the translation is
+        ' shown in feet and the residuals of exact pairs are nil.
+        <Fact>
+        Public Sub Calcolo7ParametriInFeet()
+            PuntiC7(120)
+            Dim unita = AppShared.ModUniMeasure.UniMisDist
+            AppShared.ModUniMeasure.UniMisDist = AppShared.ModUniMeasure.FootInternational
+            Try
+                ConDialogo(Of Frm_Calcolo7Parametri)(AppShared.MsgLoader.GetMsg(2542),
+                    Sub(frm)
+                        frm.btn_Helmert.PerformClick()
+                        Assert.Equal(120 / 0.3048, CDbl(frm.txt_Tx.Text), 2)
+                        Assert.Equal(0.0, CDbl(frm.DataGridViewPunti.Rows(2).Cells(10).Value), 3)
+                    End Sub)
+            Finally
+                AppShared.ModUniMeasure.UniMisDist = unita
+            End Try
+        End Sub
+
     End Class
 
 End Namespace
