@@ -73,6 +73,11 @@ Public Class Frm_Calcolo7Parametri
     ''' </summary>
     Private FacsT, Rx, Ry, Rz, Tx, Ty, Tz As Double
     Private FalsaOrigineEseguita As Boolean = False
+    ''' <summary>
+    ''' The local system of the last calculation, as it was active while the parameters were fitted.
+    ''' btn_creaSistema offers its projection, ellipsoid, meridian and scale factor.
+    ''' </summary>
+    Private SistemaCalcolato As CubeRefSys.SistemaRiferimento
 
 #End Region
 
@@ -461,6 +466,9 @@ Public Class Frm_Calcolo7Parametri
         rp.gps_predef.ProiezioneR.NumeroProiezione = NumProie
         rp.gps_predef.DatumR.AsseA = aApeBe 'cambia raggio
         rp.gps_predef.DatumR.Flat = flatX
+        rp.gps_predef.Ellissoide = Elliss
+        rp.gps_predef.ProiezioneR.Meridiano = Meridian
+        rp.gps_predef.ProiezioneR.NomeTrasformazione = ComboBoxTrasformazione.Text
         rp.gps_predef.ProiezioneR.Lat0 = LatitudineUtente
         rp.gps_predef.ProiezioneR.Long0 = LongitudineUtente
         rp.gps_predef.ProiezioneR.Est0 = EstUtente
@@ -482,6 +490,7 @@ Public Class Frm_Calcolo7Parametri
         ' written back at the end. Any exit between these points leaves the local system active.
         varRefSys.SetRefSysParams(rp)
         RefSystemDatum.Geodesia.SceltaProiezione(rp.gps_predef)
+        SistemaCalcolato = rp.gps_predef
         ' si punta all'elissoide di riferimento e se ne determinano i parametri 
         EllipseExc = rp.gps_predef.DatumR.Ecc * rp.gps_predef.DatumR.Ecc
         ' Inizio della Raccolta delle equazioni 
@@ -890,10 +899,10 @@ Public Class Frm_Calcolo7Parametri
         RefSysDatumDB.ProjectionList_LoadComboBox(Frm_AggSist.ComboBoxTrasformazione)
         RefSysDatumDB.EllipsoidList_LoadComboBox(Frm_AggSist.ComboBoxEllissoidi, True)
         RefSysDatumDB.MeridianList_LoadComboBox(Frm_AggSist.list_Meridiano)
-        Frm_AggSist.ComboBoxTrasformazione.Text = rp.gps_predef.ProiezioneR.NomeTrasformazione
-        Frm_AggSist.ComboBoxEllissoidi.Text = rp.gps_predef.Ellissoide
-        Frm_AggSist.list_Meridiano.Text = rp.gps_predef.ProiezioneR.Meridiano
-        Frm_AggSist.txt_ModuloDeformazione.Text = rp.gps_predef.ProiezioneR.FattoreScala.ToString.Replace(",", ".")
+        Frm_AggSist.ComboBoxTrasformazione.Text = SistemaCalcolato.ProiezioneR.NomeTrasformazione
+        Frm_AggSist.ComboBoxEllissoidi.Text = SistemaCalcolato.Ellissoide
+        Frm_AggSist.list_Meridiano.Text = SistemaCalcolato.ProiezioneR.Meridiano
+        Frm_AggSist.txt_ModuloDeformazione.Text = SistemaCalcolato.ProiezioneR.FattoreScala.ToString.Replace(",", ".")
         Frm_AggSist.txt_FalsoEst.Text = txt_FalsoEst.Text.Replace(",", ".")
         Frm_AggSist.txt_FalsoNord.Text = txt_FalsoNord.Text.Replace(",", ".")
 
@@ -904,7 +913,7 @@ Public Class Frm_Calcolo7Parametri
         Frm_AggSist.txt_LatPsud.Text = rp.gps_predef.ProiezioneR.Psud.ToString.Replace(",", ".")
         Frm_AggSist.txt_Azimuth.Text = rp.gps_predef.ProiezioneR.Az.ToString.Replace(",", ".")
         Frm_AggSist.txt_rectGrid.Text = rp.gps_predef.ProiezioneR.RectG.ToString.Replace(",", ".")
-        Frm_AggSist.txt_longMeridiano.Text = rp.gps_predef.ProiezioneR.MeridianoLong.ToString.Replace(",", ".")
+        Frm_AggSist.txt_longMeridiano.Text = SistemaCalcolato.ProiezioneR.MeridianoLong.ToString.Replace(",", ".")
         Frm_AggSist.txt_FattoreScala.Text = ((FacsT - 1.0#) * 1000000.0#).ToString.Replace(",", ".")
         Frm_AggSist.txt_Tx.Text = AppShared.ModUniMeasure.ValueFromMeterToLocalUnit(Tx, "0.0000", 0)
         Frm_AggSist.txt_Ty.Text = AppShared.ModUniMeasure.ValueFromMeterToLocalUnit(Ty, "0.0000", 0)
@@ -912,8 +921,8 @@ Public Class Frm_Calcolo7Parametri
         Frm_AggSist.txt_Rx.Text = (Rx * 180.0# / Math.PI * 3600.0#).ToString.Replace(",", ".")
         Frm_AggSist.txt_Ry.Text = (Ry * 180.0# / Math.PI * 3600.0#).ToString.Replace(",", ".")
         Frm_AggSist.txt_Rz.Text = (Rz * 180.0# / Math.PI * 3600.0#).ToString.Replace(",", ".")
-        Frm_AggSist.txt_AsseMaggiore.Text = AppShared.ModUniMeasure.ValueFromMeterToLocalUnit(rp.gps_predef.DatumR.Active_AsseMaggiore, "0.0000", 0)
-        Frm_AggSist.Txt_Schiacciamento.Text = rp.gps_predef.DatumR.Flat.ToString.Replace(",", ".")
+        Frm_AggSist.txt_AsseMaggiore.Text = AppShared.ModUniMeasure.ValueFromMeterToLocalUnit(SistemaCalcolato.DatumR.Active_AsseMaggiore, "0.0000", 0)
+        Frm_AggSist.Txt_Schiacciamento.Text = SistemaCalcolato.DatumR.Flat.ToString.Replace(",", ".")
         Frm_AggSist.txt_NuovoPaese.Text = rp.gps_predef.NomePaese
         Frm_AggSist.txt_nuovaProiezione.Text = rp.gps_predef.Proiezione
         Frm_AggSist.txt_nuovoDatum.Text = rp.gps_predef.Datum

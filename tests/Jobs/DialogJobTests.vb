@@ -545,6 +545,36 @@ Namespace Jobs
             End Try
         End Sub
 
+        ' "Create system" offers the ellipsoid and the scale factor the parameters were computed for.
+        <Fact>
+        Public Sub Calcolo7ParametriCreatesTheSystemComputedFor()
+            PuntiC7(0)
+            Dim scala = 0.9999
+            ConDialogo(Of Frm_Calcolo7Parametri)(AppShared.MsgLoader.GetMsg(2542),
+                Sub(frm)
+                    frm.cmb_ellissoide.Text = "Internazionale 1924"
+                    frm.btn_impostaFalseOrigine.PerformClick()
+                    frm.txt_ModuloDeformazione.Text = scala.ToString()
+                    frm.btn_Helmert.PerformClick()
+                    Dim file = RefSysDatumDB.FileSistemiUtente()
+                    Dim righe = If(IO.File.Exists(file), IO.File.ReadAllLines(file), Nothing)
+                    Try
+                        ConDialogo(Of Frm_AggiungeSistema)(Sub() frm.btn_creaSistema.PerformClick(),
+                            Sub(f)
+                                f.txt_NuovoPaese.Text = "ProvaC7" : f.txt_nuovaProiezione.Text = "UTM" : f.txt_nuovoDatum.Text = "Locale"
+                                CType(GetType(Frm_AggiungeSistema).GetField("_btn_OK", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f), Button).PerformClick()
+                            End Sub)
+                        Dim nuovo = RefSysDatumDB.SystemList.Single(Function(x) x.NomePaese = "ProvaC7")
+                        Assert.Equal("Internazionale 1924", nuovo.Ellissoide)
+                        Assert.Equal(6378388.0, nuovo.DatumR.AsseA, 3)
+                        Assert.Equal(scala, nuovo.ProiezioneR.FattoreScala, 9)
+                    Finally
+                        RefSysDatumDB.SystemList.RemoveAll(Function(x) x.NomePaese = "ProvaC7")
+                        If righe Is Nothing Then IO.File.Delete(file) Else IO.File.WriteAllLines(file, righe)
+                    End Try
+                End Sub)
+        End Sub
+
     End Class
 
 End Namespace
