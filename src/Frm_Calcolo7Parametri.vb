@@ -371,6 +371,7 @@ Public Class Frm_Calcolo7Parametri
         Dim Lat_Parallelo_Nord As Double
         Dim Az As Double
         Dim Ang_lin_grid As Double
+        Dim FattoreScala As Double
         Dim ProiezioneStringa As String
         Dim GrigliatoPaese As String
         Dim NumProie As Integer
@@ -429,6 +430,7 @@ Public Class Frm_Calcolo7Parametri
         Lat_Parallelo_Nord = rp.gps_predef.ProiezioneR.Pnord
         Az = rp.gps_predef.ProiezioneR.Az
         Ang_lin_grid = rp.gps_predef.ProiezioneR.RectG
+        FattoreScala = rp.gps_predef.ProiezioneR.FattoreScala
         ' Without a computed false origin, the active projection's own origin and false east/north
         ' are used, so the temporary system keeps them.
         If Not FalsaOrigineEseguita Then
@@ -796,6 +798,7 @@ Public Class Frm_Calcolo7Parametri
         rp.gps_predef.ProiezioneR.Pnord = Lat_Parallelo_Nord
         rp.gps_predef.ProiezioneR.Az = Az
         rp.gps_predef.ProiezioneR.RectG = Ang_lin_grid
+        rp.gps_predef.ProiezioneR.FattoreScala = FattoreScala
         varRefSys.SetRefSysParams(rp)
         Call RefSystemDatum.Geodesia.SceltaProiezione(rp.gps_predef)
         btn_creaSistema.Enabled = True

@@ -575,6 +575,23 @@ Namespace Jobs
                 End Sub)
         End Sub
 
+        ' A scale factor typed after the false origin is used for the calculation only: the job's
+        ' system keeps its own.
+        <Fact>
+        Public Sub Calcolo7ParametriScaleFactorLeavesTheJobsSystem()
+            PuntiC7(0)
+            Dim rs = CubeOfficeAppCore.var_global.getActiveDocument().GetRefSys()
+            Dim prima = rs.GetRefSysParams(True).gps_predef.ProiezioneR.FattoreScala
+            ConDialogo(Of Frm_Calcolo7Parametri)(AppShared.MsgLoader.GetMsg(2542),
+                Sub(frm)
+                    frm.btn_impostaFalseOrigine.PerformClick()
+                    frm.txt_ModuloDeformazione.Text = (prima + 0.0003).ToString()
+                    frm.btn_Helmert.PerformClick()
+                    Assert.True(frm.btn_creaSistema.Enabled)
+                End Sub)
+            Assert.Equal(prima, rs.GetRefSysParams(True).gps_predef.ProiezioneR.FattoreScala)
+        End Sub
+
     End Class
 
 End Namespace
