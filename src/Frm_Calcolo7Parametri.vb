@@ -73,6 +73,11 @@ Public Class Frm_Calcolo7Parametri
     ''' </summary>
     Private FacsT, Rx, Ry, Rz, Tx, Ty, Tz As Double
     Private FalsaOrigineEseguita As Boolean = False
+    ''' <summary>
+    ''' The local system of the last calculation, as it was active while the parameters were fitted.
+    ''' btn_creaSistema offers its projection, ellipsoid, meridian and scale factor.
+    ''' </summary>
+    Private SistemaCalcolato As CubeRefSys.SistemaRiferimento
 
 #End Region
 
@@ -366,6 +371,7 @@ Public Class Frm_Calcolo7Parametri
         Dim Lat_Parallelo_Nord As Double
         Dim Az As Double
         Dim Ang_lin_grid As Double
+        Dim FattoreScala As Double
         Dim ProiezioneStringa As String
         Dim GrigliatoPaese As String
         Dim NumProie As Integer
@@ -424,6 +430,7 @@ Public Class Frm_Calcolo7Parametri
         Lat_Parallelo_Nord = rp.gps_predef.ProiezioneR.Pnord
         Az = rp.gps_predef.ProiezioneR.Az
         Ang_lin_grid = rp.gps_predef.ProiezioneR.RectG
+        FattoreScala = rp.gps_predef.ProiezioneR.FattoreScala
         ' Without a computed false origin, the active projection's own origin and false east/north
         ' are used, so the temporary system keeps them.
         If Not FalsaOrigineEseguita Then
@@ -461,6 +468,9 @@ Public Class Frm_Calcolo7Parametri
         rp.gps_predef.ProiezioneR.NumeroProiezione = NumProie
         rp.gps_predef.DatumR.AsseA = aApeBe 'cambia raggio
         rp.gps_predef.DatumR.Flat = flatX
+        rp.gps_predef.Ellissoide = Elliss
+        rp.gps_predef.ProiezioneR.Meridiano = Meridian
+        rp.gps_predef.ProiezioneR.NomeTrasformazione = ComboBoxTrasformazione.Text
         rp.gps_predef.ProiezioneR.Lat0 = LatitudineUtente
         rp.gps_predef.ProiezioneR.Long0 = LongitudineUtente
         rp.gps_predef.ProiezioneR.Est0 = EstUtente
@@ -482,6 +492,7 @@ Public Class Frm_Calcolo7Parametri
         ' written back at the end. Any exit between these points leaves the local system active.
         varRefSys.SetRefSysParams(rp)
         RefSystemDatum.Geodesia.SceltaProiezione(rp.gps_predef)
+        SistemaCalcolato = rp.gps_predef
         ' si punta all'elissoide di riferimento e se ne determinano i parametri 
         EllipseExc = rp.gps_predef.DatumR.Ecc * rp.gps_predef.DatumR.Ecc
         ' Inizio della Raccolta delle equazioni 
@@ -718,9 +729,9 @@ Public Class Frm_Calcolo7Parametri
         txt_Rx.Text = AppSharedCS.NumFormat.MyOutFormat(Rx * 180.0# / Math.PI * 3600.0#, "0.0000000", 0)
         txt_Ry.Text = AppSharedCS.NumFormat.MyOutFormat(Ry * 180.0# / Math.PI * 3600.0#, "0.0000000", 0)
         txt_Rz.Text = AppSharedCS.NumFormat.MyOutFormat(Rz * 180.0# / Math.PI * 3600.0#, "0.0000000", 0)
-        txt_Tx.Text = AppSharedCS.NumFormat.MyOutFormat(Tx, "0.0000", 0)
-        txt_Ty.Text = AppSharedCS.NumFormat.MyOutFormat(Ty, "0.0000", 0)
-        txt_Tz.Text = AppSharedCS.NumFormat.MyOutFormat(Tz, "0.0000", 0)
+        txt_Tx.Text = AppShared.ModUniMeasure.ValueFromMeterToLocalUnit(Tx, "0.0000", 0)
+        txt_Ty.Text = AppShared.ModUniMeasure.ValueFromMeterToLocalUnit(Ty, "0.0000", 0)
+        txt_Tz.Text = AppShared.ModUniMeasure.ValueFromMeterToLocalUnit(Tz, "0.0000", 0)
 
 
         ' Calcolo del Modulo di differenza
@@ -734,7 +745,7 @@ Public Class Frm_Calcolo7Parametri
         For h = 1 To ContaLinee
             If CBool(DataGridViewPunti.Rows.Item(h - 1).Cells(0).Value) Then
                 FiW = PuntiCalcolo(h - 1).Geografiche.Lat * Math.PI / 180.0# : LamW = PuntiCalcolo(h - 1).Geografiche.Lon * Math.PI / 180.0#
-                ZiW = CDbl(AppShared.ModUniMeasure.ValueFromMeterToLocalUnit(PuntiCalcolo(h - 1).Geografiche.Alt, "0.0000", 0))
+                ZiW = PuntiCalcolo(h - 1).Geografiche.Alt
                 RefSystemDatum.Geodesia.Da_Geografiche_a_Geocentriche(FiW, LamW, ZiW, XsW, YsW, ZsW, AsseMaggioreWGS, eWGS)
                 ' Small-angle Helmert form. FacsT is the full factor, near 1. Rx, Ry and Rz are in
                 ' radians. Tx, Ty and Tz are in metres.
@@ -787,6 +798,7 @@ Public Class Frm_Calcolo7Parametri
         rp.gps_predef.ProiezioneR.Pnord = Lat_Parallelo_Nord
         rp.gps_predef.ProiezioneR.Az = Az
         rp.gps_predef.ProiezioneR.RectG = Ang_lin_grid
+        rp.gps_predef.ProiezioneR.FattoreScala = FattoreScala
         varRefSys.SetRefSysParams(rp)
         Call RefSystemDatum.Geodesia.SceltaProiezione(rp.gps_predef)
         btn_creaSistema.Enabled = True
@@ -890,10 +902,10 @@ Public Class Frm_Calcolo7Parametri
         RefSysDatumDB.ProjectionList_LoadComboBox(Frm_AggSist.ComboBoxTrasformazione)
         RefSysDatumDB.EllipsoidList_LoadComboBox(Frm_AggSist.ComboBoxEllissoidi, True)
         RefSysDatumDB.MeridianList_LoadComboBox(Frm_AggSist.list_Meridiano)
-        Frm_AggSist.ComboBoxTrasformazione.Text = rp.gps_predef.ProiezioneR.NomeTrasformazione
-        Frm_AggSist.ComboBoxEllissoidi.Text = rp.gps_predef.Ellissoide
-        Frm_AggSist.list_Meridiano.Text = rp.gps_predef.ProiezioneR.Meridiano
-        Frm_AggSist.txt_ModuloDeformazione.Text = rp.gps_predef.ProiezioneR.FattoreScala.ToString.Replace(",", ".")
+        Frm_AggSist.ComboBoxTrasformazione.Text = SistemaCalcolato.ProiezioneR.NomeTrasformazione
+        Frm_AggSist.ComboBoxEllissoidi.Text = SistemaCalcolato.Ellissoide
+        Frm_AggSist.list_Meridiano.Text = SistemaCalcolato.ProiezioneR.Meridiano
+        Frm_AggSist.txt_ModuloDeformazione.Text = SistemaCalcolato.ProiezioneR.FattoreScala.ToString.Replace(",", ".")
         Frm_AggSist.txt_FalsoEst.Text = txt_FalsoEst.Text.Replace(",", ".")
         Frm_AggSist.txt_FalsoNord.Text = txt_FalsoNord.Text.Replace(",", ".")
 
@@ -904,7 +916,7 @@ Public Class Frm_Calcolo7Parametri
         Frm_AggSist.txt_LatPsud.Text = rp.gps_predef.ProiezioneR.Psud.ToString.Replace(",", ".")
         Frm_AggSist.txt_Azimuth.Text = rp.gps_predef.ProiezioneR.Az.ToString.Replace(",", ".")
         Frm_AggSist.txt_rectGrid.Text = rp.gps_predef.ProiezioneR.RectG.ToString.Replace(",", ".")
-        Frm_AggSist.txt_longMeridiano.Text = rp.gps_predef.ProiezioneR.MeridianoLong.ToString.Replace(",", ".")
+        Frm_AggSist.txt_longMeridiano.Text = SistemaCalcolato.ProiezioneR.MeridianoLong.ToString.Replace(",", ".")
         Frm_AggSist.txt_FattoreScala.Text = ((FacsT - 1.0#) * 1000000.0#).ToString.Replace(",", ".")
         Frm_AggSist.txt_Tx.Text = AppShared.ModUniMeasure.ValueFromMeterToLocalUnit(Tx, "0.0000", 0)
         Frm_AggSist.txt_Ty.Text = AppShared.ModUniMeasure.ValueFromMeterToLocalUnit(Ty, "0.0000", 0)
@@ -912,8 +924,8 @@ Public Class Frm_Calcolo7Parametri
         Frm_AggSist.txt_Rx.Text = (Rx * 180.0# / Math.PI * 3600.0#).ToString.Replace(",", ".")
         Frm_AggSist.txt_Ry.Text = (Ry * 180.0# / Math.PI * 3600.0#).ToString.Replace(",", ".")
         Frm_AggSist.txt_Rz.Text = (Rz * 180.0# / Math.PI * 3600.0#).ToString.Replace(",", ".")
-        Frm_AggSist.txt_AsseMaggiore.Text = AppShared.ModUniMeasure.ValueFromMeterToLocalUnit(rp.gps_predef.DatumR.Active_AsseMaggiore, "0.0000", 0)
-        Frm_AggSist.Txt_Schiacciamento.Text = rp.gps_predef.DatumR.Flat.ToString.Replace(",", ".")
+        Frm_AggSist.txt_AsseMaggiore.Text = AppShared.ModUniMeasure.ValueFromMeterToLocalUnit(SistemaCalcolato.DatumR.Active_AsseMaggiore, "0.0000", 0)
+        Frm_AggSist.Txt_Schiacciamento.Text = SistemaCalcolato.DatumR.Flat.ToString.Replace(",", ".")
         Frm_AggSist.txt_NuovoPaese.Text = rp.gps_predef.NomePaese
         Frm_AggSist.txt_nuovaProiezione.Text = rp.gps_predef.Proiezione
         Frm_AggSist.txt_nuovoDatum.Text = rp.gps_predef.Datum
@@ -973,14 +985,15 @@ Public Class Frm_Calcolo7Parametri
         Lunghe = AppShared.StringUtils.estrai(" ", Elemento)
 
         'se il carattere di separazione è lo spazio
-        If Lunghe >= 4 Then
+        If Lunghe >= 2 Then
             Gradi = Val(AppShared.StringUtils.StrEstr(0))                 ' gradi
             Primi = Val(AppShared.StringUtils.StrEstr(1))                 ' primi
             Secondi = Val(AppShared.StringUtils.StrEstr(2).Replace(",", "."))                 ' secondi
             Orario = AppShared.StringUtils.StrEstr(3)              ' orario
             Elemento = Gradi.ToString & "°" & Primi.ToString & "'" & _
                 Secondi.ToString & """" & Orario
-            Valore = Gradi + (Primi + Secondi / 60) / 60
+            Valore = Math.Abs(Gradi) + (Primi + Secondi / 60) / 60
+            If Orario = "S" Or Orario = "W" Or AppShared.StringUtils.StrEstr(0).StartsWith("-") Then Valore *= -1.0#
             Exit Sub
         End If
 
@@ -1003,7 +1016,8 @@ Public Class Frm_Calcolo7Parametri
                 StrTemp = Mid(StrTemp, Pos2 + 1)
                 Pos3 = Pos3 - Pos2
                 Secondi = Val(Mid(StrTemp, 1, Pos3 - 1))
-                Valore = Gradi + (Primi + Secondi / 60) / 60
+                Valore = Math.Abs(Gradi) + (Primi + Secondi / 60) / 60
+                If Elemento.StartsWith("-") Or Elemento.EndsWith("S") Or Elemento.EndsWith("W") Then Valore *= -1.0#
             Else
                 Valore = Val(Elemento)
                 Dim GradiS As String = "", PrimiS As String = "", SecondiS As String = ""
@@ -1026,20 +1040,20 @@ Public Class Frm_Calcolo7Parametri
 
         ' ESTRAZIONI DI LATITUDINE
         Dim Valore As Double = Val(AppShared.StringUtils.StrEstr(1).Replace(",", "."))
-        Gradi = Int(Valore)
-        Valore -= Int(Valore)
-        Primi = Int(Valore * 100.0#)
-        Secondi = (Valore * 100.0# - Int(Valore * 100.0#)) * 100.0#
+        Gradi = Fix(Valore)
+        Valore -= Fix(Valore)
+        Primi = Fix(Valore * 100.0#)
+        Secondi = (Valore * 100.0# - Fix(Valore * 100.0#)) * 100.0#
         Latitudine = Gradi + (Primi + Secondi / 60) / 60
         Call RefSystemDatum.Geodesia.EstraeStringheLatitudine(Latitudine, Orario, Gradi1, Primi1, Secondi1, 4)
         Lati = Gradi1.ToString & "°" & Primi1.ToString & "'" & Secondi1.ToString & """" & Orario
 
         ' ESTRAZIONI DI LONGITUDINE
         Valore = Val(AppShared.StringUtils.StrEstr(2).Replace(",", "."))
-        Gradi = Int(Valore)
-        Valore -= Int(Valore)
-        Primi = Int(Valore * 100.0#)
-        Secondi = (Valore * 100.0# - Int(Valore * 100.0#)) * 100.0#
+        Gradi = Fix(Valore)
+        Valore -= Fix(Valore)
+        Primi = Fix(Valore * 100.0#)
+        Secondi = (Valore * 100.0# - Fix(Valore * 100.0#)) * 100.0#
         Longitudine = Gradi + (Primi + Secondi / 60) / 60
         Call RefSystemDatum.Geodesia.EstraeStringheLongitudine(Longitudine, Orario, Gradi1, Primi1, Secondi1, 4)
         Longi = Gradi1.ToString & "°" & Primi1.ToString & "'" & _

@@ -493,6 +493,138 @@ Namespace Jobs
             Assert.Equal(strato, l.Layer)
         End Sub
 
+        ' Loads a geographic points file (";" separated) into the 7-parameter dialog.
+        Private Sub CaricaGeograficheC7(frm As Frm_Calcolo7Parametri, file As String)
+            ConDialogo(Of ArchPunti.frmImpFileTesto)(Sub() frm.btnSelFileGeografiche.PerformClick(),
+                Sub(f)
+                    Dim campo = Function(n As String) GetType(ArchPunti.frmImpFileTesto).GetField(n, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
+                    CType(campo("txtFile"), TextBox).Text = file
+                    CType(campo("cmbSeparatore"), ComboBox).SelectedIndex = 1
+                    CType(f.AcceptButton, Button).PerformClick()
+                End Sub)
+            frm.btn_confermaPuntiRoto.PerformClick()
+        End Sub
+
+        ' The Verto file gives latitude and longitude as dd.mmss; negative ones are south and west.
+        <Fact>
+        Public Sub Calcolo7ParametriReadsNegativeVertoCoordinates()
+            Dim geo = IO.Path.Combine(IO.Path.GetTempPath(), "c7verto.txt")
+            IO.File.WriteAllLines(geo, {"V1;-33.5212;-58.2248;5", "V2;45.3036;9.1500;10"})
+            ConDialogo(Of Frm_Calcolo7Parametri)(AppShared.MsgLoader.GetMsg(2542),
+                Sub(frm)
+                    frm.rdb_Verto.Checked = True
+                    CaricaGeograficheC7(frm, geo)
+                    Assert.Equal(2, frm.ContaLinee)
+                    Assert.Equal(-33.87, frm.PuntiCalcolo(0).Geografiche.Lat, 6)
+                    Assert.Equal(-58.38, frm.PuntiCalcolo(0).Geografiche.Lon, 6)
+                    Assert.Equal(45.51, frm.PuntiCalcolo(1).Geografiche.Lat, 6)
+                End Sub)
+        End Sub
+
+        ' Degrees minutes seconds: an S or W letter, or a minus sign, makes the value negative; without
+        ' a letter the three numbers are read all the same; the symbol form follows the same rules.
+        <Fact>
+        Public Sub Calcolo7ParametriReadsHemispheresOfDegreesMinutesSeconds()
+            Dim geo = IO.Path.Combine(IO.Path.GetTempPath(), "c7emisferi.txt")
+            IO.File.WriteAllLines(geo, {"S1;33 52 12 S;58 22 48 W;5", "N1;45 30 36;9 15 0;120", "M1;-33 52 12;-58 22 48;5", "G1;33°52'12""S;58°22'48""W;5"}, Text.Encoding.Default)
+            ConDialogo(Of Frm_Calcolo7Parametri)(AppShared.MsgLoader.GetMsg(2542),
+                Sub(frm)
+                    CaricaGeograficheC7(frm, geo)
+                    Assert.Equal(4, frm.ContaLinee)
+                    For Each i In {0, 2, 3}
+                        Assert.Equal(-33.87, frm.PuntiCalcolo(i).Geografiche.Lat, 6)
+                        Assert.Equal(-58.38, frm.PuntiCalcolo(i).Geografiche.Lon, 6)
+                    Next
+                    Assert.Equal(45.51, frm.PuntiCalcolo(1).Geografiche.Lat, 6)
+                    Assert.Equal(9.25, frm.PuntiCalcolo(1).Geografiche.Lon, 6)
+                End Sub)
+        End Sub
+
+
+        ' A new job with GPS baselines and plane points of the same names, the plane ones made from the
+        ' GPS ones through a shift of tx metres along the geocentric X axis, on the job's own system.
+        Private Sub PuntiC7(tx As Double)
+            Using Rispondi(DialogResult.No) : F.Main.NuovoLavoroSub(True) : End Using
+            Dim d = CubeOfficeAppCore.var_global.getActiveDocument()
+            Dim st = d.GetFieldbook().AddNewSurvey("c7").AddNewGPSStation("base")
+            Dim geo = {({44.0, 8.0, 100.0}), ({45.5, 11.0, 250.0}), ({46.5, 9.0, 900.0}), ({43.5, 10.5, 20.0})}
+            For i = 0 To geo.Length - 1
+                Dim g = geo(i), x, y, z As Double, llh As co3g, grid As co3d
+                st.AddNewGPSBaseline("Q" & i).SetGeogDegAtGround(g(0), g(1), g(2))
+                Geodesia.Da_Geografiche_a_Geocentriche(g(0) * Math.PI / 180, g(1) * Math.PI / 180, g(2), x, y, z, Geodesia.AsseMaggioreWGS84, Geodesia.Ecc2WGS84)
+                Geodesia.Da_Geocentriche_a_Geografiche(x + tx, y, z, llh.Lat, llh.Lon, llh.Alt, Geodesia.Ecc2WGS84, Geodesia.AsseMinoreWGS84, Geodesia.AsseMaggioreWGS84)
+                llh.Lat *= 180 / Math.PI : llh.Lon *= 180 / Math.PI
+                d.GetRefSys().ConvertGPSLLHToGrid(llh, grid, True)
+                d.GetPuntiTopo().AddNewPoint("Q" & i).AddFixedCoords(True, New co3d(grid.x, grid.y, llh.Alt))
+            Next
+        End Sub
+
+        ' With feet as the distance unit the calculation still works in metres: the translation is
+        ' shown in feet and the residuals of exact pairs are nil.
+        <Fact>
+        Public Sub Calcolo7ParametriInFeet()
+            PuntiC7(120)
+            Dim unita = AppShared.ModUniMeasure.UniMisDist
+            AppShared.ModUniMeasure.UniMisDist = AppShared.ModUniMeasure.FootInternational
+            Try
+                ConDialogo(Of Frm_Calcolo7Parametri)(AppShared.MsgLoader.GetMsg(2542),
+                    Sub(frm)
+                        frm.btn_Helmert.PerformClick()
+                        Assert.Equal(120 / 0.3048, CDbl(frm.txt_Tx.Text), 2)
+                        Assert.Equal(0.0, CDbl(frm.DataGridViewPunti.Rows(2).Cells(10).Value), 3)
+                    End Sub)
+            Finally
+                AppShared.ModUniMeasure.UniMisDist = unita
+            End Try
+        End Sub
+
+        ' "Create system" offers the ellipsoid and the scale factor the parameters were computed for.
+        <Fact>
+        Public Sub Calcolo7ParametriCreatesTheSystemComputedFor()
+            PuntiC7(0)
+            Dim scala = 0.9999
+            ConDialogo(Of Frm_Calcolo7Parametri)(AppShared.MsgLoader.GetMsg(2542),
+                Sub(frm)
+                    frm.cmb_ellissoide.Text = "Internazionale 1924"
+                    frm.btn_impostaFalseOrigine.PerformClick()
+                    frm.txt_ModuloDeformazione.Text = scala.ToString()
+                    frm.btn_Helmert.PerformClick()
+                    Dim file = RefSysDatumDB.FileSistemiUtente()
+                    Dim righe = If(IO.File.Exists(file), IO.File.ReadAllLines(file), Nothing)
+                    Try
+                        ConDialogo(Of Frm_AggiungeSistema)(Sub() frm.btn_creaSistema.PerformClick(),
+                            Sub(f)
+                                f.txt_NuovoPaese.Text = "ProvaC7" : f.txt_nuovaProiezione.Text = "UTM" : f.txt_nuovoDatum.Text = "Locale"
+                                CType(GetType(Frm_AggiungeSistema).GetField("_btn_OK", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f), Button).PerformClick()
+                            End Sub)
+                        Dim nuovo = RefSysDatumDB.SystemList.Single(Function(x) x.NomePaese = "ProvaC7")
+                        Assert.Equal("Internazionale 1924", nuovo.Ellissoide)
+                        Assert.Equal(6378388.0, nuovo.DatumR.AsseA, 3)
+                        Assert.Equal(scala, nuovo.ProiezioneR.FattoreScala, 9)
+                    Finally
+                        RefSysDatumDB.SystemList.RemoveAll(Function(x) x.NomePaese = "ProvaC7")
+                        If righe Is Nothing Then IO.File.Delete(file) Else IO.File.WriteAllLines(file, righe)
+                    End Try
+                End Sub)
+        End Sub
+
+        ' A scale factor typed after the false origin is used for the calculation only: the job's
+        ' system keeps its own.
+        <Fact>
+        Public Sub Calcolo7ParametriScaleFactorLeavesTheJobsSystem()
+            PuntiC7(0)
+            Dim rs = CubeOfficeAppCore.var_global.getActiveDocument().GetRefSys()
+            Dim prima = rs.GetRefSysParams(True).gps_predef.ProiezioneR.FattoreScala
+            ConDialogo(Of Frm_Calcolo7Parametri)(AppShared.MsgLoader.GetMsg(2542),
+                Sub(frm)
+                    frm.btn_impostaFalseOrigine.PerformClick()
+                    frm.txt_ModuloDeformazione.Text = (prima + 0.0003).ToString()
+                    frm.btn_Helmert.PerformClick()
+                    Assert.True(frm.btn_creaSistema.Enabled)
+                End Sub)
+            Assert.Equal(prima, rs.GetRefSysParams(True).gps_predef.ProiezioneR.FattoreScala)
+        End Sub
+
     End Class
 
 End Namespace
