@@ -107,6 +107,14 @@ Namespace Jobs
             Assert.Single(avvisi)
             Assert.Equal(CubeOfficeAppCore.MsgLoaderImp.GetMsg(1234), F.Main.LblIstruz.Text)
             Rito_ResettaComandi.ResettaComandi()
+            ' The picked segment of a polyline stands for a line.
+            Disegna(Nothing, "polilinea", "40,-2", "40,-9", "50,-9", "f")
+            Disegna(Nothing, "linea", "50,-9", "50,-2", "")
+            F.Digita("zoomli")
+            Dim t = Disegna(Nothing, "cerchiottr", "45,-9", "50,-5", "1").Single()
+            Rito_ResettaComandi.ResettaComandi()
+            Assert.Equal(49.0, t.VertexCoords(1).x, 6)
+            Assert.Equal(-8.0, t.VertexCoords(1).y, 6)
         End Sub
 
         <Fact>

@@ -102,7 +102,6 @@ Namespace CubeDoc.Types
         [Caratt] = Spline
         [Celerita] = Spline
         [Clothoid] = Spline
-        [cube_Curve_AutoCAD] = Spline
         [CubeDQuotaRareOld] = Spline
         [CubeSpline] = Spline
         [cubeSPLINEAPPROX] = Spline
@@ -129,6 +128,7 @@ Namespace CubeDoc.Types
         [PolyLineDotEnt] = Campitura
         [scarpata] = Campitura
         [CoordinateTopo] = Polilinea
+        [cube_Curve_AutoCAD] = Polilinea
         [CUBE_POLILINEA] = Polilinea
         [cubeLINEAPOLIGONALE] = Polilinea
         [cubeNPOLIGONO] = Polilinea
