@@ -108,6 +108,7 @@ Namespace Jobs
             Assert.Equal(CubeOfficeAppCore.MsgLoaderImp.GetMsg(1234), F.Main.LblIstruz.Text)
             Rito_ResettaComandi.ResettaComandi()
             ' The picked segment of a polyline stands for a line.
+            Using Rispondi(DialogResult.No) : F.Main.NuovoLavoroSub(True) : End Using
             Disegna(Nothing, "polilinea", "40,-2", "40,-9", "50,-9", "f")
             Disegna(Nothing, "linea", "50,-9", "50,-2", "")
             F.Digita("zoomli")
