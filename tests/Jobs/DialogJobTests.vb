@@ -120,6 +120,32 @@ Namespace Jobs
             Assert.Equal(1, sur.GetTPSStationCount())
         End Sub
 
+        ' Three points named prefix 1, 2, 3 at (0,0), (10,0) and (0,10), made where the job lacks them.
+        Private Shared Sub PuntiRoto(prefisso As String)
+            Dim punti = CubeOfficeAppCore.var_global.getActiveDocument().GetPuntiTopo()
+            For Each n In {prefisso & "1", prefisso & "2", prefisso & "3"}
+                If punti.PointByName(n) Is Nothing Then punti.AddNewPoint(n).AddFixedCoords(True, New CubeDoc.Types.co3d(If(n = prefisso & "2", 10, 0), If(n = prefisso & "3", 10, 0), 0))
+            Next
+        End Sub
+
+        ' Roto-translation (affine, +5 +7) of the points whose names start with prefisso; prima runs on
+        ' the dialog just before its OK.
+        Private Sub RotoAffine(prefisso As String, Optional prima As Action(Of CubeOfficeAppCore.Frm_RotoTraslazione) = Nothing)
+            ConDialogo(Of CubeOfficeAppCore.Frm_RotoTraslazione)(AppShared.MsgLoader.GetMsg(2544),
+                Sub(frm)
+                    frm.cmb_listaRoto.SelectedIndex = 2
+                    For Each r As DataGridViewRow In frm.DataGridViewPunti.Rows
+                        If CStr(r.Cells(1).Value).StartsWith(prefisso) Then
+                            r.Cells(0).Value = True
+                            r.Cells(5).Value = (CDbl(r.Cells(2).Value) + 5).ToString()
+                            r.Cells(6).Value = (CDbl(r.Cells(3).Value) + 7).ToString()
+                        End If
+                    Next
+                    If prima IsNot Nothing Then prima(frm)
+                    CType(GetType(CubeOfficeAppCore.Dialogo).GetField("BtnOK", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm), Button).PerformClick()
+                End Sub)
+        End Sub
+
         ' Roto-translation (affine, +5 +7) of three points with a raster in the job; raster is run on
         ' the raster dialog, which lists the job's raster.
         Private Function RotoConRaster(raster As Action(Of frm_selezionaRaster)) As List(Of String)
@@ -130,23 +156,10 @@ Namespace Jobs
             ras.DeleteAllEntRasterAfterIndex(0)
             Dim img = ras.AddNewEntRaster()
             img.FileRaster = file : img.Bmp = New Bitmap(file)
-            For Each n In {"RT1", "RT2", "RT3"}
-                If d.GetPuntiTopo().PointByName(n) Is Nothing Then d.GetPuntiTopo().AddNewPoint(n).AddFixedCoords(True, New CubeDoc.Types.co3d(If(n = "RT2", 10, 0), If(n = "RT3", 10, 0), 0))
-            Next
+            PuntiRoto("RT")
             Dim righe As New List(Of String)
             ConDialogo(Of frm_selezionaRaster)(
-                Sub() ConDialogo(Of CubeOfficeAppCore.Frm_RotoTraslazione)(AppShared.MsgLoader.GetMsg(2544),
-                    Sub(frm)
-                        frm.cmb_listaRoto.SelectedIndex = 2
-                        For Each r As DataGridViewRow In frm.DataGridViewPunti.Rows
-                            If CStr(r.Cells(1).Value).StartsWith("RT") Then
-                                r.Cells(0).Value = True
-                                r.Cells(5).Value = (CDbl(r.Cells(2).Value) + 5).ToString()
-                                r.Cells(6).Value = (CDbl(r.Cells(3).Value) + 7).ToString()
-                            End If
-                        Next
-                        CType(GetType(CubeOfficeAppCore.Dialogo).GetField("BtnOK", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm), Button).PerformClick()
-                    End Sub),
+                Sub() RotoAffine("RT"),
                 Sub(frm)
                     For Each r As DataGridViewRow In frm.DataGridViewRaster.Rows
                         righe.Add(CStr(r.Cells(1).Value))
@@ -397,16 +410,8 @@ Namespace Jobs
             IO.File.WriteAllLines(pia, {"B;1000.25;2000.5;128", "X;1;2;3"})
             ConDialogo(Of Frm_Calcolo7Parametri)(AppShared.MsgLoader.GetMsg(2542),
                 Sub(frm)
-                    For Each c In {Tuple.Create(geo, frm.btnSelFileGeografiche, frm.btn_confermaPuntiRoto), Tuple.Create(pia, frm.btnSelFileCartesiane, frm.btn_confermaPuntiNoti)}
-                        ConDialogo(Of ArchPunti.frmImpFileTesto)(Sub() c.Item2.PerformClick(),
-                            Sub(f)
-                                Dim campo = Function(n As String) GetType(ArchPunti.frmImpFileTesto).GetField(n, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
-                                CType(campo("txtFile"), TextBox).Text = c.Item1
-                                CType(campo("cmbSeparatore"), ComboBox).SelectedIndex = 1
-                                CType(f.AcceptButton, Button).PerformClick()
-                            End Sub)
-                        c.Item3.PerformClick()
-                    Next
+                    CaricaFileC7(frm.btnSelFileGeografiche, geo, frm.btn_confermaPuntiRoto)
+                    CaricaFileC7(frm.btnSelFileCartesiane, pia, frm.btn_confermaPuntiNoti)
                     Assert.Equal(2, frm.ContaLinee)
                     Assert.Equal(45.51, frm.PuntiCalcolo(0).Geografiche.Lat, 9)
                     Assert.Equal(9.25, frm.PuntiCalcolo(0).Geografiche.Lon, 9)
@@ -438,23 +443,9 @@ Namespace Jobs
         Public Sub RotoTraslazioneNewPointsTakeTheLastPointsSymbol()
             Dim d = CubeOfficeAppCore.var_global.getActiveDocument()
             d.GetEntRaster().DeleteAllEntRasterAfterIndex(0)
-            For Each n In {"RS1", "RS2", "RS3"}
-                d.GetPuntiTopo().AddNewPoint(n).AddFixedCoords(True, New CubeDoc.Types.co3d(If(n = "RS2", 10, 0), If(n = "RS3", 10, 0), 0))
-            Next
+            PuntiRoto("RS")
             d.GetPuntiTopo().PointByName("RS3").Simbolo = 5
-            ConDialogo(Of CubeOfficeAppCore.Frm_RotoTraslazione)(AppShared.MsgLoader.GetMsg(2544),
-                Sub(frm)
-                    frm.cmb_listaRoto.SelectedIndex = 2
-                    For Each r As DataGridViewRow In frm.DataGridViewPunti.Rows
-                        If CStr(r.Cells(1).Value).StartsWith("RS") Then
-                            r.Cells(0).Value = True
-                            r.Cells(5).Value = (CDbl(r.Cells(2).Value) + 5).ToString()
-                            r.Cells(6).Value = (CDbl(r.Cells(3).Value) + 7).ToString()
-                        End If
-                    Next
-                    CType(GetType(CubeOfficeAppCore.Frm_RotoTraslazione).GetField("rdbNuovi", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm), RadioButton).Checked = True
-                    CType(GetType(CubeOfficeAppCore.Dialogo).GetField("BtnOK", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm), Button).PerformClick()
-                End Sub)
+            RotoAffine("RS", Sub(frm) CType(GetType(CubeOfficeAppCore.Frm_RotoTraslazione).GetField("rdbNuovi", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm), RadioButton).Checked = True)
             Dim p = d.GetPuntiTopo().PointByName("RS1_r")
             Assert.Equal(5.0, p.Pos.x, 4)
             Assert.Equal(5, CInt(p.Simbolo))
@@ -466,9 +457,7 @@ Namespace Jobs
         Public Sub RotoTraslazioneKeepsTheLayerOfTheDrawingElements()
             Dim d = CubeOfficeAppCore.var_global.getActiveDocument()
             d.GetEntRaster().DeleteAllEntRasterAfterIndex(0)
-            For Each n In {"RL1", "RL2", "RL3"}
-                If d.GetPuntiTopo().PointByName(n) Is Nothing Then d.GetPuntiTopo().AddNewPoint(n).AddFixedCoords(True, New CubeDoc.Types.co3d(If(n = "RL2", 10, 0), If(n = "RL3", 10, 0), 0))
-            Next
+            PuntiRoto("RL")
             If Not d.GetLayers().LayerExists("rotostrato") Then d.GetLayers().AddNewLayer("rotostrato")
             Dim strato = CShort(d.GetLayers().LayerIndexByName("rotostrato"))
             Assert.NotEqual(strato, d.GetActiveLayerIndex())
@@ -476,33 +465,23 @@ Namespace Jobs
             l.SetVertexCount(2, False)
             l.SetVertexCoords(1, 0, 0, 0) : l.SetVertexCoords(2, 20, 0, 0)
             l.Layer = strato
-            ConDialogo(Of CubeOfficeAppCore.Frm_RotoTraslazione)(AppShared.MsgLoader.GetMsg(2544),
-                Sub(frm)
-                    frm.cmb_listaRoto.SelectedIndex = 2
-                    For Each r As DataGridViewRow In frm.DataGridViewPunti.Rows
-                        If CStr(r.Cells(1).Value).StartsWith("RL") Then
-                            r.Cells(0).Value = True
-                            r.Cells(5).Value = (CDbl(r.Cells(2).Value) + 5).ToString()
-                            r.Cells(6).Value = (CDbl(r.Cells(3).Value) + 7).ToString()
-                        End If
-                    Next
-                    CType(GetType(CubeOfficeAppCore.Dialogo).GetField("BtnOK", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm), Button).PerformClick()
-                End Sub)
+            RotoAffine("RL")
             Assert.Equal(5.0, l.VertexCoords(1).x, 4)
             Assert.Equal(7.0, l.VertexCoords(1).y, 4)
             Assert.Equal(strato, l.Layer)
         End Sub
 
-        ' Loads a geographic points file (";" separated) into the 7-parameter dialog.
-        Private Sub CaricaGeograficheC7(frm As Frm_Calcolo7Parametri, file As String)
-            ConDialogo(Of ArchPunti.frmImpFileTesto)(Sub() frm.btnSelFileGeografiche.PerformClick(),
+        ' Loads a points file (";" separated) into the 7-parameter dialog: scegli opens the file form,
+        ' conferma takes its points.
+        Private Sub CaricaFileC7(scegli As Button, file As String, conferma As Button)
+            ConDialogo(Of ArchPunti.frmImpFileTesto)(Sub() scegli.PerformClick(),
                 Sub(f)
                     Dim campo = Function(n As String) GetType(ArchPunti.frmImpFileTesto).GetField(n, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
                     CType(campo("txtFile"), TextBox).Text = file
                     CType(campo("cmbSeparatore"), ComboBox).SelectedIndex = 1
                     CType(f.AcceptButton, Button).PerformClick()
                 End Sub)
-            frm.btn_confermaPuntiRoto.PerformClick()
+            conferma.PerformClick()
         End Sub
 
         ' The Verto file gives latitude and longitude as dd.mmss; negative ones are south and west.
@@ -513,7 +492,7 @@ Namespace Jobs
             ConDialogo(Of Frm_Calcolo7Parametri)(AppShared.MsgLoader.GetMsg(2542),
                 Sub(frm)
                     frm.rdb_Verto.Checked = True
-                    CaricaGeograficheC7(frm, geo)
+                    CaricaFileC7(frm.btnSelFileGeografiche, geo, frm.btn_confermaPuntiRoto)
                     Assert.Equal(2, frm.ContaLinee)
                     Assert.Equal(-33.87, frm.PuntiCalcolo(0).Geografiche.Lat, 6)
                     Assert.Equal(-58.38, frm.PuntiCalcolo(0).Geografiche.Lon, 6)
@@ -529,7 +508,7 @@ Namespace Jobs
             IO.File.WriteAllLines(geo, {"S1;33 52 12 S;58 22 48 W;5", "N1;45 30 36;9 15 0;120", "M1;-33 52 12;-58 22 48;5", "G1;33°52'12""S;58°22'48""W;5"}, Text.Encoding.Default)
             ConDialogo(Of Frm_Calcolo7Parametri)(AppShared.MsgLoader.GetMsg(2542),
                 Sub(frm)
-                    CaricaGeograficheC7(frm, geo)
+                    CaricaFileC7(frm.btnSelFileGeografiche, geo, frm.btn_confermaPuntiRoto)
                     Assert.Equal(4, frm.ContaLinee)
                     For Each i In {0, 2, 3}
                         Assert.Equal(-33.87, frm.PuntiCalcolo(i).Geografiche.Lat, 6)
@@ -539,7 +518,6 @@ Namespace Jobs
                     Assert.Equal(9.25, frm.PuntiCalcolo(1).Geografiche.Lon, 6)
                 End Sub)
         End Sub
-
 
         ' A new job with GPS baselines and plane points of the same names, the plane ones made from the
         ' GPS ones through a shift of tx metres along the geocentric X axis, on the job's own system.

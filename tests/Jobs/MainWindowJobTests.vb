@@ -281,10 +281,14 @@ Namespace Jobs
             F.Digita("strwidth", CStr(w))
         End Sub
 
+        ' One of the main window's drop-down lists of the layer bar, by its field name.
+        Private Function Lista(n As String) As ComboBox
+            Return CType(F.Main.GetType().GetField(n, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(F.Main), ComboBox)
+        End Function
+
         ' A language switch renames the first entry (the layer's own value) of the colour and thickness lists in place.
         <Fact>
         Public Sub LanguageSwitchRenamesTheColourAndThicknessListsFirstEntry()
-            Dim lista = Function(n As String) CType(F.Main.GetType().GetField(n, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(F.Main), ComboBox)
             Dim colori = lista("ListColor").Items.Count, spessori = lista("ListSpess").Items.Count
             Dim lingue = F.Main.RibbonButtonLingua.DropDownItems.Cast(Of RibbonItem)().ToList()
             Using Rispondi(DialogResult.OK, Letti)
@@ -301,7 +305,6 @@ Namespace Jobs
         ' A line type chosen in the layer bar stays chosen when another layer is made active there.
         <Fact>
         Public Sub LineTypeChosenStaysWhenTheLayerChanges()
-            Dim lista = Function(n As String) CType(F.Main.GetType().GetField(n, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(F.Main), ComboBox)
             Dim doc = var_global.getActiveDocument(), lay = doc.GetLayers()
             If Not lay.LayerExists("jlinea") Then lay.AddNewLayer("jlinea")
             F.Main.PopolaListaLayer()
